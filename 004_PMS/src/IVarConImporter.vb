@@ -1,0 +1,6 @@
+Public Interface IVarConImporter
+    ''' <summary>
+    ''' The import dialog reports its outcome only through the returned DialogResult.
+    ''' </summary>
+    Function ShowDialog() As System.Windows.Forms.DialogResult
+End Interface

@@ -1,0 +1,67 @@
+Imports System
+Imports Csla
+Imports Csla.Validation
+Imports CMLibrary.Validation
+
+
+Public Class DeductibleCodePickList
+    Inherits NameValueListBase(Of String, String)
+
+#Region " Factory Methods "
+
+    Private Shared mList As DeductibleCodePickList
+    Public Shared Function GetList() As DeductibleCodePickList
+
+        ' Only the first call hits the database; later calls share the same list until
+        ' InvalidateCache clears it.
+        If mList Is Nothing Then
+            mList = DataPortal.Fetch(Of DeductibleCodePickList)(New NameValueListBase(Of String, String).Criteria(GetType(DeductibleCodePickList)))
+        End If
+        Return mList
+
+    End Function
+
+    Public Shared Sub InvalidateCache()
+
+        mList = Nothing
+
+    End Sub
+
+    Private Sub New()
+        ' prevent direct creation
+        ' If supporting parent child relationship,
+        ' this constructor will be marked protected
+    End Sub
+
+#End Region
+
+#Region " Data Access "
+
+    Protected Overrides Sub DataPortal_Fetch(ByVal criteria As Object)
+
+        Me.RaiseListChangedEvents = False
+        ' The list must be writable while rows are added; it is locked again after the load.
+        Me.IsReadOnly = False
+        Dim cm As New System.Data.SqlClient.SqlCommand
+        cm.Connection = New System.Data.SqlClient.SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
+        cm.CommandType = CommandType.Text
+        ' NULLIF turns a blank benefit type into NULL, so the whole display text becomes NULL
+        ' and SafeDataReader returns an empty string for it instead of a code with a trailing
+        ' space.
+        cm.CommandText = "SELECT code_number, code_number + ' ' + NULLIF (type_of_ben, '') as [Code Number] FROM ben"
+        cm.Connection.Open()
+        Dim dr As Csla.Data.SafeDataReader = New Csla.Data.SafeDataReader(cm.ExecuteReader)
+        Do While dr.Read
+            Me.Add(New NameValuePair(dr.GetString(0), dr.GetString(1)))
+        Loop
+        cm.Connection.Close()
+        dr.Close()
+        cm.Dispose()
+        Me.IsReadOnly = True
+        Me.RaiseListChangedEvents = True
+
+    End Sub
+
+#End Region
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Other half of the designer-built form; adds no members.
+''' </summary>
+Public Class SSMgr
+
+End Class

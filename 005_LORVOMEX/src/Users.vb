@@ -1,0 +1,6 @@
+''' <summary>
+''' Declares a class with no members.
+''' </summary>
+Public Class Users
+
+End Class
