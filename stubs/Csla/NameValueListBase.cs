@@ -7,6 +7,11 @@ namespace Csla
     [Serializable]
     public abstract class NameValueListBase<K, V> : Core.ReadOnlyBindingList<NameValueListBase<K, V>.NameValuePair>
     {
+        protected virtual void DataPortal_Fetch(object criteria)
+        {
+            throw new NotSupportedException(GetType().Name + " does not implement DataPortal_Fetch.");
+        }
+
         [Serializable]
         public class NameValuePair
         {
