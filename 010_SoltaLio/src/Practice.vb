@@ -11,7 +11,7 @@ Public Class Practice
     Implements PMSData.IPractice
 
 #Region " ** Local Members **"
-    Private mOLEdbConnection As OleDbConnection = New OleDbConnection()
+    Private mOLEdbConnection As OleDbConnection = Nothing
 Private mParameterDelimiter As String = "@"
 Private mdbSchema As dbSchema = Nothing
 #End Region
@@ -20,7 +20,7 @@ Private mdbSchema As dbSchema = Nothing
 ''' Every schema method and OLEdbConnection builds its connection from this value. It is empty
 ''' by default, so it must be set before any of them is called.
 ''' </summary>
-Public Property PracticeConnectionString() As String
+Public Property PracticeConnectionString() As String Implements PMSData.IPractice.PracticeConnectionString
     Get
         Return mPracticeConnectionString
     End Get
@@ -31,7 +31,7 @@ End Property
 ''' <summary>
 ''' This class only stores and returns this value and uses it nowhere itself.
 ''' </summary>
-Public Property SharedConnectionString() As String
+Public Property SharedConnectionString() As String Implements PMSData.IPractice.SharedConnectionString
     Get
         Return mSharedConnectionString
     End Get
@@ -44,14 +44,14 @@ End Property
 Private mPracticeConnectionString As String = ""
 Private mSharedConnectionString As String = ""
 
-Public Sub CloseCache()
+Public Sub CloseCache() Implements PMSData.IPractice.CloseCache
 
 End Sub
 
 ''' <summary>
 ''' Each call opens and closes its own connection, so nothing stays open between calls.
 ''' </summary>
-Public Function ReceiverSchemaTable() As System.Data.DataTable
+Public Function ReceiverSchemaTable() As System.Data.DataTable Implements PMSData.IPractice.ReceiverSchemaTable
     Dim myCommand As New SqlClient.SqlCommand
     myCommand.Connection = New SqlClient.SqlConnection(mPracticeConnectionString)
     myCommand.CommandType = CommandType.Text
@@ -70,7 +70,7 @@ End Function
 ''' Returns the claim query's columns followed by the fixed BOL columns. Callers that read rows
 ''' by position see the BOL columns last, in the order of the calls below.
 ''' </summary>
-Public Function ClaimSchemaTable() As System.Data.DataTable
+Public Function ClaimSchemaTable() As System.Data.DataTable Implements PMSData.IPractice.ClaimSchemaTable
     Dim myCommand As New SqlClient.SqlCommand
     myCommand.Connection = New SqlClient.SqlConnection(mPracticeConnectionString)
     myCommand.CommandType = CommandType.Text
@@ -156,7 +156,7 @@ End Sub
 ''' Like ReceiverSchemaTable but for the charge query. The table is returned with no columns
 ''' added.
 ''' </summary>
-Public Function ChargeSchemaTable() As System.Data.DataTable
+Public Function ChargeSchemaTable() As System.Data.DataTable Implements PMSData.IPractice.ChargeSchemaTable
     Dim myCommand As New SqlClient.SqlCommand
     myCommand.Connection = New SqlClient.SqlConnection(mPracticeConnectionString)
     myCommand.CommandType = CommandType.Text

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.Text.RegularExpressions
 
-Module UNCNames
+Public Module UNCNames
     Private Declare Auto Function WNetGetConnection Lib "mpr.dll" (ByVal localName As String, ByVal remoteName As System.Text.StringBuilder, ByRef remoteSize As Integer) As Integer
 
     ''' <summary>

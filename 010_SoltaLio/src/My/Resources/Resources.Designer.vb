@@ -121,6 +121,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property SQLClaim() As String
+            Get
+                Return ResourceManager.GetString("SQLClaim", resourceCulture)
+            End Get
+        End Property
+
         Friend ReadOnly Property SQLClaimCN1() As String
             Get
                 Return ResourceManager.GetString("SQLClaimCN1", resourceCulture)
