@@ -1,0 +1,155 @@
+-- Stand-in for the practice database of the PMS (SQL Server): the tables that 005_LORVOMEX,
+-- 016_CMLibrary and 021_HL7DataLayerSqlServerDL read and write through SqlClient, with the
+-- columns their SQL and their readers name (types from the readers: GetByte = tinyint,
+-- GetFloat = real, GetDecimal = money). Applied to every database file when it is created, so
+-- CustomerData and PMS$ (named in three-part names) have these tables too. Text columns get
+-- COLLATE NOCASE when applied, as T-SQL compares text without regard to case.
+
+-- Login.1.vb, Login.vb, LORVOMEX.vb, TakeBackCodePickList.vb, DeductibleCodePickList.vb
+CREATE TABLE WelnenixSystem (WelnenixUserPwd varbinary(256));
+CREATE TABLE pmslicenses (licenseid varchar(50));
+CREATE TABLE seModelDocs (sd_letterSendTo varchar(100));
+CREATE TABLE pmPartners (p_Auto_Key varchar(20), p_lname varchar(50), p_fname varchar(50), p_initial varchar(5));
+CREATE TABLE Reversal (ReversalCode varchar(20), Description varchar(100));
+CREATE TABLE ben (code_number varchar(20), type_of_ben varchar(50));
+
+-- Payers.vb, PayerEligibilityS.vb, Posting.5.vb
+CREATE TABLE Insurance (InsuranceCode varchar(20), InsuranceName varchar(60), AddressName varchar(60), Code varchar(20), Address varchar(20));
+CREATE TABLE InsuranceAddress (InsuranceCode varchar(20), AddressLine1 varchar(60), AddressLine2 varchar(60), City varchar(40), State varchar(2), Zip varchar(10), Phone varchar(20));
+CREATE TABLE InsurancePayerCommunication (InsuranceCode varchar(20), PayerTypeCode varchar(10), PayerCommunication varchar(50), UsersRule varchar(50),
+  UseMCD bit, UseCCI bit, UseCommon bit, UseCustom bit, ValidateProcs bit, ValidateDiags bit, UseGlobals bit);
+CREATE TABLE Address (AddressName varchar(60));
+CREATE TABLE PayerCommunication (AddressName varchar(60), PayerTypeCode varchar(10), PayerCommunication varchar(50));
+
+-- Edit.PayerEdit.vb (PMS$.dbo.payers), PIN.vb ([CustomerData].[dbo].[Payer_Address])
+CREATE TABLE payers (PayerID varchar(20), PAYERNAME varchar(60));
+CREATE TABLE Payer_Address (Addresscode varchar(20), Insurancecode varchar(20), Insurer_ID varchar(30), IDQualifier varchar(5));
+CREATE TABLE Insurers (insurancecode varchar(20), Insurancename varchar(60));
+CREATE TABLE PracticeAddresses (addresscode varchar(20), addressName varchar(60));
+
+-- ReferringProviders.vb
+CREATE TABLE referring_provider (rp_id INTEGER PRIMARY KEY, name varchar(60), last_name varchar(40), first_name varchar(40), middle_name varchar(40),
+  suffix varchar(10), title varchar(20), degree varchar(20), address1 varchar(60), address2 varchar(60), city varchar(40), state varchar(2), zip varchar(10),
+  phone varchar(20), phone2 varchar(20), fax varchar(20), notes text, group_id int, referralsource_id int, number_to_fax varchar(20),
+  number_to_print varchar(20), NPI varchar(10), insurercode varchar(20), PIN varchar(30), GroupPIN varchar(30), ID varchar(30), taxonomy varchar(10),
+  taxonomy1 varchar(10), taxonomy2 varchar(10), username varchar(30), license_state varchar(2), effective_date datetime, isinsurer bit, sex varchar(1),
+  role varchar(20), uid1 binary(8), enteredby varchar(30), status varchar(10), email varchar(60), developer varchar(30));
+
+-- SmartScreens.vb (and the procedure sp_InsertScreenFields)
+CREATE TABLE Screens (ScreenID int);
+CREATE TABLE ScreenFields (ScreenID int, FieldID int, TableType int, SortOrder int, Name varchar(50), Type int, Length int, Valid varchar(255), Prompt varchar(100));
+
+-- Claim.vb, ClaimServices.vb, ClaimServiceDetails.vb
+CREATE TABLE tblBillings (uniqBillingNumber int, uniqMasterBillNum int, LogDate datetime, chrTranRecType char(1), chrChartNum varchar(20),
+  chrLastName varchar(40), chrFirstName varchar(40), MiddleInitial varchar(5), BillPatient tinyint, BillPrimary tinyint, BillSecondary tinyint,
+  BillTertiary tinyint, ForcePrintPrimary tinyint, ForcePrintSecondar tinyint, ForcePrintTertiary tinyint, PartialPrimPayment tinyint,
+  PartialSecPayment tinyint, PartialTerPayment tinyint, PrimInsPayment tinyint, SecInsPayment tinyint, TertInsPayment tinyint,
+  PrimaryCode varchar(20), SecondaryCode varchar(20), TertiaryCode varchar(20), PrimaryType int, SecondaryType int, TertiaryType int,
+  chrTransProvider varchar(20), chrTranFacility varchar(20), chrTranPOS varchar(5), DiagnosisCodeSet varchar(10), EMCReceiver1 varchar(20),
+  EMCReceiver2 varchar(20), Charges money, Copay money, Payments money, Total money);
+CREATE TABLE tblBill_Details (uniqBilLDetailsNumber int, uniqBillingNumber int, dtmDateFrom datetime);
+CREATE TABLE tblNumbers (uniqBillingNumber int);
+CREATE TABLE tblInsurance_Codes (InsuranceCode varchar(20), InsuranceType int);
+CREATE TABLE tblInsCo_MaxTx (InsuranceType int, MaxTx int);
+CREATE TABLE vw_OBTreeHeader (ClaimServiceNumber int, OwnerID int);
+CREATE TABLE vw_OBTreeDetails (ClaimServiceNumber int, DetailNumber int);
+CREATE TABLE ePro_Obdetail (ClaimServiceNumber int);
+
+-- Posting.vb, Posting.2.vb, Posting.3.vb, Posting.4.vb, Posting.5.vb
+CREATE TABLE Claim (ClaimID varchar(20), AppointmentID int, ClaimNumber varchar(20), ClaimTranNo varchar(20), BatchNumber int, Status varchar(5), Processed bit);
+CREATE TABLE Appointment (AppointmentID int, ChartID int);
+CREATE TABLE Chart (ChartID int, ChartNumber varchar(20), dmgName varchar(60));
+CREATE TABLE ClaimLink (ClaimLinkID int, ClaimID varchar(20), InsurerID int, PolicyNumber varchar(30), GroupName varchar(60), GroupNumber varchar(30),
+  ResponsibilityStatus varchar(30));
+CREATE TABLE Insurer (InsurerID int, Code varchar(20), Name varchar(60), InsurerNumber int, InsurerReference varchar(20));
+CREATE TABLE PatientReceivables (Id int, ClaimId int, CaseNumber int, PatientId varchar(20), PatientLastName varchar(40), Date datetime, Code varchar(20),
+  LineItemCode varchar(20), DoctorCode varchar(20), Mod1 varchar(2), Mod2 varchar(2), Mod3 varchar(2), Mod4 varchar(2), Units real, Amount money,
+  InsurerId varchar(20), Insurer2Id varchar(20), Insurer3Id varchar(20), InsurerLookupCode varchar(20), Insurer1LookupCode varchar(20),
+  Insurer2LookupCode varchar(20), Insurer3LookupCode varchar(20));
+CREATE TABLE PatientReceivablePayments (AppliedTo int, CaseNumber int, FromType int, Amount money);
+CREATE TABLE ChartRecrPayers (InsurerId varchar(20), InsuranceClassCode varchar(20), Class varchar(5), Priority varchar(1));
+CREATE TABLE InsurerServiceCodes (InsuranceCode varchar(20), InsuranceProgram varchar(20), InsuranceClass varchar(20));
+CREATE TABLE PracticeInsuranceCodes (InsuranceCode varchar(20), InsuranceIDCode varchar(30), BillingID int);
+CREATE TABLE ReceiverInsuranceCodes (InsuranceCode varchar(20), MedicaidCode varchar(30), BillingID int);
+CREATE TABLE InsuranceCoverage (PK int, Insurer varchar(20), Patient varchar(20), MyPriority int);
+CREATE TABLE InsuranceCoverage_Experian (PolicyPK int, InsuredID varchar(30));
+CREATE TABLE InsuredIDLookup_A (Code varchar(30), LookupCode varchar(30));
+CREATE TABLE Visit (VisitId int, CaseId int, PolicyPK int, Patient varchar(20), ServiceBeginDate varchar(10), VoucherDate datetime,
+  Diagnosis1 varchar(10), Diagnosis2 varchar(10), Diagnosis3 varchar(10), Diagnosis4 varchar(10), Diagnosis5 varchar(10), Diagnosis6 varchar(10),
+  Diagnosis7 varchar(10), Diagnosis8 varchar(10), Diagnosis9 varchar(10), Diagnosis10 varchar(10), Diagnosis11 varchar(10), Diagnosis12 varchar(10));
+CREATE TABLE Patient (ChartNumber varchar(20), PatientName varchar(60), idxPatientPlants int, LastName varchar(40), FirstName varchar(40));
+CREATE TABLE Transmission (ID int, Status varchar(5));
+CREATE TABLE TransmissionBatch (Transmission int, BatchNumber int);
+
+-- Posting.7.vb, EVHandler.vb
+CREATE TABLE INSCO (INSCONAME varchar(60), INSCODATAPAYERID varchar(20), INMFGBILLNAME varchar(60), INSMEDICAREID varchar(20));
+CREATE TABLE appointments (ApptID int, PatientID varchar(20));
+CREATE TABLE EVTransactions (TransID int, [Transaction] varchar(10), TransactionType varchar(30), TransactionData text, MakeDate datetime,
+  MakeUserID varchar(30), ApptID int, PatientID varchar(20), InsuranceCode varchar(20), TransactionDate datetime, TransStatus int,
+  TransStatusMsg varchar(255), CheckDate datetime, CheckID int, CommID int, ModifiedDate datetime, ModifiedUserID varchar(30), InsCoID varchar(20),
+  ApptIDCalc int, CaseID int);
+CREATE TABLE Appt (ApptID int);
+CREATE TABLE Guarantors (GuarantorID int, Chart_AM varchar(20), Case_AM varchar(10), Provider_AM varchar(20), Insurance_AM varchar(20),
+  Insurance2_AM varchar(20), Insurance3_AM varchar(20));
+CREATE TABLE guadetail (GuarantorID int, statdate datetime);
+
+-- PostingRem.vb
+CREATE TABLE Policy (RecordNumber int, PatientNumber int, PolicyNumberForPatient varchar(30), ChartNumber int, InsuredsPatientRecordNumber int,
+  InsurerIDForPatient varchar(30), CreationDate datetime);
+CREATE TABLE Scases (CaseNumber int, CaseStatus varchar(1));
+CREATE TABLE PatientDemographics (RecordNumber int, PatientNumber int, LastName varchar(40), FirstName varchar(40), PrimaryInsCoPayable varchar(30),
+  SecondaryInsCoPayable varchar(30), TertiaryInsCoPayable varchar(30));
+CREATE TABLE Assignments (ReferringDoctorNumber varchar(30), asn_Name varchar(60));
+CREATE TABLE InsurerReference (ReferringDoctorNumber int, ReferringDoctorReference varchar(30));
+
+-- ClaimDataRunner.vb, ClaimEditRunner.vb
+CREATE TABLE [Case] (CaseId int, CaseCode int);
+CREATE TABLE History (VisitId int, DateTimeCreated datetime);
+CREATE TABLE PlanIdentifier (IdentifierCode varchar(10), Active bit);
+CREATE TABLE PracticeCodes (ICD9 varchar(10), ICD10 varchar(10), code varchar(10), fromDate datetime);
+CREATE TABLE Globals (ProcCode varchar(10), M1 varchar(2), M2 varchar(2), M3 varchar(2), M4 varchar(2), ServiceDate datetime, ServiceID int);
+
+-- Utilities.vb
+CREATE TABLE Account (InvoiceNumber varchar(20));
+CREATE TABLE Charge (TransCode varchar(20), HCPCS varchar(10));
+CREATE TABLE CPT_DCS (HCPCS varchar(10), CPT varchar(10));
+CREATE TABLE era_ClaimPayment (ClaimPaymentGUID varchar(40), BatchKey varchar(40), ClaimLoop int, ClaimType varchar(10), TransactionLoop int,
+  GroupCode varchar(5), PaymentAmount money, AdjustmentAmount money, DateServiceEnded datetime);
+CREATE TABLE era_Transaction (ClaimPaymentGUID varchar(40), ClaimLoop int, ClaimType varchar(10), TransactionLoop int, Loop1Qualifier varchar(5),
+  GroupCode varchar(5), TransactionCode1 varchar(10), TransactionAmount money,
+  rp1_1 varchar(5), rp1_2 money, rp2_1 varchar(5), rp2_2 money, rp3_1 varchar(5), rp3_2 money, rp4_1 varchar(5), rp4_2 money,
+  rp5_1 varchar(5), rp5_2 money, rp6_1 varchar(5), rp6_2 money, rp7_1 varchar(5), rp7_2 money, rp8_1 varchar(5), rp8_2 money);
+CREATE TABLE era_ServicePayment (ClaimPaymentGUID varchar(40), BatchKey varchar(40), ClaimLoop int, ClaimType varchar(10), TransactionLoop int,
+  CPTCode varchar(10), PaymentAmount money, AdjustmentAmount money, DateServiceEnded datetime, DateSeviceDateEnded datetime,
+  Patient_Responsibility money, Reimbursement_Rate float, DiscountAmount money, PerDayLimit money, tax money, TI_01 money, TCIN money,
+  AYL money, AU6 money, EAAMT money, EACPA money, Remark_Code_1_2 varchar(10), Remark_Code_3 varchar(5), Remark_Code_4 varchar(5),
+  Remark_Code_5 varchar(5), Remark_Code_6 varchar(5));
+
+-- 016_CMLibrary FeeScheduleSearch.vb
+CREATE TABLE Locations (Location_ID varchar(20), Location_LocalityCode varchar(10), Location_CarrierCode varchar(10));
+CREATE TABLE InsuranceCrossReference (InsuranceCrossReference_InsuranceIDCode varchar(20), InsuranceCrossReference_FeeTypeID varchar(20));
+CREATE TABLE FeeScheduleType (FeeScheduleType_ID varchar(20), FeeScheduleType_Type varchar(30), FeeScheduleType_TypeOfFee int,
+  FeeScheduleType_StartDate datetime, FeeScheduleType_EndDate datetime);
+CREATE TABLE FeeScheduleDetail (FeeScheduleDetail_FeeScheduleTypeID varchar(20), FeeScheduleDetail_TransactionCode varchar(20),
+  FeeScheduleDetail_BillingCode varchar(20), FeeScheduleDetail_POSCode varchar(5), FeeScheduleDetail_LocalityCode varchar(10),
+  FeeScheduleDetail_CarrierCode varchar(10), FeeScheduleDetail_ModCode1 varchar(2), FeeScheduleDetail_ModCode2 varchar(2),
+  FeeScheduleDetail_ModCode3 varchar(2), FeeScheduleDetail_ModCode4 varchar(2));
+
+-- 021_HL7DataLayerSqlServerDL CSqlServer.cs
+CREATE TABLE HL7Trigger (ID varchar(36), CharID varchar(50), IntID int, Status int, TableType int, CreateDt datetime);
+CREATE TABLE HL7Messages (MessageDataID varchar(36), TriggerID varchar(36), Direction int, Status int, [Connection] varchar(50), xFerDate datetime);
+CREATE TABLE HL7MessageData (ID varchar(36));
+CREATE TABLE [Pending Transaction] ([Unique ID] uniqueidentifier, Post bit, [Transaction Status] int, [Chart Number] varchar(20), Billing int,
+  Provider varchar(20), [Date From] datetime, [Transaction Code] varchar(20), [Modifier 1] varchar(2), [Modifier 2] varchar(2), [Modifier 3] varchar(2),
+  [Modifier 4] varchar(2), Units float, [Procedure Order] int, [Last Name] varchar(40), [First Name] varchar(40), [Birth Date] datetime,
+  [Social Security] varchar(11), Exception bit, [Created By Application] int, [HL7 Message ID] varchar(50), [Error Message] varchar(255),
+  [Created Date] datetime, [Modified Date] datetime, Viewed bit, [Checksum] varchar(40),
+  [Diagnosis 1] varchar(10), [Diagnosis 2] varchar(10), [Diagnosis 3] varchar(10), [Diagnosis 4] varchar(10), [Diagnosis 5] varchar(10),
+  [Diagnosis 6] varchar(10), [Diagnosis 7] varchar(10), [Diagnosis 8] varchar(10), [Diagnosis 9] varchar(10), [Diagnosis 10] varchar(10),
+  [Diagnosis 11] varchar(10), [Diagnosis 12] varchar(10));
+
+-- 012_BelriBexEdi RulesManager.cs: what the rul_* procedures of procedures.sql read (columns as the callers read them)
+CREATE TABLE rul_IDSet (ID INTEGER PRIMARY KEY, [ID Type] int, Code varchar(30), [Insurance Code] varchar(20), [Ins Category] varchar(20),
+  [Facility Code] varchar(20), [Provider Code] varchar(20), NPI varchar(10), [Taxonomy Code] varchar(10), [Tax ID] varchar(10), SSN varchar(11));
+CREATE TABLE rul_Address (OwnerCode varchar(20), AddressType varchar(20), Name varchar(60), Last_Name varchar(40), First_Name varchar(40),
+  Middle_Name varchar(40), Address_1 varchar(60), Address_2 varchar(60), City varchar(40), State varchar(2), Zip varchar(10), Entity_Type int);
