@@ -20,11 +20,11 @@ Public Class AliasItems
     End Property
 
     ''' <summary>
-    ''' Default property. It is true when more than one entry matches the given item under
+    ''' True when more than one entry matches the given item under
     ''' AliasItem.Matches. An item that is already in the list counts itself, so one other match
     ''' is enough.
     ''' </summary>
-    Default ReadOnly Property IsDupe(ByVal myAlias As AliasItem) As Boolean
+    ReadOnly Property IsDupe(ByVal myAlias As AliasItem) As Boolean
         Get
             Dim x As Integer
             Dim matches As Integer = 0
@@ -150,7 +150,7 @@ Public Class AliasItems
         ' visited. With duplicates at 1, 3 and 5: 5 sees three matches and goes, 3 then sees
         ' two and goes, 1 sees only itself and stays.
         For x = Count - 1 To 0 Step -1
-            If Me(Me(x)) Then
+            If IsDupe(Me(x)) Then
                 RemoveAt(x)
             End If
         Next

@@ -1037,7 +1037,7 @@ Imports ActiveDatabaseSoftware.ActiveQueryBuilder
                         ' Empty pieces are skipped, so a trailing or doubled separator adds no
                         ' option. Parsed options are appended to the list the new instance already
                         ' holds.
-                        strArray = sOldArchiveOptions.Split("&"c)
+                        strArray = sOldArchiveOptions.Split(Chr(30))
                         For Index = 0 To strArray.Length - 1
                             If Not String.IsNullOrEmpty(strArray(Index)) Then
                                 mMyArchiveOptions.Add(New ArchiveOption(strArray(Index)))
@@ -1102,9 +1102,9 @@ Imports ActiveDatabaseSoftware.ActiveQueryBuilder
                 End If
             Next
             If bFound = False Then
-                ' Builds the same key/value text the parser accepts, e.g.
-                ' "Report_ArchiveType=Accident&ReportArchiveAfter=Never".
-                Dim oNewOption As New ArchiveOption(String.Format("Report_ArchiveType={0}&ReportArchiveAfter={1}", sType, "Never"))
+                ' Builds the same "type|frequency" text the parser accepts, e.g.
+                ' "Accident|Never".
+                Dim oNewOption As New ArchiveOption(String.Format("{0}|{1}", sType, "Never"))
                 myArchiveOptions.Add(oNewOption)
             End If
         Next

@@ -310,9 +310,9 @@ Partial Public Class Database
         '       Does not try to change the data area if the system.ax_ file exists
         sysBusy.Hide()
 
-        ' The environment is checked before upgrading. This function returns whatever UpgradeDB
-        ' returns.
-        Utilities.CheckPracticeEnvironment()
+        ' This function returns whatever UpgradeDB returns. The environment is not checked from
+        ' here: CheckPracticeEnvironment calls this function and carries on after it.
+        ' Utilities.CheckPracticeEnvironment()
 
         If UpgradeDB() Then
             Return True
@@ -413,7 +413,7 @@ Partial Public Class Database
                         Dim ibFile As Integer = uiFileVersion.FileBuildPart
                         Dim iPrivFile As Integer = uiFileVersion.FilePrivatePart
 
-                        Dim iMaj As Integer = dr.GetInt32("CLIENTVIEW")
+                        Dim iMaj As Integer = dr.GetInt32("tbl_version_major")
                         Dim imDB As Integer = dr.GetInt32("tbl_version_minor")
                         Dim ibDB As Integer = dr.GetInt32("tbl_version_build")
                         Dim iPrivDB As Integer = dr.GetInt32("tbl_version_private")

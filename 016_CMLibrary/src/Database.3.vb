@@ -226,7 +226,7 @@ Partial Public Class Database
       For Each drv In dvNewColumns
         drCol = drv.Row
 
-        sqlString.Append(ColumnSQL(drCol) & ", ")
+        sqlString.Append(ColumnDefinition(drCol) & ", ")
 
       Next
       ' Drops the trailing ", " left after the last column, so at least one column row is expected
@@ -303,7 +303,7 @@ Partial Public Class Database
           ' it's a type change.. 
           sqlString.Length = 0
           sqlString.Append("ALTER TABLE " & newColumnKey(0) & " ALTER COLUMN " & newColumnKey(1) & " ")
-          sqlString.Append(ColumnSQL(drNew))
+          sqlString.Append(ColumnDefinition(drNew))
           cm.CommandText = sqlString.ToString
           sysBusy.Message3 = "Adjusting column " & newColumnKey(1)
           cm.ExecuteNonQuery()
@@ -311,7 +311,7 @@ Partial Public Class Database
           ' it's a length change
           sqlString.Length = 0
           sqlString.Append("ALTER TABLE " & newColumnKey(0) & " ALTER COLUMN " & newColumnKey(1) & " ")
-          sqlString.Append(ColumnSQL(drNew))
+          sqlString.Append(ColumnDefinition(drNew))
           cm.CommandText = sqlString.ToString
           sysBusy.Message3 = "Adjusting column " & newColumnKey(1)
           cm.ExecuteNonQuery()
@@ -321,7 +321,7 @@ Partial Public Class Database
       Else
         sqlString.Length = 0
         sqlString.Append("ALTER TABLE " & newColumnKey(0) & " ADD COLUMN ")
-        sqlString.Append(ColumnSQL(drNew))
+        sqlString.Append(ColumnDefinition(drNew))
         cm.CommandText = sqlString.ToString
         sysBusy.Message3 = "Adding column " & newColumnKey(1)
         cm.ExecuteNonQuery()

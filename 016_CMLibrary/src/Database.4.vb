@@ -106,7 +106,7 @@ WaitForEnabled:
 
     Public ReadOnly Property cmDBListSchema() As DataSet
         Get
-            Return mCMDBList.SchemaDataSet
+            Return CurrentSchema(mCMDBList.dbConnection)
         End Get
     End Property
 
@@ -170,7 +170,7 @@ WaitForEnabled:
 
     Public ReadOnly Property cmSchema() As DataSet
         Get
-            Return mCMPractice.SchemaDataSet
+            Return CurrentSchema(mCMPractice.dbConnection)
         End Get
     End Property
 

@@ -105,12 +105,11 @@ Partial Public Class Database
                 Dim value As String = ""
                 Dim dataProvider As String = ""
                 Dim programFolder As String = CMRegistry.Instance.ProgramFolder
-                ' IndexOf returns -1 when ProgramFolder lacks "\TalnoTiaV", and Substring(0, -1)
-                ' then throws, so ProgramFolder must contain that text. Settings.ini is read from
-                ' the folder that comes before it.
+                ' Settings.ini is read from the folder before "\TalnoTiaV" in ProgramFolder, or from
+                ' ProgramFolder itself when it has no "\TalnoTiaV".
                 Dim ndx As Integer = programFolder.IndexOf("\TalnoTiaV")
 
-                Dim folder As String = programFolder.Substring(0, ndx)
+                Dim folder As String = If(ndx < 0, programFolder, programFolder.Substring(0, ndx))
 
                 If File.Exists(folder & "\Settings.ini") Then
                     ReadINIFile(folder & "\Settings.ini", "Database", "PracticeProvider", value)

@@ -20,7 +20,7 @@ Partial Public Class Database
         Private mServername As String = ""
         Private mDataPath As String = ""
         Private mNETdbConnection As New AdsConnection()
-        Private mOLEdbConnection As New OleDbConnection()
+        Private mOLEdbConnection As OleDbConnection = Nothing
 
         Private mDataSet As DataSet = Nothing
         Private mTables As DataTable = Nothing
@@ -129,7 +129,7 @@ Partial Public Class Database
                 Dim pointer As Integer
                 Dim ProgramPath As String = CMRegistry.Instance.ProgramFolder
                 pointer = ProgramPath.IndexOf("+")
-                Dim ProgramFolder As String = ProgramPath.Substring(0, pointer)
+                Dim ProgramFolder As String = If(pointer < 0, ProgramPath, ProgramPath.Substring(0, pointer))
 
                 If System.IO.File.Exists(ProgramFolder + "DT.INI") Then
                     ReadINIFile(ProgramFolder + "DT.INI", "DISTRAN", "system", bookpmis)

@@ -23,10 +23,10 @@ Partial Public Class Database
                 Dim sServerPlatform As String
 
                 sProgramPath = CMRegistry.Instance.ProgramFolder
-                ' The program folder must contain "CASECODE". The path is cut just before it, so
-                ' "C:\App\CASECODE\" looks for "C:\App\RCMLic.ini".
+                ' The path is cut just before "CASECODE", so "C:\App\CASECODE\" looks for
+                ' "C:\App\RCMLic.ini"; a program folder without it is taken whole.
                 iCaseCodeLocation = sProgramPath.IndexOf("CASECODE")
-                sProgramPath = sProgramPath.Substring(0, iCaseCodeLocation)
+                sProgramPath = If(iCaseCodeLocation < 0, sProgramPath, sProgramPath.Substring(0, iCaseCodeLocation))
 
                 'if File RCMLIC.ini Exists then
                 If System.IO.File.Exists(sProgramPath & "RCMLic.ini") Then

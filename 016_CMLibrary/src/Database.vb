@@ -27,9 +27,9 @@ Partial Public Class Database
     Private mMCDConnection As New AdsConnection
     Private mMCDConnectionBaseNET As String = ""
 
-    Private mPMSDBListConnection As IDbConnection = New OleDbConnection
-    Private mPMSOLEConnection As IDbConnection = New OleDbConnection
-    Private mPMSNETConnection As IDbConnection = New OleDbConnection
+    Private mPMSDBListConnection As IDbConnection = Nothing
+    Private mPMSOLEConnection As IDbConnection = Nothing
+    Private mPMSNETConnection As IDbConnection = Nothing
     Private mPMSDataRunner As IDataRunner = Nothing
     Private mAnsiRunner As IAnsiRunner = Nothing
     Private mPMSPractice As IPractice
@@ -122,9 +122,9 @@ Partial Public Class Database
 
         'get the root
         i = Home.IndexOf("\Domestic") 'where domestic is context sensitive
-        ' ProgramFolder must contain \Domestic. Otherwise IndexOf gives -1 and Substring
-        ' throws, failing construction. Example: C:\App\Domestic\Bin gives root C:\App.
-        Dim root As String = Home.Substring(0, i)
+        ' The root is the part of ProgramFolder before \Domestic, or all of it when it has none.
+        ' Example: C:\App\Domestic\Bin gives root C:\App.
+        Dim root As String = If(i < 0, Home, Home.Substring(0, i))
 
         'read the INI file to determine the protocol
         If File.Exists(root & "\RCM.INI") Then
@@ -204,11 +204,11 @@ Partial Public Class Database
 
     Public Sub CloseCurrentPractice()
         ' Close connections to practice data
-        If mPMSOLEConnection.State = ConnectionState.Open Then
+        If mPMSOLEConnection IsNot Nothing AndAlso mPMSOLEConnection.State = ConnectionState.Open Then
             mPMSOLEConnection.Close()
         End If
 
-        If mPMSNETConnection.State = ConnectionState.Open Then
+        If mPMSNETConnection IsNot Nothing AndAlso mPMSNETConnection.State = ConnectionState.Open Then
             mPMSNETConnection.Close()
         End If
 
@@ -238,7 +238,7 @@ Partial Public Class Database
     Public Sub CloseAll()
         ' Close connections to all
         CloseCurrentPractice()
-        If mPMSDBListConnection.State = ConnectionState.Open Then
+        If mPMSDBListConnection IsNot Nothing AndAlso mPMSDBListConnection.State = ConnectionState.Open Then
             mPMSDBListConnection.Close()
         End If
         mSchema = Nothing

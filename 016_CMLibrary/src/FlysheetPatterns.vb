@@ -142,7 +142,7 @@ Public Class FolderPatterns
 
         Me.Clear()
 
-        Dim patternArray() As String = patternString.Split(";"c)
+        Dim patternArray() As String = patternString.Split(FoptVertBarChar)
 
         For loop1 As Integer = 0 To patternArray.Length - 1
             patternArray(loop1) = patternArray(loop1).Trim()

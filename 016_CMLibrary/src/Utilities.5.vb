@@ -266,7 +266,7 @@ Partial Public Module Utilities
         End If
 
         'Check to ensure that the program has read access to the data.
-        If Not Declares.db.CanReadData("DBList", Declares.db.CMDBListConnection) Then
+        If Not Declares.db.CanReadData("SELECT * FROM DBList", Declares.db.CMDBListConnection) Then
             XtraMessageBox.Show("You do not have sufficient access rights to read the contents of database DBList at " & CMRegistry.Instance.RootDataPath _
                 & ".  Please use Windows Explorer to ensure you have sufficient access rights or contact unity support for additional assistance.", _
                 "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)

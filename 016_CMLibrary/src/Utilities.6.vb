@@ -289,7 +289,7 @@ Partial Public Module Utilities
 
                         Return True
 
-                    Catch SecEx As Security.SecurityException
+                    Catch SecEx As System.Security.SecurityException
                         dr = XtraMessageBox.Show("Client Manager was unable to access the database in:" & vbCrLf & _
                             root & vbCrLf & "because of security restrictions." & vbCrLf & vbCrLf & _
                             "You may choose to select a different location to store Client Manager's data directory or" & vbCrLf & _
@@ -353,7 +353,7 @@ Partial Public Module Utilities
 
                             Return True
 
-                        Catch SecEx As Security.SecurityException
+                        Catch SecEx As System.Security.SecurityException
                             dr = XtraMessageBox.Show("Client Manager was unable to access the database in:" & vbCrLf & _
                                 root & vbCrLf & "because of security restrictions." & vbCrLf & vbCrLf & _
                                 "Please resolve this problem outside control of Client Manager and try again." & vbCrLf & vbCrLf & _
@@ -394,7 +394,7 @@ Partial Public Module Utilities
 
                         Try
                             root = UNCNames.GetUNC(Path.GetFullPath(dirchooser.SelectedPath)).ToString
-                        Catch SecEx As Security.SecurityException
+                        Catch SecEx As System.Security.SecurityException
                             dr = XtraMessageBox.Show("Client Manager was unable to access the database in:" & vbCrLf & _
                                 root & vbCrLf & "because of security restrictions." & vbCrLf & vbCrLf & _
                                 "Client Manager will now exit.", "Security Warning", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -82,7 +82,7 @@ Partial Public Module Utilities
 						XtraMessageBox.Show("You do not have access to the files on this machine: " & exAccess.Message, "No Access")
 						bReturn = False
 					End Try
-				Catch exSecurity As Security.SecurityException
+				Catch exSecurity As System.Security.SecurityException
 					nRet = XtraMessageBox.Show("You do not have access to the files on this machine: " & sourcePath & _
 						" Make sure you are logged in as an administrator or have access to this folder." & _
 						"Do you want to continue?", "No Access", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -385,7 +385,7 @@ Partial Public Module Utilities
 
 		Try
 			' Reading CMUsers is attempted only after the connection test above has passed.
-			If db.CanReadData("CMUsers", db.CMConnection) = False Then
+			If db.CanReadData("SELECT * FROM CMUsers", db.CMConnection) = False Then
 				XtraMessageBox.Show("Error connecting to the CM Database Manager at: " & practice.CMDataPath & ". Please verify the path and permissions.", _
 					"CM Database", MessageBoxButtons.OK, MessageBoxIcon.Error)
 				Return False

@@ -182,7 +182,7 @@ Public Module Utilities
                             ' The path is saved and practice is replaced by the saved copy.
                             practice = practice.Clone.Save
                             Return True
-                        Catch ex As Security.SecurityException
+                        Catch ex As System.Security.SecurityException
                             result = XtraMessageBox.Show("An error occurred while changing the current directory to '" & currentPath & "'." & vbCrLf & vbCrLf & _
                             "Please verify that the user is able to change to that directory.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
@@ -205,7 +205,7 @@ Public Module Utilities
                                 practice.CMDataPath = currentPath
                                 Return True
                             End If
-                        Catch ex As Security.SecurityException
+                        Catch ex As System.Security.SecurityException
                             result = XtraMessageBox.Show("An error occurred while changing the current directory to '" & currentPath & "'." & vbCrLf & vbCrLf & _
                             "Please verify that the user is able to change to that directory.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             'continue to locate path for database

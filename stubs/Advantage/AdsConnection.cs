@@ -121,6 +121,68 @@ namespace Advantage.Data.Provider
             SqliteConnection.ClearAllPools();
         }
 
+        /// <summary>
+        /// The structure of the database, as the collections Tables (TABLE_NAME), Columns (TABLE_NAME,
+        /// COLUMN_NAME, TYPE_NAME, COLUMN_SIZE: the declared type split at its size) and Indexes
+        /// (TABLE_NAME, INDEX_NAME, COLUMN_NAME), read from SQLite's catalogue.
+        /// </summary>
+        public override DataTable GetSchema(string collectionName)
+        {
+            string kind = (collectionName ?? "").ToUpperInvariant();
+            if (kind != "TABLES" && kind != "COLUMNS" && kind != "INDEXES")
+                throw new NotSupportedException("The schema collection " + collectionName + " is not supported.");
+            var result = new DataTable(kind == "TABLES" ? "Tables" : kind == "COLUMNS" ? "Columns" : "Indexes");
+            result.Columns.Add("TABLE_NAME", typeof(string));
+            if (kind == "COLUMNS")
+            {
+                result.Columns.Add("COLUMN_NAME", typeof(string));
+                result.Columns.Add("TYPE_NAME", typeof(string));
+                result.Columns.Add("COLUMN_SIZE", typeof(int));
+            }
+            else if (kind == "INDEXES")
+            {
+                result.Columns.Add("INDEX_NAME", typeof(string));
+                result.Columns.Add("COLUMN_NAME", typeof(string));
+            }
+            foreach (string table in Catalogue("SELECT name FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite_%' ORDER BY name", 0))
+            {
+                if (kind == "TABLES")
+                {
+                    result.Rows.Add(table);
+                }
+                else if (kind == "COLUMNS")
+                {
+                    using (var cmd = new SqliteCommand("PRAGMA table_info(\"" + table.Replace("\"", "\"\"") + "\")", Sqlite))
+                    using (var r = cmd.ExecuteReader())
+                        while (r.Read())
+                        {
+                            string type = Convert.ToString(r["type"]);
+                            int open = type.IndexOf('(');
+                            int size;
+                            object sizeValue = open > 0 && int.TryParse(type.Substring(open + 1).TrimEnd(')', ' ').Split(',')[0], out size) ? (object)size : DBNull.Value;
+                            result.Rows.Add(table, Convert.ToString(r["name"]), (open > 0 ? type.Substring(0, open) : type).Trim(), sizeValue);
+                        }
+                }
+                else
+                {
+                    foreach (string index in Catalogue("PRAGMA index_list(\"" + table.Replace("\"", "\"\"") + "\")", 1))
+                        foreach (string column in Catalogue("PRAGMA index_info(\"" + index.Replace("\"", "\"\"") + "\")", 2))
+                            result.Rows.Add(table, index, column);
+                }
+            }
+            return result;
+        }
+
+        private System.Collections.Generic.List<string> Catalogue(string sql, int column)
+        {
+            var names = new System.Collections.Generic.List<string>();
+            using (var cmd = new SqliteCommand(sql, Sqlite))
+            using (var r = cmd.ExecuteReader())
+                while (r.Read())
+                    names.Add(Convert.ToString(r.GetValue(column)));
+            return names;
+        }
+
         public override void ChangeDatabase(string databaseName)
         {
             throw new NotSupportedException();
