@@ -556,6 +556,7 @@ Partial Public Class Database
     ''' replaced. Always returns True.
     ''' </summary>
     Public Function SetPMSDBListLocation() As Boolean
+        If myPMS Is Nothing Then Return True ' no PMS back end loaded: there is no PMS database list to locate
         'Set Default Practice and Shared Connection Strings
         If mPracticeConnectionString = "" Then
             mPracticeConnectionString = myPMS.CommandInterpreter.PracticeConnectionString

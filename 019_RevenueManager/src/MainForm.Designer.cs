@@ -84,7 +84,7 @@ namespace RevenueManager
                     return DialogResult.OK;
                 }
 
-                PMS.ILogin loginInfo = CMLibrary.Declares.myPMS.get_Login(My.MyProject.Forms.LoginForm.UsernameTextBox.Text, My.MyProject.Forms.LoginForm.PasswordTextBox.Text);
+                PMS.ILogin loginInfo = CMLibrary.Declares.myPMS[My.MyProject.Forms.LoginForm.UsernameTextBox.Text, My.MyProject.Forms.LoginForm.PasswordTextBox.Text];
                 if (loginInfo.IsAuthenticated)
                 {
                     CMLibrary.Declares.loginUserName = My.MyProject.Forms.LoginForm.UsernameTextBox.Text;

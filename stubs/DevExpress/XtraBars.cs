@@ -160,6 +160,7 @@ namespace DevExpress.XtraBars
         {
             strip.Dock = Dock;
             Controls.Add(strip);
+            strip.BringToFront(); // a later row docks inside the earlier ones
             strip.SizeChanged += (s, e) => FitSize();
             FitSize();
         }
