@@ -46,7 +46,7 @@ namespace RevenueManager
         {
             if (!CMPrincipal.Login(UsernameTextBox.Text.Trim(), PasswordTextBox.Text) && Declares.myPMS == null)
             {
-                MessageBox.Show(this, "The user name or password is not right.", Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                MessageBox.Show("The user name or password is not right.", Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                 PasswordTextBox.Focus();
                 return;
             }

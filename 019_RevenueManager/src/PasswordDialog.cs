@@ -50,7 +50,7 @@ namespace RevenueManager
         {
             if (UserBox.SelectedItem == null || NewPassword.Text.Length == 0 || NewPassword.Text != Confirm.Text)
             {
-                MessageBox.Show(this, "Choose a user and type the same new password twice.", Text);
+                MessageBox.Show("Choose a user and type the same new password twice.", Text);
                 return;
             }
             SetPassword((string)UserBox.SelectedItem, NewPassword.Text);
