@@ -161,7 +161,8 @@ Imports Csla.Data
         End Using
     End Sub
 
-    Private Shared Sub AddParameter(ByVal cmd As IDbCommand, ByVal value As Object)
+    ''' <summary>Adds a positional (?) parameter; also used by RuleSet.</summary>
+    Friend Shared Sub AddParameter(ByVal cmd As IDbCommand, ByVal value As Object)
         Dim p As IDbDataParameter = cmd.CreateParameter
         p.Value = value
         cmd.Parameters.Add(p)

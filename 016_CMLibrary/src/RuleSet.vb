@@ -147,7 +147,7 @@ End Class
     Friend Sub FetchRules()
         Using cmd As IDbCommand = db.CMDBListConnection.CreateCommand
             cmd.CommandText = "SELECT * FROM Rules WHERE RuleSet_ID = ?"
-            AddParameter(cmd, mID.ToString)
+            CMPractice.AddParameter(cmd, mID.ToString)
             Using dr As New SafeDataReader(cmd.ExecuteReader)
                 While dr.Read
                     mRules.Add(New Rule(dr.GetGuidString("Rule_ID"), dr.GetString("Description"), dr.GetString("Script")))
@@ -159,8 +159,8 @@ End Class
     Friend Sub Insert()
         Using cmd As IDbCommand = db.CMDBListConnection.CreateCommand
             cmd.CommandText = "INSERT INTO RuleSets (RuleSet_ID, Description) VALUES (?, ?)"
-            AddParameter(cmd, mID.ToString)
-            AddParameter(cmd, mDescription)
+            CMPractice.AddParameter(cmd, mID.ToString)
+            CMPractice.AddParameter(cmd, mDescription)
             cmd.ExecuteNonQuery()
         End Using
         SaveRules()
@@ -170,8 +170,8 @@ End Class
     Friend Sub Update()
         Using cmd As IDbCommand = db.CMDBListConnection.CreateCommand
             cmd.CommandText = "UPDATE RuleSets SET Description = ? WHERE RuleSet_ID = ?"
-            AddParameter(cmd, mDescription)
-            AddParameter(cmd, mID.ToString)
+            CMPractice.AddParameter(cmd, mDescription)
+            CMPractice.AddParameter(cmd, mID.ToString)
             cmd.ExecuteNonQuery()
         End Using
         SaveRules()
@@ -182,7 +182,7 @@ End Class
         DeleteRules()
         Using cmd As IDbCommand = db.CMDBListConnection.CreateCommand
             cmd.CommandText = "DELETE FROM RuleSets WHERE RuleSet_ID = ?"
-            AddParameter(cmd, mID.ToString)
+            CMPractice.AddParameter(cmd, mID.ToString)
             cmd.ExecuteNonQuery()
         End Using
     End Sub
@@ -192,10 +192,10 @@ End Class
         For Each r As Rule In mRules
             Using cmd As IDbCommand = db.CMDBListConnection.CreateCommand
                 cmd.CommandText = "INSERT INTO Rules (Rule_ID, RuleSet_ID, Description, Script) VALUES (?, ?, ?, ?)"
-                AddParameter(cmd, r.ID.ToString)
-                AddParameter(cmd, mID.ToString)
-                AddParameter(cmd, r.Description)
-                AddParameter(cmd, r.Script)
+                CMPractice.AddParameter(cmd, r.ID.ToString)
+                CMPractice.AddParameter(cmd, mID.ToString)
+                CMPractice.AddParameter(cmd, r.Description)
+                CMPractice.AddParameter(cmd, r.Script)
                 cmd.ExecuteNonQuery()
             End Using
         Next
@@ -204,15 +204,9 @@ End Class
     Private Sub DeleteRules()
         Using cmd As IDbCommand = db.CMDBListConnection.CreateCommand
             cmd.CommandText = "DELETE FROM Rules WHERE RuleSet_ID = ?"
-            AddParameter(cmd, mID.ToString)
+            CMPractice.AddParameter(cmd, mID.ToString)
             cmd.ExecuteNonQuery()
         End Using
-    End Sub
-
-    Private Shared Sub AddParameter(ByVal cmd As IDbCommand, ByVal value As Object)
-        Dim p As IDbDataParameter = cmd.CreateParameter
-        p.Value = value
-        cmd.Parameters.Add(p)
     End Sub
 
 End Class
