@@ -7,6 +7,8 @@ namespace BelriBex.Shared.DataAccess
 	{
 		NonPomisDatabase,
 		SharedPomisDatabase,
-		PracticePomisDatabase
+		PracticePomisDatabase,
+		SharedDb = SharedPomisDatabase,
+		PracticeDb = PracticePomisDatabase
 	}
 }

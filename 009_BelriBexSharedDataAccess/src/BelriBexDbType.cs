@@ -33,6 +33,9 @@ namespace BelriBex.Shared.DataAccess
 		UInt32,
 		UInt64,
 		VarNumeric,
-		Xml
+		Xml,
+		CPString = String,
+		CPInt = Int32,
+		CPDateTime = DateTime
 	}
 }

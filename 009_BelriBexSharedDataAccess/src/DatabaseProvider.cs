@@ -8,6 +8,8 @@ namespace BelriBex.Shared.DataAccess
 		None,
 		SqlServer,
 		Advantage,
-		Pervasive
+		Pervasive,
+		Unknown,
+		Firebird
 	}
 }

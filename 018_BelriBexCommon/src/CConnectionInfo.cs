@@ -2,6 +2,7 @@ using System;
 using System.Collections.Specialized;
 using System.Runtime.InteropServices;
 using BelriBex.Common.HL7;
+using BelriBex.Shared.DataAccess;
 
 
 namespace BelriBex.Common

@@ -10,7 +10,10 @@ namespace BelriBex.Common
         /// </summary>
         ObreNixText,
         ObreNixBinary,
-        Rsa
+        Rsa,
+        Legacy,
+        Simple,
+        ManagedCode
     }
 
     /// <summary>

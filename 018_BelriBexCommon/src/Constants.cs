@@ -11,6 +11,7 @@ namespace BelriBex.Common
         Welnenix,
         Medisoft,
         NonPOMIS,
+        PNC,
     }
 
     /// <summary>
@@ -30,19 +31,6 @@ namespace BelriBex.Common
     {
         SinglePassEncryption,
         DoublePassEncryption
-    }
-
-    public enum DatabaseProvider
-    {
-        /// <summary>
-        /// None is value 0, so an unassigned DatabaseProvider field or default(DatabaseProvider)
-        /// reads as None. Adding a member ahead of it would change what an uninitialised value
-        /// means.
-        /// </summary>
-        None,
-        SqlServer,
-        Advantage,
-        Pervasive
     }
 
 

@@ -11,7 +11,11 @@ namespace BelriBex.Common
         InformationSourceLevelHierarchyLevelID = 1,
         InformationReceiverLevelHierarchyLevelID,
         SubscriberLevelHierarchyLevelID,
-        DependentLevelHierarchyLevelID
+        DependentLevelHierarchyLevelID,
+        InformationSourceLoop = InformationSourceLevelHierarchyLevelID,
+        InformationReceiverLoop = InformationReceiverLevelHierarchyLevelID,
+        SubscriberLoop = SubscriberLevelHierarchyLevelID,
+        DependentLoop = DependentLevelHierarchyLevelID
     }
 
     public enum EdiProcessorInitializerType
@@ -22,7 +26,8 @@ namespace BelriBex.Common
     public enum EdiTransformationType
     {
         EdiXmlToFlatAscii,
-        EdiFlatAsciiToInternalData
+        EdiFlatAsciiToInternalData,
+        AsciiFlat = EdiXmlToFlatAscii
     }
 
     /// <summary>
@@ -72,7 +77,8 @@ namespace BelriBex.Common
         Primary,
         Secondary,
         Tertiary,
-        AllInsuranceGuarantors
+        AllInsuranceGuarantors,
+        Subscriber
     }
 
     public enum PatientPayerType
@@ -85,6 +91,7 @@ namespace BelriBex.Common
 
     public enum ProcessValueNodeType
     {
-        FirstAvailable
+        FirstAvailable,
+        RulesOnly
     }
 }

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using BelriBex.Common.Logging;
 using BelriBex.Common.Utilities;
-using BelriBex.Common.DataSets.SharedDbTableAdapters;
 using HL7SmackDataTable = BelriBex.Common.DataSets.SharedDb.HL7SmackDataTable;
 using HL7SmackSettingsDataTable = BelriBex.Common.DataSets.SharedDb.HL7SmackSettingsDataTable;
 using HL7SmackRow = BelriBex.Common.DataSets.SharedDb.HL7SmackRow;

@@ -143,7 +143,7 @@ namespace BelriBex.Common
             {
                 string applicationId = _applicationID;
                 // An ID of "4" is reported as the Welnenix enum name. GetDatabaseProvider reads this
-                // property, so "4" still selects the Access provider there.
+                // property, so "4" still selects the SQL Server provider there.
                 switch (_applicationID)
                 {
                     case "4":
@@ -588,7 +588,7 @@ namespace BelriBex.Common
             switch (this.ApplicationID.ToLower())
             {
                 case "welnenix":
-                    dbProvider = DatabaseProvider.Access;
+                    dbProvider = DatabaseProvider.SqlServer;
                     break;
                 case "medisoft":
                     dbProvider = DatabaseProvider.Advantage;

@@ -6,7 +6,6 @@ using System.Runtime.InteropServices;
 using System.Security.Cryptography;
 using System.Text;
 using System.Windows.Forms;
-using BelriBex.Common.COM;
 using BelriBex.Common.Utilities;
 
 namespace BelriBex.Common.Cryptography
@@ -49,6 +48,10 @@ namespace BelriBex.Common.Cryptography
         public ObreNixCryptography()
             : base()
         {
+            // A program that never set up a BelriBex product (the PMS back end decrypting its
+            // start-up arguments) reads the shared Framework settings.
+            if (ApplicationSettings.CurrentBelriBex == eBelriBexs.None)
+                ApplicationSettings.CurrentBelriBex = eBelriBexs.Framework;
             if(ApplicationSettings.appSettings().ShowDebugMessages)
             {
                 MessageBox.Show("Entering ObreNixCryptography constructor");

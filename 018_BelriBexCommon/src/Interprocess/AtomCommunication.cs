@@ -3,6 +3,7 @@ using System.Text;
 using System.Collections;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
+using BelriBex.Shared.DataAccess;
 
 namespace BelriBex.Common.Interprocess
 {

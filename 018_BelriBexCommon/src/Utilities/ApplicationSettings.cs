@@ -8,8 +8,10 @@ using System.Configuration;
 using System.Globalization;
 using BelriBex.Common.Logging;
 using BelriBex.Common.Utilities;
+using BelriBex.Shared.DataAccess;
 namespace BelriBex.Common.Utilities
 { 
+    using Configuration = System.Configuration.Configuration;
 	[ComVisible(false)]
     public class ApplicationSettings
     {

@@ -10,6 +10,7 @@ using System.Security.Cryptography;
 using System.Text;
 using System.Text.RegularExpressions;
 using BelriBex.Common.Logging;
+using BelriBex.Shared.DataAccess;
 using Microsoft.Win32;
 
 namespace BelriBex.Common.Utilities
@@ -1356,7 +1357,7 @@ namespace BelriBex.Common.Utilities
         #region Utils
         public static string GetVersionNumber()
         {
-            string coreProduct = GetConfigString("CoreProduct");
+            string coreProduct = GetConfigString(Resource.CoreProduct);
             string versionNumber = String.Empty;
 
             if (coreProduct.ToUpper() == EProducts.WELNENIX.ToString().ToUpper())
@@ -1376,7 +1377,7 @@ namespace BelriBex.Common.Utilities
             }
             else if (coreProduct.ToUpper() == EProducts.MEDISOFT.ToString().ToUpper())
             {
-                return GetConfigString("MedisoftProductVersion");
+                return GetConfigString(Resource.MedisoftProductVersion);
             }
             else
                 return String.Empty;
@@ -1390,7 +1391,7 @@ namespace BelriBex.Common.Utilities
 
             if (coreProduct.ToUpper() == EProducts.WELNENIX.ToString().ToUpper())
             {
-                versionNumber = GetConfigString("WelnenixProductVersion");
+                versionNumber = GetConfigString(Resource.WelnenixProductVersion);
 
                 if (versionNumber == "2007")
                 {
@@ -1409,7 +1410,7 @@ namespace BelriBex.Common.Utilities
             }
             else if (coreProduct.ToUpper() == EProducts.MEDISOFT.ToString().ToUpper())
             {
-                return GetConfigString("MedisoftProductVersion");
+                return GetConfigString(Resource.MedisoftProductVersion);
 
             }
             return String.Empty;

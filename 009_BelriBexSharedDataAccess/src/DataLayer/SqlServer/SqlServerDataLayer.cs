@@ -26,11 +26,13 @@ namespace BelriBex.Shared.DataAccess.DataLayer.SqlServer
 			var param = new SqlParameter();
 			param.ParameterName = parameterRequest.ParameterName;
 			param.Direction = parameterRequest.Direction;
-			// The enum names follow System.Data.DbType; Text is the one SQL Server type it lacks.
+			// The enum names follow System.Data.DbType; Text is the one SQL Server type it lacks. A
+			// value's name is looked up among the DbType names, since the CP names share values.
 			if (parameterRequest.DbType == BelriBexDbType.Text)
 				param.SqlDbType = SqlDbType.Text;
 			else
-				param.DbType = (DbType)Enum.Parse(typeof(DbType), parameterRequest.DbType.ToString());
+				param.DbType = (DbType)Enum.Parse(typeof(DbType), Array.Find(Enum.GetNames(typeof(BelriBexDbType)),
+					name => Enum.IsDefined(typeof(DbType), name) && (BelriBexDbType)Enum.Parse(typeof(BelriBexDbType), name) == parameterRequest.DbType));
 			param.Value = parameterRequest.Value ?? DBNull.Value;
 			return param;
 		}
