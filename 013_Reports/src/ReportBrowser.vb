@@ -76,7 +76,7 @@ Public Class ReportBrowser
             fileList.AddRange(theReports)
             Dim rdItems As New ArrayList
             For Each fd As CMLibrary.ReportDescriptor In mFiles
-                If Not fileList.Contains(String.Format("{0}\{1}", practice.ActiveReportFolder, fd.FileName)) Then
+                If Not fileList.Exists(Function(f) Path.GetFileName(f) = fd.FileName) Then
                     rdItems.Add(fd)
                 End If
             Next
@@ -354,6 +354,7 @@ Public Class ReportBrowser
 
     Private Sub SaveMyLayout()
         Dim gv As DevExpress.XtraGrid.Views.Grid.GridView
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Consultant Management")
         For Each gv In grReports.ViewCollection
             gv.SaveLayoutToXml(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & _
                             "\Consultant Management\" & gv.Name & ".xml", Nothing)

@@ -120,8 +120,11 @@ Imports Csla.Data
         End Set
     End Property
 
+    ''' <summary>A folder of the practice's CM folder, made when it is not there yet.</summary>
     Private Function Folder(ByVal name As String) As String
-        Return mCMDataPath.TrimEnd("\"c) & "\" & name & "\"
+        Dim path As String = mCMDataPath.TrimEnd("\"c) & "\" & name & "\"
+        IO.Directory.CreateDirectory(path)
+        Return path
     End Function
 
     Protected Overrides Sub AddAuthorizationRules()

@@ -28,6 +28,7 @@ namespace DevExpress.XtraGrid
         private int _initCount;
         private int _updateCount;
         private bool _binding;
+        private int _savedRow = -1;
 
         public GridControl()
         {
@@ -76,9 +77,15 @@ namespace DevExpress.XtraGrid
 
         private GridView Shown { get { return _mainView as GridView; } }
 
+        // While the data changes the DataGridView is let go of it (Mono's DataGridView fails on a
+        // list that is reset under it); EndUpdate binds it again on the same row.
         public void BeginUpdate()
         {
-            _updateCount++;
+            if (_updateCount++ == 0)
+            {
+                _savedRow = _grid.CurrentCell != null ? _grid.CurrentCell.RowIndex : -1;
+                _grid.DataSource = null;
+            }
         }
 
         public void EndUpdate()
@@ -113,6 +120,10 @@ namespace DevExpress.XtraGrid
                     Shown.Bind(_grid);
                     _grid.DataSource = _dataSource;
                     Shown.ApplySort(_grid, _dataSource);
+                    DataGridViewColumn first = _grid.Columns.Cast<DataGridViewColumn>().FirstOrDefault(c => c.Visible);
+                    if (_savedRow >= 0 && _savedRow < _grid.Rows.Count && first != null)
+                        _grid.CurrentCell = _grid.Rows[_savedRow].Cells[first.Index];
+                    _savedRow = -1;
                 }
                 else
                 {
