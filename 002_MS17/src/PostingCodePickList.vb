@@ -39,11 +39,9 @@ Public Class PostingCodePickList : Inherits List(Of PostingCodePickListItem)
             sql = sql & "'%" & Replace(filter, "'", "''") & "%' "
             sql &= "ORDER BY post_text.code"
 
-            Dim cmd As New Advantage.Data.Provider.AdsCommand
-            cmd.Connection = New Advantage.Data.Provider.AdsConnection(Declares.db.PracticeConnectionString)
+            Dim cmd As IDbCommand = PracticeDatabase.Open().CreateCommand
             cmd.CommandType = CommandType.Text
             cmd.CommandText = sql
-            cmd.Connection.Open()
             Me.Clear()
             ' The blank entry is always first, so a picker can show no selection.
             Me.Add(New PostingCodePickListItem(String.Empty, String.Empty, String.Empty))

@@ -43,9 +43,10 @@ namespace SqlServerStandIn
             using (var cmd = new SqliteCommand("PRAGMA user_version", c))
                 if (Convert.ToInt64(cmd.ExecuteScalar()) == 0)
                 {
-                    // T-SQL compares text without regard to case; so do these columns.
+                    // T-SQL compares text without regard to case; so do these columns (a type is followed by
+                    // "," or ")", unlike a column named as one, such as post_text's text).
                     string schema = Regex.Replace(File.ReadAllText(Path.Combine(Here, "schema", "practice.sql")),
-                        @"\b(n?(var)?char|n?text)\b(\s*\(\s*(\d+|max)\s*\))?", "$0 COLLATE NOCASE", RegexOptions.IgnoreCase);
+                        @"\b(n?(var)?char|n?text)\b(\s*\(\s*(\d+|max)\s*\))?(?=\s*[,)])", "$0 COLLATE NOCASE", RegexOptions.IgnoreCase);
                     Exec(c, "BEGIN; " + schema + "; PRAGMA user_version=1; COMMIT");
                 }
             return c;
