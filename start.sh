@@ -4,6 +4,8 @@
 #   ./start.sh add-practice NAME PMSID      add a practice to the CM database list (after a first start)
 #   ./start.sh set-password NAME USER PASS  set a CM user's password in that practice's CM database
 #                                           (after the practice was chosen once)
+#   ./start.sh set-pms-password CATALOG PASS  set the PMS system user's password in a practice
+#                                           database of the SQL Server stand-in
 # Data live under $RM_HOME (default ~/.revenue-manager): cmdata/ (the CM root data folder),
 # practices/<PMSID>/ (each practice's CM folder), sqlserver/ (the practice databases of the SQL
 # Server stand-in). Settings go to Mono's registry, HKCU\BriraVio\CMCM.
@@ -19,6 +21,21 @@ export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 
 # The CM database list and a practice's CM database are SQLite files of the Advantage stand-in.
 listdb() { ls "$cmdata"*advantage.sqlite 2>/dev/null | head -1; }
+
+# The stand-ins: SQL Server (practice databases) and the registration service.
+pids=()
+up() { (echo > "/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
+standins() {
+  mkdir -p "$home/sqlserver"
+  if ! up "$sqlport"; then
+    mono stubs/SqlServer/bin/Release/net48/SqlServer.exe "$sqlport" "$home/sqlserver" > "$home/sqlserver.log" 2>&1 & pids+=($!)
+  fi
+  if ! up "$regport"; then
+    mono stubs/RegistrationServer/bin/Release/net48/RegistrationServer.exe "$regport" > "$home/registration.log" 2>&1 & pids+=($!)
+  fi
+  trap '[ ${#pids[@]} -eq 0 ] || kill "${pids[@]}" 2>/dev/null' EXIT
+  for i in $(seq 50); do up "$sqlport" && up "$regport" && break; sleep 0.1; done
+}
 
 case "${1:-}" in
   add-practice)
@@ -58,6 +75,36 @@ c.commit()
 print("Password of", user, "set in", name)
 PY
     exit ;;
+  set-pms-password)
+    # 005's Login compares a PMS user's password with WelnenixSystem.WelnenixUserPwd, read through
+    # CLibrary.DecryptForWelnenixDatabase (018's WelnenixDecrypt) less its first character; this
+    # stores " " + PASS encoded the way that decoder reads it.
+    [ $# -eq 3 ] || { echo "usage: $0 set-pms-password CATALOG PASSWORD"; exit 2; }
+    standins
+    cat > "$home/pmspassword.cs" <<EOF
+var text = System.Text.Encoding.ASCII.GetBytes(" " + "$3");
+int n = text.Length, half = (n - n % 2) / 2, diff = n - half;
+System.Array.Reverse(text, 0, half); System.Array.Reverse(text, diff, half);
+var stored = new byte[n]; long k = 17; byte key = (byte)(89 ^ (byte)n);
+for (long i = 1; ; i++) {
+  long at = i % 2 != 0 ? half + (i - 1) / 2 : half - i / 2;
+  if (i % 2 != 0 && at >= n) continue;
+  if (at < 0) break;
+  stored[at] = (byte)(text[at] ^ key);
+  k = k + 17 + key;
+  key = (byte)((byte)(k + key + stored[at] + text[at]) % 223);
+}
+using (var cn = new System.Data.SqlClient.SqlConnection("Data Source=127.0.0.1,$sqlport;Initial Catalog=$2;User ID=sa;Password=pw")) {
+  cn.Open();
+  new System.Data.SqlClient.SqlCommand("DELETE FROM WelnenixSystem", cn).ExecuteNonQuery();
+  var cmd = new System.Data.SqlClient.SqlCommand("INSERT INTO WelnenixSystem (WelnenixUserPwd) VALUES (@p)", cn);
+  cmd.Parameters.AddWithValue("@p", stored);
+  cmd.ExecuteNonQuery();
+}
+Console.WriteLine("PMS password set in $2");
+EOF
+    csharp -r:System.Data.dll "$home/pmspassword.cs"
+    exit ;;
 esac
 
 # Build when the program is missing or a source file is newer than it.
@@ -81,17 +128,7 @@ k.Close();
 EOF
 csharp "$home/settings.cs"
 
-# The stand-ins: SQL Server (practice databases) and the registration service.
-pids=()
-up() { (echo > "/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
-if ! up "$sqlport"; then
-  mono stubs/SqlServer/bin/Release/net48/SqlServer.exe "$sqlport" "$home/sqlserver" > "$home/sqlserver.log" 2>&1 & pids+=($!)
-fi
-if ! up "$regport"; then
-  mono stubs/RegistrationServer/bin/Release/net48/RegistrationServer.exe "$regport" > "$home/registration.log" 2>&1 & pids+=($!)
-fi
-trap '[ ${#pids[@]} -eq 0 ] || kill "${pids[@]}" 2>/dev/null' EXIT
-for i in $(seq 50); do up "$sqlport" && up "$regport" && break; sleep 0.1; done
+standins
 
 cd "$bin"
 mono REVZOptimize.exe "$@"

@@ -76,7 +76,7 @@ Public Class ClaimDataRunner
 
 #Region " Add Tables "
 
-    Public Sub AddTables()
+    Public Sub AddTables() Implements IDataRunner.AddTables
         If mDataset Is Nothing OrElse mSchema Is Nothing Then Exit Sub
 
         ' Account for pre-processing bands
@@ -141,7 +141,7 @@ Public Class ClaimDataRunner
     ''' <summary>
     ''' The pre-process bands run in the order A, D, F.
     ''' </summary>
-    Public Sub RunPreProcess()
+    Public Sub RunPreProcess() Implements IDataRunner.RunPreProcess
         If mDataset Is Nothing OrElse mSchema Is Nothing Then Exit Sub
 
         RunBand("A")
@@ -149,7 +149,7 @@ Public Class ClaimDataRunner
         RunBand("F")
 
     End Sub
-    Public Sub RunHeader()
+    Public Sub RunHeader() Implements IDataRunner.RunHeader
         If mDataset Is Nothing OrElse mSchema Is Nothing Then Exit Sub
 
         RunBand("B")
@@ -159,7 +159,7 @@ Public Class ClaimDataRunner
     ''' GetClaimReferences must run first. It drops claims and fills the per-claim fields and
     ''' internal variables that the bands below depend on.
     ''' </summary>
-    Public Sub PrepareClaims()
+    Public Sub PrepareClaims() Implements IDataRunner.PrepareClaims
         If mDataset Is Nothing OrElse mSchema Is Nothing Then Exit Sub
 
         GetClaimReferences(mDataset, mSchema)
@@ -891,7 +891,7 @@ Public Class ClaimDataRunner
 
     End Sub
 
-    Public Sub MoveFirst(ByVal band As String)
+    Public Sub MoveFirst(ByVal band As String) Implements IDataRunner.MoveFirst
 
     End Sub
     Public Sub RunBand(ByVal band As String) Implements IDataRunner.RunBand
@@ -1387,7 +1387,7 @@ Public Class ClaimDataRunner
 
 #Region " Fetch Table "
 
-    Public Sub FetchTable(ByVal table As MapDataTable)
+    Public Sub FetchTable(ByVal table As MapDataTable) Implements IDataRunner.FetchTable
         mCommand.CommandText = table.SQL
         Dim parm As ScriptParm
         For Each parm In table.Parms

@@ -48,7 +48,7 @@ Public Class ClaimEligibilityRunner
         Next
         ' The receiver is looked up through the Value in the "EDI278ClaimIDs" row of the schema
         ' table.
-        Dim edi278ID As String = mDataset.Tables(db.Schema).Rows(mDataset.RowIndex("EDI278ClaimIDs"))("Value").ToString
+        Dim edi278ID As String = mDataset.Tables("EDI278ClaimIDs").Rows(mDataset.RowIndex("EDI278ClaimIDs"))("Value").ToString
         mDataset.AddTable(Receiver.ToDataTable(Receiver.GetReceiver(edi278ID)))
         Dim claimEOB As EOB = New EOB
         claimEOB.ClaimEOB = True
@@ -95,7 +95,7 @@ Public Class ClaimEligibilityRunner
         If mDataset Is Nothing Then Exit Sub
         If mSchema Is Nothing Then Exit Sub
         GetClaimReferences(mDataset, mSchema)
-        Dim dr As DataRow = mDataset.Tables(db.Schema).Rows(mDataset.RowIndex("EDI278ClaimIDs"))
+        Dim dr As DataRow = mDataset.Tables("EDI278ClaimIDs").Rows(mDataset.RowIndex("EDI278ClaimIDs"))
         Dim rec As Receiver = Receiver.GetReceiver(dr("Value"))
         Dim table As CMLibrary.MapDataTable = Receiver.ToDataTable(rec)
         ' Claim iteration starts on the first claim row, and SetOwner below reads from that
@@ -115,14 +115,14 @@ Public Class ClaimEligibilityRunner
             band = Chr(Asc(band) + 1)
         End While
         ' 6025 is positioned only when claims exist, which keeps -1 as "nothing here".
-        If mDataset.Tables(db.DataTable1).Rows.Count > 0 Then
+        If mDataset.Tables("3010").Rows.Count > 0 Then
             mDataset.RowIndex("6025") = 0
         Else
             mDataset.RowIndex("6025") = -1
         End If
     End Sub
     Private Sub GetClaimReferences(ByVal ds As DataSet, ByVal schema As Schema)
-        Dim mdt As MapDataTable = ds.Tables(db.DataTable1)
+        Dim mdt As MapDataTable = ds.Tables("3010")
         mCommand.Parameters.Clear()
         sysBusy.Message2 = "Fetching claims..."
         mCommand.Parameters.Clear()
@@ -152,7 +152,7 @@ Public Class ClaimEligibilityRunner
         mdt.DefaultView.RowFilter = ""
         mdt.AcceptChanges()
     End Sub
-    Public Sub MoveFirst(ByVal band As String)
+    Public Sub MoveFirst(ByVal band As String) Implements IDataRunner.MoveFirst
     End Sub
     Public Sub RunBand(ByVal band As String) Implements CMLibrary.IDataRunner.RunBand
         If mDataset Is Nothing Then Exit Sub
@@ -178,7 +178,7 @@ Public Class ClaimEligibilityRunner
             band = Chr(Asc(band) + 1)
         End While
     End Sub
-    Private Sub RunChildBand(ByVal band As String) Implements CMLibrary.IDataRunner.RunChildBand
+    Private Sub RunChildBand(ByVal band As String)
         If mDataset Is Nothing Then Exit Sub
         If mSchema Is Nothing Then Exit Sub
         Dim i As Int32
@@ -229,7 +229,7 @@ Public Class ClaimEligibilityRunner
             If mDataset.RowIndex(key) > -1 Then
                 ' The chart and date come from the current claim row, which is chosen by the
                 ' "3010" index, not from the charge row.
-                Dim dr As DataRow = mDataset.Tables(db.DataTable1).Rows(mDataset.RowIndex("3010"))
+                Dim dr As DataRow = mDataset.Tables("3010").Rows(mDataset.RowIndex("3010"))
                 Dim newOwner As String = mDataset.Owner & crlf & "Chart §" & dr("CR_ChartNumber").ToString
                 newOwner &= vbCrLf & "Service Date/Time " & Format(dr("TX_DateTime"), "Short Date")
                 mDataset.Owner = newOwner
@@ -246,7 +246,7 @@ Public Class ClaimEligibilityRunner
                 If mDataset.Owner.Contains(crlf) Then
                     mDataset.Owner = mDataset.Owner.Substring(0, mDataset.Owner.IndexOf(crlf))
                 End If
-                Dim dr As DataRow = mDataset.Tables(db.DataTable1).Rows(mDataset.RowIndex("3010"))
+                Dim dr As DataRow = mDataset.Tables("3010").Rows(mDataset.RowIndex("3010"))
                 Dim newOwner As String = mDataset.Owner & crlf & "Chart §" & dr("CR_ChartNumber").ToString
                 newOwner &= vbCrLf & "Service Date/Time " & Format(dr("TX_DateTime"), "Short Date")
                 mDataset.Owner = newOwner
@@ -312,13 +312,13 @@ Public Class ClaimEligibilityRunner
         If mDataset.RowIndex(key) > -1 Then Return True
     End Function
     Private Sub SetOwner()
-        If mDataset.Tables(db.DataTable1).Rows.Count > 0 Then
+        If mDataset.Tables("3010").Rows.Count > 0 Then
             Dim dv As DataRowView
             ' With no claim position set yet, the first row of the sorted view names the patient.
             If mDataset.RowIndex("1") = -1 Then
-                dv = CType(mDataset.Tables(db.DataTable1).DefaultView(0), DataRowView)
+                dv = CType(mDataset.Tables("3010").DefaultView(0), DataRowView)
             Else
-                dv = CType(mDataset.Tables(db.DataTable1).DefaultView(mDataset.RowIndex("1")), DataRowView)
+                dv = CType(mDataset.Tables("3010").DefaultView(mDataset.RowIndex("1")), DataRowView)
             End If
             mDataset.Owner = "Patient " & dv("PT_FullName").ToString()
         Else
@@ -339,14 +339,14 @@ Public Class ClaimEligibilityRunner
             Return True
         Else
             If mDataset.RowIndex("3010") = -1 Then
-                If mDataset.Tables(db.DataTable1).Rows.Count > 0 Then
+                If mDataset.Tables("3010").Rows.Count > 0 Then
                     mDataset.RowIndex("3010") = 0
                     mClaimHasRun = True
                     Return True
                 Else
                     Return False
                 End If
-            ElseIf mDataset.RowIndex("3010") = mDataset.Tables(db.DataTable1).Rows.Count - 1 AndAlso mClaimHasRun Then
+            ElseIf mDataset.RowIndex("3010") = mDataset.Tables("3010").Rows.Count - 1 AndAlso mClaimHasRun Then
                 Return False
             End If
             If mClaimHasRun Then
@@ -409,7 +409,7 @@ Public Class ClaimEligibilityRunner
                     End Using
                     mCommand.Connection.Close()
                 Catch ex As SqlClient.SqlException
-                    Utilities.WriteLog("Practice_Data_Sql_RunSQL: command text = " & mCommand.CommandText & vbCrLf & ex.ToString)
+                    CMLibrary.Utilities.WriteLog("Practice_Data_Sql_RunSQL: command text = " & mCommand.CommandText & vbCrLf & ex.ToString)
                     Throw ex
                 Finally
                     mCommand.Parameters.Clear()
@@ -543,7 +543,7 @@ Public Class ClaimEligibilityRunner
         mDataset.MovePrevious("3010")
         Return True
     End Function
-    Public Sub FetchTable(ByVal table As MapDataTable)
+    Public Sub FetchTable(ByVal table As MapDataTable) Implements IDataRunner.FetchTable
         mCommand.CommandText = table.SQL
         ' Parameters are added without clearing first. This relies on every other path clearing
         ' them after use.

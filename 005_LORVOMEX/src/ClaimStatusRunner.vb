@@ -53,7 +53,7 @@ Public Class ClaimStatusRunner
     ''' Builds one table per schema table in each band, then adds the receiver and the two EOB
     ''' tables.
     ''' </summary>
-    Public Sub AddTables()
+    Public Sub AddTables() Implements IDataRunner.AddTables
         If mDataset Is Nothing Then Return
         If mSchema Is Nothing Then Return
 
@@ -107,7 +107,7 @@ Public Class ClaimStatusRunner
     ''' <summary>
     ''' Runs the preprocessing bands A to C.
     ''' </summary>
-    Public Sub RunPreProcess()
+    Public Sub RunPreProcess() Implements IDataRunner.RunPreProcess
         If mDataset Is Nothing Then Return
         If mSchema Is Nothing Then Return
 
@@ -116,7 +116,7 @@ Public Class ClaimStatusRunner
         RunBand("C")
     End Sub
 
-    Public Sub RunHeader()
+    Public Sub RunHeader() Implements IDataRunner.RunHeader
         If mDataset Is Nothing Then Return
         If mSchema Is Nothing Then Return
 
@@ -127,7 +127,7 @@ Public Class ClaimStatusRunner
     ''' Filters and fills the claims, runs bands E to J once, and positions the indexes for the
     ''' first printed claim.
     ''' </summary>
-    Public Sub PrepareClaims()
+    Public Sub PrepareClaims() Implements IDataRunner.PrepareClaims
         If mDataset Is Nothing Then Return
         If mSchema Is Nothing Then Return
 
@@ -433,7 +433,7 @@ Public Class ClaimStatusRunner
 
     End Sub
 
-    Public Sub MoveFirst(ByVal band As String)
+    Public Sub MoveFirst(ByVal band As String) Implements IDataRunner.MoveFirst
 
     End Sub
 
@@ -490,7 +490,7 @@ Public Class ClaimStatusRunner
     ''' An empty band name returns True. Bands A to C, K, T to X and any unlisted letter also return
     ''' True without doing anything.
     ''' </summary>
-    Public Function MoveNext(ByVal band As String) As Boolean
+    Public Function MoveNext(ByVal band As String) As Boolean Implements IDataRunner.MoveNext
         If mDataset Is Nothing Then Return False
         If mSchema Is Nothing Then Return False
         If String.IsNullOrEmpty(band) Then Return True
@@ -921,7 +921,7 @@ Public Class ClaimStatusRunner
 
     End Function
 
-    Public Sub FetchTable(ByVal table As MapDataTable)
+    Public Sub FetchTable(ByVal table As MapDataTable) Implements IDataRunner.FetchTable
         mCommand.CommandText = table.SQL
         For Each parm As ScriptParm In table.Parms
             mCommand.Parameters.AddWithValue(parm.Name, parm.Value)

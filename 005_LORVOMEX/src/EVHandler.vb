@@ -35,6 +35,7 @@ Public Class EVHandler                                           'must implement
     Public Function RunRequest(ByVal requestInfo As Object, ByVal quiet As Boolean) As String Implements IEVHandler.RunRequest
         Declares.practice.UseImmediateFolder = True
         Dim req As CMLibrary.EVRequest = CType(requestInfo, CMLibrary.EVRequest)
+        Declares.practice.ActiveRequest = req
         Declares.unattended = quiet
 
         Declares.sysBusy.Caption = "Eligibility Request"
@@ -489,7 +490,7 @@ Public Class EVHandler                                           'must implement
         idKey.MaxLength = 30
         ELT.Columns.AddRange(New DataColumn() {idKey, cname})
         Dim nkey(0) As DataColumn
-        nkey(0) = idKey
+        nkey(0) = cname
         ELT.PrimaryKey = nkey
 
         Declares.sysBusy.Message2 = "Setting default Payer information..."

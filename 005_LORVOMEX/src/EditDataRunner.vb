@@ -1067,7 +1067,7 @@ dis:
     ''' Fill adds to whatever rows the table already holds. The row index is set to 0 whatever the
     ''' row count.
     ''' </summary>
-    Public Sub FetchTable(ByVal table As MapDataTable)
+    Public Sub FetchTable(ByVal table As MapDataTable) Implements IDataRunner.FetchTable
         mCommand.CommandText = table.SQL
         For Each parm As ScriptParm In table.Parms
             mCommand.Parameters.AddWithValue(parm.Name, parm.Value)

@@ -80,7 +80,7 @@ Public Class PMSPractice
     ''' </summary>
     Private Sub Fetch(ByVal DataSetName As String)
         'verifying connection
-        Dim CSBuilder As New Data.SqlClient.SqlConnectionStringBuilder
+        Dim CSBuilder As New System.Data.SqlClient.SqlConnectionStringBuilder
 
         CSBuilder.DataSource = Declares.practice.PMSServerName
         CSBuilder.Password = Declares.practice.PMSPassword
@@ -89,9 +89,9 @@ Public Class PMSPractice
         Dim connectionValid As Boolean = False
         Using Connection As New SqlConnection(CSBuilder.ConnectionString)
             Connection.Open()
-            Dim tables As Data.DataTable = Connection.GetSchema("Catalogs")
+            Dim tables As System.Data.DataTable = Connection.GetSchema("Catalogs")
             Connection.Close()
-            For Each row As Data.DataRow In tables.Rows
+            For Each row As System.Data.DataRow In tables.Rows
                 If CStr(row("Catalog_Name")) = DataSetName Then
                     connectionValid = True
                     Exit For

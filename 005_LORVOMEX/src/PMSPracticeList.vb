@@ -71,9 +71,9 @@ Public Class PMSPracticeList
                 SharedConnection.Open()
                 ' The catalog table is already in memory, so the connection can close before the
                 ' loop.
-                Dim tables As Data.DataTable = SharedConnection.GetSchema("Catalogs")
+                Dim tables As System.Data.DataTable = SharedConnection.GetSchema("Catalogs")
                 SharedConnection.Close()
-                For Each row As Data.DataRow In tables.Rows
+                For Each row As System.Data.DataRow In tables.Rows
                     ' These comparisons ignore case. To hide another database, add one more
                     ' AndAlso clause.
                     DataSetName = CStr(row("Catalog_Name"))

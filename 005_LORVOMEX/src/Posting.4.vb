@@ -1,8 +1,6 @@
 Imports CMLibrary.Utilities
 Imports CMLibrary.Declares
 Imports DevExpress.XtraEditors
-Imports System.Drawing.Font
-Imports System.Drawing.FontStyle
 Imports ReportLib
 
 Partial Public Class Posting

@@ -449,7 +449,7 @@ Partial Public Class Posting
             End If
         End If
 
-        receivers = BatchLog.GetList(String.Format("SELECT * FROM BatchLog WHERE FileSequence = {0} ORDER BY SysTimeStamp DESC", Utilities.SafeInt(myResponseXchg.ResponseViews(0).FileNumber, 0)))
+        receivers = BatchLog.GetList(String.Format("SELECT * FROM BatchLog WHERE FileSequence = {0} ORDER BY SysTimeStamp DESC", CMLibrary.Utilities.SafeInt(myResponseXchg.ResponseViews(0).FileNumber, 0)))
         If receivers.Count > 0 Then
             mReceiver = Receiver.GetReceiver(receivers(0).Receiver)
             If mReceiver.IsNew Then
@@ -462,7 +462,7 @@ Partial Public Class Posting
         Try
             receivers = BatchLog.GetList("SELECT * FROM BatchLog WHERE " & _
                     String.Format("FileSequence = {0} AND Right(ClaimFile,{1})='{0}' ORDER BY SysTimeStamp DESC", _
-                       Utilities.SafeInt(myResponseXchg.ResponseViews(0).FileNumber, 0), _
+                       CMLibrary.Utilities.SafeInt(myResponseXchg.ResponseViews(0).FileNumber, 0), _
                        myResponseXchg.ResponseViews(0).FileNumber.Length))
 
             If receivers.Count > 0 Then

@@ -11,7 +11,7 @@ Partial Public Class Posting
 
 #Region "  Post 277 - 2N1  "
 
-    Public Function Post277(ByVal objXchg As Object) As Boolean
+    Public Function Post277(ByVal objXchg As Object) As Boolean Implements PMS.IPosting.Post277
         mSRXchg = CType(objXchg, ReportLib.StatusResponseXchg)
 
         ' A Nothing argument arrives here as Nothing and is rejected before the chooser is shown.
@@ -186,7 +186,7 @@ Partial Public Class Posting
         PostEVTransaction(mResponse, contents)
         Return True
     End Function
-    Public Function Post271(ByVal objXchg As Object, ByVal receiver As String, ByVal contents As String) As Boolean
+    Public Function Post271(ByVal objXchg As Object, ByVal receiver As String, ByVal contents As String) As Boolean Implements PMS.IPosting.Post271
         Try
             mERXchg = CType(objXchg, ReportLib.EligibilityResponseXchg)
         Catch e As Exception
@@ -279,7 +279,7 @@ Partial Public Class Posting
             End If
             ' This selected receiver code replaces the empty one before the receiver is loaded.
             db.PracticeChooser.Selected.ReceiverCode = ecdPayer.EligibilityReceiver
-            mReceiver = Receiver.GetReceiver(db.PracticeChooser.ReceiverCode)
+            mReceiver = LORVOMEX.Receiver.GetReceiver(db.PracticeChooser.ReceiverCode)
             db.PracticeChooser.Selected.InsuranceCode = mypayers(0).Code
             ' If the payer code is empty, the insurance ID from the response is used instead.
             If db.PracticeChooser.Selected.InsuranceCode.Length <= 0 Then db.PracticeChooser.Selected.InsuranceCode = myResponse.InsuranceID
@@ -297,7 +297,7 @@ Partial Public Class Posting
                 myResponseXchg.MultiPractice = Declares.db.PracticeChooser.MultiPractice
             End If
             If db.PracticeChooser.Selected.ReceiverCode.Length <= 0 Then
-                mReceiver = Receiver.GetReceiver(db.PracticeChooser.ReceiverCode)
+                mReceiver = LORVOMEX.Receiver.GetReceiver(db.PracticeChooser.ReceiverCode)
                 If mReceiver.IsNew Then
                     XtraMessageBox.Show("Warning, could Not find the insurance profile ID " & db.PracticeChooser.ReceiverCode & ". This Is Not an Issue. If prompted, enter that exact code to import in the next dialog.")
                     Return False

@@ -290,7 +290,7 @@ Partial Public Class Posting
             cmd.ExecuteNonQuery()
             cmd.Connection.Close()
         Catch ex As Exception
-
+            cmd.Connection.Close()
         End Try
 
         ID = 0

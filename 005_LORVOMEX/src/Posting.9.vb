@@ -62,7 +62,8 @@ Partial Public Class Posting
         Return result
     End Function
 
-    Public Sub UpdateReceiver(ByVal code As String, ByVal fieldName As String, ByVal value As String)
+    Public Sub UpdateReceiver(ByVal code As String, ByVal fieldName As String, ByVal value As String) Implements IPosting.UpdateReceiver
+        CMLibrary.Utilities.UpdateCMReceiver(code, fieldName, value)
     End Sub
 
     ''' <summary>

@@ -43,7 +43,7 @@ Partial Public Class Posting
 #End Region
 #Region " Public Methods "
 
-    Public Sub PostRemit(ByVal objXchg As Object) Implements PMS.IPosting.Post
+    Public Sub PostRemit(ByVal objXchg As Object) Implements PMS.IPosting.PostRemit
         mRemitXchg = CType(objXchg, ReportLib.RemitXchg)
         If mRemitXchg Is Nothing Then
             ' Reached only when Nothing was passed in; an object of another type makes CType throw

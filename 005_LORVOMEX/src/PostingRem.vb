@@ -105,7 +105,7 @@ Partial Public Class Posting
                         If rdr.GetString("M3") <> remitSvc.M3 Then Continue While
                         If rdr.GetString("M4") <> remitSvc.M4 Then Continue While
                         ' The optional last-name check ignores case.
-                        If practice.Options.RemitMatchLastName Then
+                        If Declares.practice.Options.RemitMatchLastName Then
                             If String.Compare(rdr.GetString("LastName"), remitSvc.Claim.PatientName03, True) <> 0 Then
                                 Continue While
                             End If
@@ -244,7 +244,7 @@ Partial Public Class Posting
         End If
 
         ' Matching by name and insured ID runs only when the practice option is on.
-        If ID = 0 AndAlso practice.Options.RemitMatchFullNameID Then
+        If ID = 0 AndAlso Declares.practice.Options.RemitMatchFullNameID Then
             ID = FindServiceByNameandID(remitSvc)
 
         End If

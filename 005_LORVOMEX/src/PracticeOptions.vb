@@ -18,7 +18,7 @@ Imports PMS
     Private mAutoLogOff As Boolean = True
     Private mLogOffMin As Integer = 15
 
-    Public Property Id() As Integer
+    Public Property Id() As Integer Implements IPracticeOptions.Id
         Get
             Return mId
         End Get

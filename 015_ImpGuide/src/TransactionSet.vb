@@ -118,34 +118,7 @@ Imports CMLibrary
     ''' it and its values by alias.
     ''' </summary>
     Public Shared Sub AddToSchema(ByVal schema As Schema, ByVal txSet As TransactionSet)
-        Dim band As SchemaItem = Nothing
-        If schema.Bands.Count > 0 Then band = schema.Bands(0)
-        If band Is Nothing Then
-            band = New SchemaItem
-            band.MakeBand(schema.ID, "TX", 10, True, "Transaction Set")
-            band.ItemAlias = "TX"
-            schema.Add(band)
-        End If
-        Dim sequence As Integer = 10
-        For Each t As SchemaItem In schema.Tables(band.Band)
-            sequence = Math.Max(sequence, t.Sequence + 10)
-        Next
-        Dim table As New SchemaItem
-        table.MakeTable(Guid.NewGuid, band.ID, band.Band, sequence, True, "TransactionSet", "")
-        table.DataType = "O"
-        table.ItemAlias = "TransactionSet"
-        table.IGObject = txSet
-        schema.Add(table)
-        sequence = 0
-        For Each p As Reflection.PropertyInfo In GetType(TransactionSet).GetProperties
-            If p.PropertyType Is GetType(String) Then
-                sequence += 10
-                Dim field As New SchemaItem
-                field.MakeField(Guid.NewGuid, table.ID, band.Band, sequence, True, p.Name, "S")
-                field.ItemAlias = p.Name
-                schema.Add(field)
-            End If
-        Next
+        schema.AddObjectTable("TransactionSet", "TX", txSet)
     End Sub
 
 End Class

@@ -5,4 +5,15 @@
 Public Class ClaimGroupItem
     Public Property ClaimID As String
     Public Property GroupNumber As Integer
+
+    ''' <summary>The ID the claim was sent under (history's UniqueID); the ClaimID unless set.</summary>
+    Public Property SentID As String
+        Get
+            Return If(mSentID, ClaimID)
+        End Get
+        Set(ByVal value As String)
+            mSentID = value
+        End Set
+    End Property
+    Private mSentID As String
 End Class

@@ -189,3 +189,19 @@ Public Structure ShellExecuteInfo
     Public Icon As IntPtr
     Public Process As IntPtr
 End Structure
+
+''' <summary>Regular expressions of codes (005 ClaimEditRunner's LCD edits).</summary>
+Public NotInheritable Class rxLib
+    ''' <summary>A CPT code (four digits and a digit or letter: 99213, 0001F) or a HCPCS code (a letter and four digits: J1100).</summary>
+    Public Const CPT As String = "\b(?:\d{4}[0-9A-Z]|[A-Z]\d{4})\b"
+    ''' <summary>A range of two such codes joined by a dash, "99201-99205"; its first and last five characters are the ends.</summary>
+    Public Const CPTRange As String = "\b(?:\d{4}[0-9A-Z]|[A-Z]\d{4})\s*-\s*(?:\d{4}[0-9A-Z]|[A-Z]\d{4})\b"
+End Class
+
+Namespace VbCommon
+    ''' <summary>Messages of the claim runners (005 ClaimDataRunner).</summary>
+    Public NotInheritable Class PcHelper
+        ''' <summary>Shown before the case numbers of the claims dropped for lacking provider details.</summary>
+        Public Const ClaimsWithoutProviderDetails As String = "Claims without provider details, left out of the batch; case numbers "
+    End Class
+End Namespace

@@ -41,6 +41,7 @@ Public Module Declares
     End Enum
 
     Public Const newLine As String = vbCrLf
+    Public Const ENTER As String = vbCrLf
 
     Private mDb As Database
     Private mSysBusy As BusyStatusvb

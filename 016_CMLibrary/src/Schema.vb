@@ -9,6 +9,45 @@ Imports System.Runtime.Serialization.Formatters.Binary
 <Serializable()> Public Class Schema
     Inherits ComponentModel.BindingList(Of SchemaItem)
 
+    ''' <summary>The marker before a schema name in a rule script (Scripting.FindParms): "§Claim_Case_CaseNumber".</summary>
+    Public Const FieldDelimiter As String = "§"
+
+    ''' <summary>
+    ''' Adds an object (a transaction set, session or receiver) as an object table of that name in
+    ''' the first band (a new band bandAlias when there is none), with one field per text property
+    ''' the object's class declares, so that runners and scripts find its values by alias.
+    ''' </summary>
+    Public Sub AddObjectTable(ByVal name As String, ByVal bandAlias As String, ByVal obj As Object)
+        Dim band As SchemaItem = Nothing
+        If Bands.Count > 0 Then band = Bands(0)
+        If band Is Nothing Then
+            band = New SchemaItem
+            band.MakeBand(ID, bandAlias, 10, True, name)
+            band.ItemAlias = bandAlias
+            Add(band)
+        End If
+        Dim sequence As Integer = 10
+        For Each t As SchemaItem In Tables(band.Band)
+            sequence = Math.Max(sequence, t.Sequence + 10)
+        Next
+        Dim table As New SchemaItem
+        table.MakeTable(Guid.NewGuid, band.ID, band.Band, sequence, True, name, "")
+        table.DataType = "O"
+        table.ItemAlias = name
+        table.IGObject = obj
+        Add(table)
+        sequence = 0
+        For Each p As Reflection.PropertyInfo In obj.GetType.GetProperties
+            If p.PropertyType Is GetType(String) AndAlso p.DeclaringType Is obj.GetType Then
+                sequence += 10
+                Dim field As New SchemaItem
+                field.MakeField(Guid.NewGuid, table.ID, band.Band, sequence, True, p.Name, "S")
+                field.ItemAlias = p.Name
+                Add(field)
+            End If
+        Next
+    End Sub
+
     Private mID As Guid
     Private mSchemaName As String = ""
     Private mSortString As String = ""
@@ -298,6 +337,14 @@ End Class
             mControlLoop = value
         End Set
     End Property
+
+    ''' <summary>
+    ''' The SQL that fills a table of the schema: its query (SQLString), then its Relation to the
+    ''' bands before it, whose "@" parameters the runners fill (Scripting.FindParms).
+    ''' </summary>
+    Public Shared Function BuildSQL(ByVal table As SchemaItem, ByVal schema As Schema) As String
+        Return (If(table.SQLString, "").Trim & " " & If(table.Relation, "").Trim).Trim
+    End Function
 
     ''' <summary>The implementation-guide object a band is filled from, while one is attached.</summary>
     <Xml.Serialization.XmlIgnore()> Public Property IGObject() As Object

@@ -39,6 +39,7 @@ Public Class EligibilityResponseXchg
                     If level = "22" OrElse level = "23" Then
                         response = New EligibilityResponse
                         response.AnsiSourceLoop = If(level = "22", "2100C", "2100D")
+                        response.InsuranceID = PayerID
                         view.Responses.Add(response)
                     End If
                 Case "NM1"
@@ -129,6 +130,7 @@ Public Class EligibilityResponse
     Public Property PatientName() As String = ""
     ''' <summary>The request's trace number (TRN*2).</summary>
     Public Property RequestID() As String = ""
+    ''' <summary>The ID of the payer that answered (NM1*PR of 2100A).</summary>
     Public Property InsuranceID() As String = ""
     ''' <summary>The plan number (REF*18).</summary>
     Public Property InsurancePlanCode() As String = ""

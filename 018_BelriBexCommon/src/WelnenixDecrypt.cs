@@ -148,7 +148,7 @@ namespace BelriBex.Common
             return newByte;
         }
 
-        private static string Decrypt(byte[] Source)
+        public static string Decrypt(byte[] Source)
         {
             
             Int32 SourceLength = Source.Length;

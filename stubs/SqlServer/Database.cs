@@ -37,7 +37,9 @@ namespace SqlServerStandIn
 
         static SqliteConnection Open(string path)
         {
-            var c = new SqliteConnection("Data Source=" + path);
+            // Journal Mode in the connection string: without it Open sets the journal back to DELETE,
+            // which waits for every other connection to the file to let go.
+            var c = new SqliteConnection("Data Source=" + path + ";Journal Mode=Wal");
             c.Open();
             Exec(c, "PRAGMA journal_mode=WAL; PRAGMA busy_timeout=30000");
             using (var cmd = new SqliteCommand("PRAGMA user_version", c))

@@ -2,12 +2,13 @@ Imports System.Data.SqlClient
 Imports CMLibrary
 
 ''' <summary>
-''' The practice database MS17 reads, here a catalog of the SQL Server stand-in that .ci/run starts on
-''' 127.0.0.1:14330, as the LORVOMEX back end's practice database is.
+''' The practice database of the PMS back ends' tests (MS17, LORVOMEX), a catalog of the SQL Server
+''' stand-in that .ci/run starts on 127.0.0.1:14330, one per test assembly ("MS17Tests").
 ''' </summary>
 Friend Module PracticeData
 
-    Public Const Practice As String = "Data Source=127.0.0.1,14330;Initial Catalog=MS17Tests;User ID=sa;Password=pw;Connect Timeout=5"
+    Public ReadOnly Practice As String = "Data Source=127.0.0.1,14330;Initial Catalog=" &
+        GetType(PracticeData).Assembly.GetName.Name.Replace(".", "") & ";User ID=sa;Password=pw;Connect Timeout=5"
 
     ''' <summary>Points Declares.db at the catalog and runs the statements on it.</summary>
     Public Sub Execute(ByVal ParamArray sql() As String)

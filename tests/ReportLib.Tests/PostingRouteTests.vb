@@ -15,45 +15,28 @@ Public Class PostingRouteTests
         Declares.db.PostingMgr = mPosting.Object
     End Sub
 
-    Private Shared Function Descriptor(ByVal fileType As String) As ReportDescriptor
-        Dim rd As New ReportDescriptor
-        rd.FileName = "report." & fileType
-        rd.FileType = fileType
-        Return rd
-    End Function
-
-    Private Shared Function Open(ByVal text As String, ByVal rd As ReportDescriptor, Optional ByVal receiver As String = "") As ReportDescriptor
-        Using stream As New AnsiInboundStream
-            stream.ParentDescriptor = rd
-            Dim bytes As Byte() = Encoding.Default.GetBytes(text)
-            stream.Write(bytes, 0, bytes.Length)
-            stream.ViewReport(True, receiver)
-        End Using
-        Return rd
-    End Function
-
     <Fact>
     Public Sub EachX12KindGoesToItsPostingMember()
-        Assert.True(Open(Samples.Remit, Descriptor("835")).Posted)
+        Assert.True(Samples.Open(Samples.Remit, Samples.Descriptor("835")).Posted)
         mPosting.Verify(Sub(p) p.PostRemit(It.Is(Of RemitXchg)(Function(x) x.myRemit(0).Headers(0).BPR02 = 150D AndAlso x.FileInfo(0).FileType = "835")), Times.Once)
 
-        Assert.True(Open(Samples.Status, Descriptor("277")).Posted)
+        Assert.True(Samples.Open(Samples.Status, Samples.Descriptor("277")).Posted)
         mPosting.Verify(Sub(p) p.Post277(It.Is(Of StatusResponseXchg)(Function(x) x.ResponseViews(0).Responses(0).ClaimID = "1042")), Times.Once)
 
         ' Of a subscriber and the dependent asked about, the dependent's answer is the one posted.
-        Assert.True(Open(Samples.Eligibility, Descriptor("271"), "RCV1").Posted)
+        Assert.True(Samples.Open(Samples.Eligibility, Samples.Descriptor("271"), "RCV1").Posted)
         mPosting.Verify(Sub(p) p.Post271(It.Is(Of EligibilityResponseXchg)(Function(x) _
             x.ResponseViews(0).Responses(0).AnsiSourceLoop = "2100C" AndAlso
             x.ResponseViews(0).Responses(1).AnsiSourceLoop = EligibilityResponseXchg.ImageInsertLoop), "RCV1", ""), Times.Once)
 
-        Assert.True(Open(Samples.Acknowledgement, Descriptor("999")).Posted)
+        Assert.True(Samples.Open(Samples.Acknowledgement, Samples.Descriptor("999")).Posted)
         mPosting.Verify(Function(p) p.PostAck(It.Is(Of List(Of String))(Function(l) l.SequenceEqual({"0001"})), False, "report.999", 17, "999"), Times.Once)
         mPosting.Verify(Function(p) p.PostAck(It.Is(Of List(Of String))(Function(l) l.SequenceEqual({"0002"})), True, "report.999", 17, "999"), Times.Once)
     End Sub
 
     <Fact>
     Public Sub AMachineResponseGoesToPostResponse()
-        Dim rd As ReportDescriptor = Descriptor("MRR")
+        Dim rd As ReportDescriptor = Samples.Descriptor("MRR")
         Using stream As New MachineInboundStream
             stream.ParentDescriptor = rd
             Dim bytes As Byte() = Encoding.Default.GetBytes(Samples.MachineResponse)
@@ -70,9 +53,9 @@ Public Class PostingRouteTests
 
     <Fact>
     Public Sub WithNoBackEndOrAnUnknownKindNothingIsPosted()
-        Assert.False(Open(Samples.Remit.Replace("ST*835", "ST*820"), Descriptor("820")).Posted)
+        Assert.False(Samples.Open(Samples.Remit.Replace("ST*835", "ST*820"), Samples.Descriptor("820")).Posted)
         Declares.db.PostingMgr = Nothing
-        Assert.False(Open(Samples.Remit, Descriptor("835")).Posted)
+        Assert.False(Samples.Open(Samples.Remit, Samples.Descriptor("835")).Posted)
         mPosting.VerifyNoOtherCalls()
     End Sub
 

@@ -1,5 +1,27 @@
-''' <summary>Small received reports, as a payer or clearinghouse sends them.</summary>
+Imports System.Text
+Imports CMLibrary
+Imports ReportLib
+
+''' <summary>Small received reports, as a payer or clearinghouse sends them, and their opening.</summary>
 Friend Module Samples
+
+    Public Function Descriptor(ByVal fileType As String) As ReportDescriptor
+        Dim rd As New ReportDescriptor
+        rd.FileName = "report." & fileType
+        rd.FileType = fileType
+        Return rd
+    End Function
+
+    ''' <summary>Opens the report silently (ReportLib hands it to the posting manager) and returns its descriptor.</summary>
+    Public Function Open(ByVal text As String, ByVal rd As ReportDescriptor, Optional ByVal receiver As String = "") As ReportDescriptor
+        Using stream As New AnsiInboundStream
+            stream.ParentDescriptor = rd
+            Dim bytes As Byte() = Encoding.Default.GetBytes(text)
+            stream.Write(bytes, 0, bytes.Length)
+            stream.ViewReport(True, receiver)
+        End Using
+        Return rd
+    End Function
 
     Private Const Envelope As String = "ISA*00*          *00*          *ZZ*ACMEPAYER      *ZZ*MAINST         *200105*1200*^*00501*000000001*0*P*:~" & vbCrLf
 

@@ -18,6 +18,7 @@ Public Class BusyStatusvb
         Public Const ASB_GPN As String = "ASB_GPN"
         Public Const LNE_SQN As String = "LNE_SQN"
         Public Const SOF_CDE As String = "SOF_CDE"
+        Public Const ATD_LCP As String = "ATD_LCP"
     End Class
 
     Private ReadOnly mLines(2) As Label

@@ -1,3 +1,28 @@
 INSERT INTO CM_Interchange_Nums (LastID, LogTime) SELECT 0, NOW() WHERE NOT EXISTS (SELECT * FROM CM_Interchange_Nums);
 INSERT INTO CM_Group_Nums (LastID, LogTime) SELECT 0, NOW() WHERE NOT EXISTS (SELECT * FROM CM_Group_Nums);
-INSERT INTO DBList (Name) SELECT 'CMDBList' WHERE NOT EXISTS (SELECT * FROM DBList)
+INSERT INTO DBList (Name) SELECT 'CMDBList' WHERE NOT EXISTS (SELECT * FROM DBList);
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '1', 'Deductible amount.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '1');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '2', 'Coinsurance amount.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '2');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '3', 'Co-payment amount.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '3');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '4', 'The procedure code is inconsistent with the modifier used.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '4');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '16', 'Claim/service lacks information or has submission/billing error(s).' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '16');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '18', 'Exact duplicate claim/service.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '18');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '22', 'This care may be covered by another payer per coordination of benefits.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '22');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '23', 'The impact of prior payer(s) adjudication including payments and/or adjustments.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '23');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '27', 'Expenses incurred after coverage terminated.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '27');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '29', 'The time limit for filing has expired.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '29');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '45', 'Charge exceeds fee schedule/maximum allowable or contracted/legislated fee arrangement.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '45');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '50', 'These are non-covered services because this is not deemed a medical necessity by the payer.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '50');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '96', 'Non-covered charge(s).' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '96');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '97', 'The benefit for this service is included in the payment/allowance for another service/procedure that has already been adjudicated.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '97');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '109', 'Claim/service not covered by this payer/contractor.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '109');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '197', 'Precertification/authorization/notification/pre-treatment absent.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '197');
+INSERT INTO AdjustmentCodes (Code, Description) SELECT '253', 'Sequestration - reduction in federal payment.' WHERE NOT EXISTS (SELECT * FROM AdjustmentCodes WHERE Code = '253');
+INSERT INTO RemarkCodes (Code, Description) SELECT 'M15', 'Separately billed services/tests have been bundled as they are considered components of the same procedure.' WHERE NOT EXISTS (SELECT * FROM RemarkCodes WHERE Code = 'M15');
+INSERT INTO RemarkCodes (Code, Description) SELECT 'M51', 'Missing/incomplete/invalid procedure code(s).' WHERE NOT EXISTS (SELECT * FROM RemarkCodes WHERE Code = 'M51');
+INSERT INTO RemarkCodes (Code, Description) SELECT 'MA01', 'Alert: If you do not agree with what we approved for these services, you may appeal our decision.' WHERE NOT EXISTS (SELECT * FROM RemarkCodes WHERE Code = 'MA01');
+INSERT INTO RemarkCodes (Code, Description) SELECT 'MA04', 'Secondary payment cannot be considered without the identity of or payment information from the primary payer.' WHERE NOT EXISTS (SELECT * FROM RemarkCodes WHERE Code = 'MA04');
+INSERT INTO RemarkCodes (Code, Description) SELECT 'MA130', 'Your claim contains incomplete and/or invalid information, and no appeal rights are afforded because the claim is unprocessable.' WHERE NOT EXISTS (SELECT * FROM RemarkCodes WHERE Code = 'MA130');
+INSERT INTO RemarkCodes (Code, Description) SELECT 'N130', 'Consult plan benefit documents/guidelines for information about restrictions for this service.' WHERE NOT EXISTS (SELECT * FROM RemarkCodes WHERE Code = 'N130');
+INSERT INTO RemarkCodes (Code, Description) SELECT 'N290', 'Missing/incomplete/invalid rendering provider primary identifier.' WHERE NOT EXISTS (SELECT * FROM RemarkCodes WHERE Code = 'N290');
+INSERT INTO RemarkCodes (Code, Description) SELECT 'N381', 'Consult our contractual agreement for restrictions/billing/payment information related to these charges.' WHERE NOT EXISTS (SELECT * FROM RemarkCodes WHERE Code = 'N381')

@@ -52,7 +52,9 @@ CREATE TABLE tblNumbers (uniqBillingNumber int);
 CREATE TABLE tblInsurance_Codes (InsuranceCode varchar(20), InsuranceType int);
 CREATE TABLE tblInsCo_MaxTx (InsuranceType int, MaxTx int);
 CREATE TABLE vw_OBTreeHeader (ClaimServiceNumber int, OwnerID int);
-CREATE TABLE vw_OBTreeDetails (ClaimServiceNumber int, DetailNumber int);
+CREATE TABLE vw_OBTreeDetails (ClaimServiceNumber int, DetailNumber int, TransactionCode varchar(20), CPTCode varchar(10), DateFrom datetime,
+  Modifier1 varchar(2), Modifier2 varchar(2), Modifier3 varchar(2), Modifier4 varchar(2),
+  Diagnosis1 varchar(10), Diagnosis2 varchar(10), Diagnosis3 varchar(10), Diagnosis4 varchar(10), Units real, Amount money);
 CREATE TABLE ePro_Obdetail (ClaimServiceNumber int);
 
 -- Posting.vb, Posting.2.vb, Posting.3.vb, Posting.4.vb, Posting.5.vb
@@ -76,7 +78,8 @@ CREATE TABLE InsuranceCoverage_Experian (PolicyPK int, InsuredID varchar(30));
 CREATE TABLE InsuredIDLookup_A (Code varchar(30), LookupCode varchar(30));
 CREATE TABLE Visit (VisitId int, CaseId int, PolicyPK int, Patient varchar(20), ServiceBeginDate varchar(10), VoucherDate datetime,
   Diagnosis1 varchar(10), Diagnosis2 varchar(10), Diagnosis3 varchar(10), Diagnosis4 varchar(10), Diagnosis5 varchar(10), Diagnosis6 varchar(10),
-  Diagnosis7 varchar(10), Diagnosis8 varchar(10), Diagnosis9 varchar(10), Diagnosis10 varchar(10), Diagnosis11 varchar(10), Diagnosis12 varchar(10));
+  Diagnosis7 varchar(10), Diagnosis8 varchar(10), Diagnosis9 varchar(10), Diagnosis10 varchar(10), Diagnosis11 varchar(10), Diagnosis12 varchar(10),
+  Note varchar(255));
 CREATE TABLE Patient (ChartNumber varchar(20), PatientName varchar(60), idxPatientPlants int, LastName varchar(40), FirstName varchar(40));
 CREATE TABLE Transmission (ID int, Status varchar(5));
 CREATE TABLE TransmissionBatch (Transmission int, BatchNumber int);
@@ -88,7 +91,7 @@ CREATE TABLE EVTransactions (TransID int, [Transaction] varchar(10), Transaction
   MakeUserID varchar(30), ApptID int, PatientID varchar(20), InsuranceCode varchar(20), TransactionDate datetime, TransStatus int,
   TransStatusMsg varchar(255), CheckDate datetime, CheckID int, CommID int, ModifiedDate datetime, ModifiedUserID varchar(30), InsCoID varchar(20),
   ApptIDCalc int, CaseID int);
-CREATE TABLE Appt (ApptID int);
+CREATE TABLE Appt (ApptID int, ChartNumber varchar(20), CaseNumber int, Provider varchar(20), InsuranceCarrier1 varchar(20));
 CREATE TABLE Guarantors (GuarantorID int, Chart_AM varchar(20), Case_AM varchar(10), Provider_AM varchar(20), Insurance_AM varchar(20),
   Insurance2_AM varchar(20), Insurance3_AM varchar(20));
 CREATE TABLE guadetail (GuarantorID int, statdate datetime);
@@ -103,7 +106,11 @@ CREATE TABLE Assignments (ReferringDoctorNumber varchar(30), asn_Name varchar(60
 CREATE TABLE InsurerReference (ReferringDoctorNumber int, ReferringDoctorReference varchar(30));
 
 -- ClaimDataRunner.vb, ClaimEditRunner.vb
-CREATE TABLE [Case] (CaseId int, CaseCode int);
+CREATE TABLE [Case] (CaseId int, CaseCode int, ProviderName varchar(60), ProviderNPI varchar(10),
+  AssignSigStatus int, AssignSigDate varchar(10), ReleaseSigStatus int, ReleaseSigDate varchar(10),
+  PhysSigStatus int, PhysSigDate varchar(10), PhysReleaseStatus int, PhysReleaseDate varchar(10),
+  GroupNumber money, OtherGroupNumber money, EmploymentDate datetime, OrthoDate1 datetime, OrthoDate2 datetime, OrthoWorkEmployer varchar(60),
+  TypeOfStructureNumber money, AccidentInsuranceState money);
 CREATE TABLE History (VisitId int, DateTimeCreated datetime);
 CREATE TABLE PlanIdentifier (IdentifierCode varchar(10), Active bit);
 CREATE TABLE PracticeCodes (ICD9 varchar(10), ICD10 varchar(10), code varchar(10), fromDate datetime);
@@ -163,3 +170,9 @@ CREATE TABLE MS17ClaimService ([ClaimNumber] varchar(60), [EditStatus] varchar(6
 CREATE TABLE MS17ClaimHistory ([ActivityDate] varchar(60), [EMCReceiver] varchar(60), [Group] varchar(60), [UserCode] varchar(60), [EntryNumber] varchar(60), [Interchange] varchar(60), [ClaimNumber] varchar(60), [ActivityType] varchar(60), [HistoryReference] varchar(60));
 CREATE TABLE MS17ClaimEdit ([ClaimNumber] varchar(60), [Message] varchar(60), [Source] varchar(60), [Severity] varchar(60), [Reference] varchar(60));
 CREATE TABLE MS17PickList (ListName varchar(20), PickListID varchar(20), PickListName varchar(60));
+
+-- 005 CustomSelect.vb (ClaimDataRunner.GetClaimReferences)
+CREATE TABLE PlanIdentifierValue (IdentifierCode varchar(10), Qualifier varchar(2), PayerQualifier varchar(2), Patient varchar(20), CaseId int,
+  EffectiveDate datetime, EndDate datetime, IdentifierValue varchar(30));
+CREATE TABLE CaseLineCode (CaseId int, LineSequence int, CodeType varchar(1), CodeValue int);
+CREATE TABLE CaseProviderLicense (CaseId int, RoleCode varchar(3), Sequence int, LicenseNumber int);
