@@ -338,7 +338,7 @@ Public Class myPMS
     ''' Not part of IPMS. Each call returns a new instance, separate from the one the
     ''' CommandInterpreter property holds.
     ''' </summary>
-    Function GetCommandInterpreter() As PMS.ICommandInterpreter
+    Function GetCommandInterpreter() As PMS.ICommandInterpreter Implements PMS.IPMS.GetCommandInterpreter
 
         Return New CommandInterpreter
     End Function
