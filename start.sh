@@ -1,7 +1,9 @@
 #!/usr/bin/env bash
 # Starts the program (019_RevenueManager, REVZOptimize.exe) under Mono on this machine:
 #   ./start.sh [program arguments]          build if needed, start the stand-ins, run the program
-#   ./start.sh add-practice NAME PMSID      add a practice to the CM database list (after a first start)
+#   ./start.sh add-practice NAME PMSID      add a practice to the CM database list (after a first start);
+#                                           its practice database is the catalog PMSID of the SQL
+#                                           Server stand-in
 #   ./start.sh set-password NAME USER PASS  set a CM user's password in that practice's CM database
 #                                           (after the practice was chosen once)
 #   ./start.sh set-pms-password CATALOG PASS  set the PMS system user's password in a practice
@@ -42,12 +44,12 @@ case "${1:-}" in
     [ $# -eq 3 ] || { echo "usage: $0 add-practice NAME PMSID"; exit 2; }
     db=$(listdb); [ -n "$db" ] || { echo "Start the program once first: it makes the CM database list."; exit 1; }
     folder="$home/practices/$3/"; mkdir -p "$folder"; : > "$folder/cm4.mdb"
-    python3 - "$db" "$2" "$3" "$folder" <<'PY'
+    python3 - "$db" "$2" "$3" "$folder" "127.0.0.1,$sqlport" <<'PY'
 import sqlite3, sys, uuid
-db, name, pmsid, folder = sys.argv[1:]
+db, name, pmsid, folder, server = sys.argv[1:]
 c = sqlite3.connect(db)
-c.execute("INSERT INTO Practices (Practice_Code, Practice_Name, PM_System_ID, CM_Datapath) VALUES (?, ?, ?, ?)",
-          (str(uuid.uuid4()), name, pmsid, folder))
+c.execute("INSERT INTO Practices (Practice_Code, Practice_Name, PM_System_ID, CM_Datapath, PM_ServerName, PM_Password) VALUES (?, ?, ?, ?, ?, 'pw')",
+          (str(uuid.uuid4()), name, pmsid, folder, server))
 c.commit()
 print("Practice", name, "added; its CM folder is", folder)
 PY

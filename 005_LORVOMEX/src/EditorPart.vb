@@ -4,16 +4,16 @@ Imports DevExpress.XtraEditors
 ''' <summary>
 ''' The frame of LORVOMEX's set-up panels, in the style of ImpGuide's IGuideEditor: a grid over the
 ''' panel's business objects, a row of buttons (Save and Close, and the panel's own) and a status
-''' line. It answers every editor contract of PMS, which all ask the same: IsDirty, Save, CancelClose
-''' (closing a dirty panel asks to save it), CloseMe and HideCloseButton.
+''' line. It holds what every editor contract of PMS asks (IsDirty, Save, CancelClose: closing a
+''' dirty panel asks to save it, CloseMe and HideCloseButton); each panel answers its own contract
+''' with these members, as the main window finds an open panel by its contract.
 ''' </summary>
 Public MustInherit Class EditorPart
     Inherits WinPart
-    Implements PMS.IPracticeOptionsEditor, PMS.IPracticeEditor, PMS.IPayerEditor, PMS.IPayerEditsEditor, PMS.IPayerEligibilityEditor,
-        PMS.IProviderEditor, PMS.IReferringProviderEditor, PMS.IPINEditor, PMS.IReceiverEditor, PMS.ISessionsEditor,
-        PMS.ISmartScreenEditor, PMS.IAppointmentEditor
 
-    Protected ReadOnly Grid As New DataGridView With {.Dock = DockStyle.Fill, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells}
+    Protected ReadOnly Grid As New DataGridView With {.Dock = DockStyle.Fill}
+    ''' <summary>The shown objects: the grid's data source.</summary>
+    Protected ReadOnly Source As New BindingSource
     Protected ReadOnly Buttons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True}
     Protected ReadOnly Status As New Label With {.Dock = DockStyle.Bottom, .Height = 20}
     Private ReadOnly mTitle As String
@@ -23,6 +23,16 @@ Public MustInherit Class EditorPart
         mTitle = title
         AddButton("Save", Sub(s, e) Save())
         mClose = AddButton("Close", Sub(s, e) CloseMe())
+        ' Columns fit their cells once bound: Mono's grid stops making a bound list's columns when it
+        ' sizes them to the cells from the start.
+        AddHandler Grid.DataBindingComplete, Sub(s, e) If Grid.ColumnCount > 0 Then Grid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
+        ' Rows are added and removed with the panels' own buttons: Mono's grid fails when a row is
+        ' typed into its new row, or when the current row of a bound list is deleted.
+        Grid.AllowUserToAddRows = False
+        Grid.AllowUserToDeleteRows = False
+        ' The business objects' state flags and broken rules are no columns.
+        AddHandler Grid.ColumnAdded, Sub(s, e) If StateColumns.Contains(e.Column.DataPropertyName) Then e.Column.Visible = False
+        Grid.DataSource = Source
         Controls.Add(Grid)
         Controls.Add(Buttons)
         Controls.Add(Status)
@@ -31,6 +41,33 @@ Public MustInherit Class EditorPart
     Protected Overrides Function GetIdValue() As Object
         Return mTitle
     End Function
+
+    Private Shared ReadOnly StateColumns As String() = {"IsNew", "IsDirty", "IsDeleted", "IsValid", "IsSavable", "BrokenRulesCollection"}
+
+    ''' <summary>Adds an Add button (a new object in the shown list) and, with delete, a Delete button (the current one).</summary>
+    Protected Sub AddRowButtons(ByVal withDelete As Boolean)
+        AddButton("Add", Sub(s, e)
+                             Try
+                                 If Source.DataSource IsNot Nothing Then Source.AddNew()
+                             Catch ex As Exception
+                                 Status.Text = "Not added: " & ex.Message
+                             End Try
+                         End Sub)
+        If withDelete Then
+            AddButton("Delete", Sub(s, e)
+                                    If Source.Position < 0 Then Return
+                                    Grid.CurrentCell = Nothing
+                                    Source.RemoveAt(Source.Position)
+                                End Sub)
+        End If
+    End Sub
+
+    ''' <summary>Refuses objects whose rules are broken, with the reasons of the first.</summary>
+    Protected Shared Sub CheckRules(ByVal items As IEnumerable)
+        For Each item As Csla.Core.BusinessBase In items
+            If Not item.IsValid Then Throw New InvalidOperationException(item.BrokenRulesCollection.ToString)
+        Next
+    End Sub
 
     ''' <summary>Adds a button to the row, after Save and Close.</summary>
     Protected Function AddButton(ByVal caption As String, ByVal click As EventHandler) As Button
@@ -46,19 +83,14 @@ Public MustInherit Class EditorPart
     ''' <summary>Saves the shown objects; a failure throws, and its message is shown.</summary>
     Protected MustOverride Sub SaveChanges()
 
-    Public Overrides ReadOnly Property IsDirty() As Boolean Implements PMS.IPracticeOptionsEditor.IsDirty, PMS.IPracticeEditor.IsDirty,
-        PMS.IPayerEditor.IsDirty, PMS.IPayerEditsEditor.IsDirty, PMS.IPayerEligibilityEditor.IsDirty, PMS.IProviderEditor.IsDirty,
-        PMS.IReferringProviderEditor.IsDirty, PMS.IPINEditor.IsDirty, PMS.IReceiverEditor.IsDirty, PMS.ISessionsEditor.IsDirty,
-        PMS.ISmartScreenEditor.IsDirty, PMS.IAppointmentEditor.IsDirty
+    Public Overrides ReadOnly Property IsDirty() As Boolean
         Get
             Grid.EndEdit()
             Return HasChanges()
         End Get
     End Property
 
-    Public Sub Save() Implements PMS.IPracticeOptionsEditor.Save, PMS.IPracticeEditor.Save, PMS.IPayerEditor.Save,
-        PMS.IPayerEditsEditor.Save, PMS.IPayerEligibilityEditor.Save, PMS.IProviderEditor.Save, PMS.IReferringProviderEditor.Save,
-        PMS.IPINEditor.Save, PMS.IReceiverEditor.Save, PMS.ISessionsEditor.Save, PMS.ISmartScreenEditor.Save, PMS.IAppointmentEditor.Save
+    Public Sub Save()
         Grid.EndEdit()
         Try
             SaveChanges()
@@ -70,10 +102,7 @@ Public MustInherit Class EditorPart
     End Sub
 
     ''' <summary>Asks to save unsaved changes; True (keep the panel) on Cancel or a failed save.</summary>
-    Public Overrides Function CancelClose() As Boolean Implements PMS.IPracticeOptionsEditor.CancelClose, PMS.IPracticeEditor.CancelClose,
-        PMS.IPayerEditor.CancelClose, PMS.IPayerEditsEditor.CancelClose, PMS.IPayerEligibilityEditor.CancelClose,
-        PMS.IProviderEditor.CancelClose, PMS.IReferringProviderEditor.CancelClose, PMS.IPINEditor.CancelClose,
-        PMS.IReceiverEditor.CancelClose, PMS.ISessionsEditor.CancelClose, PMS.ISmartScreenEditor.CancelClose, PMS.IAppointmentEditor.CancelClose
+    Public Overrides Function CancelClose() As Boolean
         If Not IsDirty Then Return False
         Select Case XtraMessageBox.Show("Save the changes?", mTitle, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
             Case DialogResult.Yes
@@ -85,16 +114,11 @@ Public MustInherit Class EditorPart
         Return True
     End Function
 
-    Public Overrides Sub CloseMe() Implements PMS.IPracticeOptionsEditor.CloseMe, PMS.IPracticeEditor.CloseMe, PMS.IPayerEditor.CloseMe,
-        PMS.IPayerEditsEditor.CloseMe, PMS.IPayerEligibilityEditor.CloseMe, PMS.IProviderEditor.CloseMe, PMS.IReferringProviderEditor.CloseMe,
-        PMS.IPINEditor.CloseMe, PMS.IReceiverEditor.CloseMe, PMS.ISessionsEditor.CloseMe, PMS.ISmartScreenEditor.CloseMe, PMS.IAppointmentEditor.CloseMe
+    Public Overrides Sub CloseMe()
         If Not CancelClose() Then MyBase.CloseMe()
     End Sub
 
-    Public Sub HideCloseButton() Implements PMS.IPracticeOptionsEditor.HideCloseButton, PMS.IPracticeEditor.HideCloseButton,
-        PMS.IPayerEditor.HideCloseButton, PMS.IPayerEditsEditor.HideCloseButton, PMS.IPayerEligibilityEditor.HideCloseButton,
-        PMS.IProviderEditor.HideCloseButton, PMS.IPINEditor.HideCloseButton, PMS.IReceiverEditor.HideCloseButton,
-        PMS.ISessionsEditor.HideCloseButton, PMS.ISmartScreenEditor.HideCloseButton, PMS.IAppointmentEditor.HideCloseButton
+    Public Sub HideCloseButton()
         mClose.Visible = False
     End Sub
 

@@ -36,6 +36,23 @@ Public Class PostingCodes
         Return list
     End Function
 
+    ''' <summary>Replaces the receiver's ERA posting codes in ERAPostingCodes with these.</summary>
+    Public Shared Sub Save(ByVal receiverCode As String, ByVal codes As IEnumerable(Of PostingCode))
+        Using cm As Advantage.Data.Provider.AdsCommand = db.CMConnection.CreateCommand
+            cm.CommandText = "DELETE FROM ERAPostingCodes WHERE Receiver = ?"
+            cm.Parameters.Add(New Advantage.Data.Provider.AdsParameter With {.Value = receiverCode})
+            cm.ExecuteNonQuery()
+            cm.CommandText = "INSERT INTO ERAPostingCodes (Receiver, ERACode, PMSCode, PMSCodeType) VALUES (?, ?, ?, ?)"
+            For Each code As PostingCode In codes
+                cm.Parameters.Clear()
+                For Each value As Object In New Object() {receiverCode, If(code.ERACode, ""), If(code.PMSCode, ""), code.PMSCodeType}
+                    cm.Parameters.Add(New Advantage.Data.Provider.AdsParameter With {.Value = value})
+                Next
+                cm.ExecuteNonQuery()
+            Next
+        End Using
+    End Sub
+
     ''' <summary>The index of the first code with that ERA code in the current list, or -1.</summary>
     Public Shared Function IndexOfERACode(ByVal eraCode As String) As Integer
         Return mCurrent.FindIndex(Function(c) String.Compare(c.ERACode, eraCode, True) = 0)

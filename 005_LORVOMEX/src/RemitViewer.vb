@@ -25,7 +25,6 @@ Public Class RemitViewer
         mGrid.Dock = DockStyle.Fill
         mGrid.ReadOnly = True
         mGrid.AllowUserToAddRows = False
-        mGrid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
         mSummary.Dock = DockStyle.Top
         mSummary.AutoSize = True
         mSummary.Padding = New Padding(4)
@@ -65,6 +64,7 @@ Public Class RemitViewer
                     item.PostingCode, item.PostingCodeType, item.Responsibility, item.Amount, item.Post)
             Next
             mGrid.DataSource = table
+            mGrid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
         End Set
     End Property
 

@@ -103,7 +103,9 @@ Public Class myPMS
     ByVal password As String) As PMS.ILogin _
     Implements PMS.IPMS.Login
         Get
-            Return New Login(userName, password)
+            Dim pmsLogin As New Login(userName, password)
+            If pmsLogin.IsAuthenticated Then mUserCode = userName
+            Return pmsLogin
         End Get
     End Property
 

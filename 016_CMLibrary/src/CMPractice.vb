@@ -30,17 +30,29 @@ Imports Csla.Data
         End Get
     End Property
 
-    Public ReadOnly Property Name() As String
+    Public Property Name() As String
         Get
             Return mName
         End Get
+        Set(ByVal value As String)
+            If mName <> value Then
+                mName = value
+                PropertyHasChanged()
+            End If
+        End Set
     End Property
 
     ''' <summary>The practice's id in the PMS.</summary>
-    Public ReadOnly Property PMSID() As String
+    Public Property PMSID() As String
         Get
             Return mPMSID
         End Get
+        Set(ByVal value As String)
+            If mPMSID <> value Then
+                mPMSID = value
+                PropertyHasChanged()
+            End If
+        End Set
     End Property
 
     ''' <summary>The folder of the practice's CM database and files.</summary>
@@ -56,16 +68,28 @@ Imports Csla.Data
         End Set
     End Property
 
-    Public ReadOnly Property PMSServerName() As String
+    Public Property PMSServerName() As String
         Get
             Return mPMSServerName
         End Get
+        Set(ByVal value As String)
+            If mPMSServerName <> value Then
+                mPMSServerName = value
+                PropertyHasChanged()
+            End If
+        End Set
     End Property
 
-    Public ReadOnly Property PMSPassword() As String
+    Public Property PMSPassword() As String
         Get
             Return mPMSPassword
         End Get
+        Set(ByVal value As String)
+            If mPMSPassword <> value Then
+                mPMSPassword = value
+                PropertyHasChanged()
+            End If
+        End Set
     End Property
 
     ''' <summary>Reports arrive in the download folder and are read from the report folder.</summary>
@@ -157,8 +181,12 @@ Imports Csla.Data
 
     Protected Overrides Sub DataPortal_Update()
         Using cmd As IDbCommand = db.CMDBListConnection.CreateCommand
-            cmd.CommandText = "UPDATE Practices SET CM_Datapath = ? WHERE Practice_Code = ?"
+            cmd.CommandText = "UPDATE Practices SET CM_Datapath = ?, Practice_Name = ?, PM_System_ID = ?, PM_ServerName = ?, PM_Password = ? WHERE Practice_Code = ?"
             AddParameter(cmd, mCMDataPath)
+            AddParameter(cmd, mName)
+            AddParameter(cmd, mPMSID)
+            AddParameter(cmd, mPMSServerName)
+            AddParameter(cmd, mPMSPassword)
             AddParameter(cmd, mId.ToString)
             cmd.ExecuteNonQuery()
         End Using

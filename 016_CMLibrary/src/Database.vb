@@ -561,6 +561,13 @@ Partial Public Class Database
         If mPracticeConnectionString = "" Then
             mPracticeConnectionString = myPMS.CommandInterpreter.PracticeConnectionString
         End If
+        ' Without one on the command line, the practice database is the catalog of the practice's PMS
+        ' ID on its PMS server (PM_ServerName, PM_Password of the list), as the back end reads them.
+        If mPracticeConnectionString = "" AndAlso practice IsNot Nothing AndAlso practice.PMSServerName <> "" Then
+            Dim cs As New SqlClient.SqlConnectionStringBuilder With {.DataSource = practice.PMSServerName, .InitialCatalog = practice.PMSID,
+                .UserID = "SA", .Password = practice.PMSPassword}
+            mPracticeConnectionString = cs.ConnectionString
+        End If
         mSharedConnectionString = myPMS.CommandInterpreter.SharedConnectionString
         Return True
     End Function

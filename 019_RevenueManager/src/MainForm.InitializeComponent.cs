@@ -191,7 +191,12 @@ namespace RevenueManager
             BusyStatusvb busy = Declares.sysBusy;
             Declares.myPMS = LoadPMS(CMRegistry.Instance.PMSName);
             if (Declares.myPMS != null)
+            {
                 Declares.myPMS.CommandInterpreter.Args = My.MyProject.Application.CommandLineArgs;
+                // Inbound reports are posted, and their practice chosen, by the back end.
+                Declares.db.PostingMgr = Declares.myPMS.Posting;
+                Declares.db.PracticeChooser = Declares.myPMS.PracticeChooser;
+            }
             CMPrincipal.Logout();
 
             if (!CheckCMDBList() || !license.GetLicense())

@@ -45,8 +45,9 @@ namespace RevenueManager.Tests
             string folder = Path.Combine(Home, "practices", "TEST") + "/";
             Directory.CreateDirectory(folder);
             File.WriteAllBytes(folder + "cm4.mdb", new byte[0]);
-            Execute(Declares.db.CMDBListConnection, "INSERT INTO Practices (Practice_Code, Practice_Name, PM_System_ID, CM_Datapath) VALUES (?, ?, ?, ?)",
-                Guid.NewGuid().ToString(), PracticeName, "TEST", folder);
+            // Its practice database is the catalog TEST of the SQL Server stand-in that .ci/run starts.
+            Execute(Declares.db.CMDBListConnection, "INSERT INTO Practices (Practice_Code, Practice_Name, PM_System_ID, CM_Datapath, PM_ServerName, PM_Password) VALUES (?, ?, ?, ?, ?, ?)",
+                Guid.NewGuid().ToString(), PracticeName, "TEST", folder, "127.0.0.1,14330", "pw");
             Driver.FirstLogin = true;
             Main = Driver.Start(PracticeName, User, Password);
             Assert.Empty(Driver.Asked);
@@ -190,6 +191,29 @@ namespace RevenueManager.Tests
                 Driver.Press(editor, "Save");
             });
             Assert.Contains(RuleSets.GetRuleSets("").Cast<RuleSet>(), s => s.Description.Trim() == "Payer rules, checked");
+            Assert.Empty(Driver.Asked);
+        }
+
+        [Fact]
+        public void SetupAndEligibilityItemsOpenTheBackEndsPanels()
+        {
+            Assert.Equal("LORVOMEX", Declares.myPMS.PMSName);
+            Assert.Same(Declares.db.PostingMgr.GetType(), Declares.myPMS.Posting.GetType());
+            var items = new[] {
+                new[] { "Setup", "Practice Options", "PracticeOptionsEditor" }, new[] { "Setup", "Practice", "PracticeEditor" },
+                new[] { "Setup", "Payers", "PayerEditor" }, new[] { "Setup", "Payer Edits", "PayerEditsEditor" },
+                new[] { "Setup", "Providers", "ProviderEditor" }, new[] { "Setup", "Referring Providers", "ReferringProviderEditor" },
+                new[] { "Setup", "Provider IDs (PINs)", "PINEditor" }, new[] { "Setup", "Receivers", "ReceiverEditor" },
+                new[] { "Setup", "Communications", "SessionsEditor" }, new[] { "Setup", "Smart Screens", "SmartScreenEditor" },
+                new[] { "Eligibility", "Appointments", "AppointmentEditor" }, new[] { "Eligibility", "Eligibility Receivers", "PayerEligibilityEditor" } };
+            // Smart Screens takes the role rcmadministrator or rcmuser (MainForm), which a CM user is given in CMUsers.Roles.
+            ((CMIdentity)Csla.ApplicationContext.User.Identity).AddRole(new System.Collections.Generic.List<string> { "rcmuser" });
+            foreach (string[] item in items)
+            {
+                Driver.Answering(f => false, () => Driver.Click(mProgram.Main, item[0], item[1]));
+                WinPart shown = Driver.Panel1(mProgram.Main).Controls.OfType<WinPart>().Single(p => p.Visible);
+                Assert.Equal(item[2], shown.GetType().Name);
+            }
             Assert.Empty(Driver.Asked);
         }
 
