@@ -1,6 +1,5 @@
 using System.Data.SqlClient;
 using BelriBex.Shared.DataAccess;
-using BelriBex.Common.ExceptionHandling;
 
 namespace BelriBex.Edi
 {

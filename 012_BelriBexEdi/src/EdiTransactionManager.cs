@@ -1,7 +1,6 @@
 using System.Data.SqlClient;
 using System.Xml.Serialization;
 using BelriBex.Common;
-using BelriBex.Common.ExceptionHandling;
 using BelriBex.Common.Utilities;
 using BelriBex.Edi.Edi270;
 using BelriBex.Shared.DataAccess;

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using BelriBex.Common;
-using BelriBex.Common.ExceptionHandling;
 using BelriBex.Common.Utilities;
 
 namespace BelriBex.Edi.Initializers

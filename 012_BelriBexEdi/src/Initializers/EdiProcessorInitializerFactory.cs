@@ -2,7 +2,6 @@ using System;
 using BelriBex.Edi.Edi270;
 using BelriBex.Common;
 using BelriBex.Common.Cryptography;
-using BelriBex.Common.ExceptionHandling;
 using BelriBex.Shared.DataAccess;
 
 namespace BelriBex.Edi.Initializers
@@ -83,7 +82,7 @@ namespace BelriBex.Edi.Initializers
             edi270Initializer.ServiceType = "ELI";
             edi270Initializer.AppointmentDate = requestInitializer.AppointmentDate;
 
-            edi270Initializer.InsuranceGuarantorType = GetPatientInsuranceGuarantorType(requestInitializer.PayerToUse);
+            edi270Initializer.InsuranceGuarantorType = GetPatientInsuranceGuarantorType(requestInitializer.InsuranceGuarantorToUse);
 
             // An exact, case-sensitive match on ApplicationID selects the legacy credential
             // encryption. Every other ID gets Simple.

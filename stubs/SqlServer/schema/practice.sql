@@ -176,3 +176,328 @@ CREATE TABLE PlanIdentifierValue (IdentifierCode varchar(10), Qualifier varchar(
   EffectiveDate datetime, EndDate datetime, IdentifierValue varchar(30));
 CREATE TABLE CaseLineCode (CaseId int, LineSequence int, CodeType varchar(1), CodeValue int);
 CREATE TABLE CaseProviderLicense (CaseId int, RoleCode varchar(3), Sequence int, LicenseNumber int);
+
+-- 012_BelriBexEdi Edi271DataAccess.cs SelectEdiCodeDescriptions (edi_SelectEdiCodeDescriptions): the X12 code
+-- descriptions the 271 formatters (EligibilityDetailFormatter and its parts) look up, by the code lists they name.
+CREATE TABLE EdiCodeDescriptions (CodeListID int, Code varchar(10), Description varchar(100));
+-- list 2: TA1 interchange note codes (TA105)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (2, '000', 'No error'),
+  (2, '001', 'The Interchange Control Number in the Header and Trailer Do Not Match'),
+  (2, '002', 'This Standard as Noted in the Control Standards Identifier is Not Supported'),
+  (2, '003', 'This Version of the Controls is Not Supported'),
+  (2, '004', 'The Segment Terminator is Invalid'),
+  (2, '005', 'Invalid Interchange ID Qualifier for Sender'),
+  (2, '006', 'Invalid Interchange Sender ID'),
+  (2, '007', 'Invalid Interchange ID Qualifier for Receiver'),
+  (2, '008', 'Invalid Interchange Receiver ID'),
+  (2, '009', 'Unknown Interchange Receiver ID'),
+  (2, '010', 'Invalid Authorization Information Qualifier Value'),
+  (2, '011', 'Invalid Authorization Information Value'),
+  (2, '012', 'Invalid Security Information Qualifier Value'),
+  (2, '013', 'Invalid Security Information Value'),
+  (2, '014', 'Invalid Interchange Date Value'),
+  (2, '015', 'Invalid Interchange Time Value'),
+  (2, '016', 'Invalid Interchange Standards Identifier Value'),
+  (2, '017', 'Invalid Interchange Version ID Value'),
+  (2, '018', 'Invalid Interchange Control Number Value'),
+  (2, '019', 'Invalid Acknowledgment Requested Value'),
+  (2, '020', 'Invalid Test Indicator Value'),
+  (2, '021', 'Invalid Number of Included Groups Value'),
+  (2, '022', 'Invalid Control Structure'),
+  (2, '023', 'Improper (Premature) End-of-File (Transmission)'),
+  (2, '024', 'Invalid Interchange Content (e.g., Invalid GS Segment)'),
+  (2, '025', 'Duplicate Interchange Control Number'),
+  (2, '026', 'Invalid Data Element Separator'),
+  (2, '027', 'Invalid Component Element Separator');
+-- list 3: AAA reject reason codes (AAA03)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (3, '04', 'Authorized Quantity Exceeded'),
+  (3, '15', 'Required Application Data Missing'),
+  (3, '33', 'Input Errors'),
+  (3, '35', 'Out of Network'),
+  (3, '41', 'Authorization/Access Restrictions'),
+  (3, '42', 'Unable to Respond at Current Time'),
+  (3, '43', 'Invalid/Missing Provider Identification'),
+  (3, '44', 'Invalid/Missing Provider Name'),
+  (3, '45', 'Invalid/Missing Provider Specialty'),
+  (3, '46', 'Invalid/Missing Provider Phone Number'),
+  (3, '47', 'Invalid/Missing Provider State'),
+  (3, '48', 'Invalid/Missing Referring Provider Identification Number'),
+  (3, '49', 'Provider is Not Primary Care Physician'),
+  (3, '50', 'Provider Ineligible for Inquiries'),
+  (3, '51', 'Provider Not on File'),
+  (3, '52', 'Service Dates Not Within Provider Plan Enrollment'),
+  (3, '53', 'Inquired Benefit Inconsistent with Provider Type'),
+  (3, '54', 'Inappropriate Product/Service ID Qualifier'),
+  (3, '55', 'Inappropriate Product/Service ID'),
+  (3, '56', 'Inappropriate Date'),
+  (3, '57', 'Invalid/Missing Date(s) of Service'),
+  (3, '58', 'Invalid/Missing Date-of-Birth'),
+  (3, '60', 'Date of Birth Follows Date(s) of Service'),
+  (3, '61', 'Date of Death Precedes Date(s) of Service'),
+  (3, '62', 'Date of Service Not Within Allowable Inquiry Period'),
+  (3, '63', 'Date of Service in Future'),
+  (3, '64', 'Invalid/Missing Patient ID'),
+  (3, '65', 'Invalid/Missing Patient Name'),
+  (3, '66', 'Invalid/Missing Patient Gender Code'),
+  (3, '67', 'Patient Not Found'),
+  (3, '68', 'Duplicate Patient ID Number'),
+  (3, '69', 'Inconsistent with Patient''s Age'),
+  (3, '70', 'Inconsistent with Patient''s Gender'),
+  (3, '71', 'Patient Birth Date Does Not Match That for the Patient on the Database'),
+  (3, '72', 'Invalid/Missing Subscriber/Insured ID'),
+  (3, '73', 'Invalid/Missing Subscriber/Insured Name'),
+  (3, '74', 'Invalid/Missing Subscriber/Insured Gender Code'),
+  (3, '75', 'Subscriber/Insured Not Found'),
+  (3, '76', 'Duplicate Subscriber/Insured ID Number'),
+  (3, '77', 'Subscriber Found, Patient Not Found'),
+  (3, '78', 'Subscriber/Insured Not in Group/Plan Identified'),
+  (3, '79', 'Invalid Participant Identification'),
+  (3, '80', 'No Response received - Transaction Terminated'),
+  (3, '97', 'Invalid or Missing Provider Address'),
+  (3, 'T4', 'Payer Name or Identifier Missing');
+-- list 4: AAA follow-up action codes (AAA04)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (4, 'C', 'Please Correct and Resubmit'),
+  (4, 'N', 'Resubmission Not Allowed'),
+  (4, 'P', 'Please Resubmit Original Transaction'),
+  (4, 'R', 'Resubmission Allowed'),
+  (4, 'S', 'Do Not Resubmit; Inquiry Initiated to a Third Party'),
+  (4, 'W', 'Please Wait 30 Days and Resubmit'),
+  (4, 'X', 'Please Wait 10 Days and Resubmit'),
+  (4, 'Y', 'Do Not Resubmit; We Will Hold Your Request and Respond Again Shortly');
+-- list 5: coverage level codes (EB02)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (5, 'CHD', 'Children Only'),
+  (5, 'DEP', 'Dependents Only'),
+  (5, 'ECH', 'Employee and Children'),
+  (5, 'EMP', 'Employee Only'),
+  (5, 'ESP', 'Employee and Spouse'),
+  (5, 'FAM', 'Family'),
+  (5, 'IND', 'Individual'),
+  (5, 'SPC', 'Spouse and Children'),
+  (5, 'SPO', 'Spouse Only');
+-- list 6: service type codes (EB03)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (6, '1', 'Medical Care'),
+  (6, '2', 'Surgical'),
+  (6, '3', 'Consultation'),
+  (6, '4', 'Diagnostic X-Ray'),
+  (6, '5', 'Diagnostic Lab'),
+  (6, '6', 'Radiation Therapy'),
+  (6, '7', 'Anesthesia'),
+  (6, '8', 'Surgical Assistance'),
+  (6, '12', 'Durable Medical Equipment Purchase'),
+  (6, '18', 'Durable Medical Equipment Rental'),
+  (6, '30', 'Health Benefit Plan Coverage'),
+  (6, '33', 'Chiropractic'),
+  (6, '35', 'Dental Care'),
+  (6, '42', 'Home Health Care'),
+  (6, '45', 'Hospice'),
+  (6, '47', 'Hospital'),
+  (6, '48', 'Hospital - Inpatient'),
+  (6, '50', 'Hospital - Outpatient'),
+  (6, '51', 'Hospital - Emergency Accident'),
+  (6, '52', 'Hospital - Emergency Medical'),
+  (6, '53', 'Hospital - Ambulatory Surgical'),
+  (6, '86', 'Emergency Services'),
+  (6, '88', 'Pharmacy'),
+  (6, '98', 'Professional (Physician) Visit - Office'),
+  (6, 'AL', 'Vision (Optometry)'),
+  (6, 'MH', 'Mental Health'),
+  (6, 'UC', 'Urgent Care');
+-- list 7: eligibility or benefit information codes (EB01)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (7, '1', 'Active Coverage'),
+  (7, '2', 'Active - Full Risk Capitation'),
+  (7, '3', 'Active - Services Capitated'),
+  (7, '4', 'Active - Services Capitated to Primary Care Physician'),
+  (7, '5', 'Active - Pending Investigation'),
+  (7, '6', 'Inactive'),
+  (7, '7', 'Inactive - Pending Eligibility Update'),
+  (7, '8', 'Inactive - Pending Investigation'),
+  (7, 'A', 'Co-Insurance'),
+  (7, 'B', 'Co-Payment'),
+  (7, 'C', 'Deductible'),
+  (7, 'CB', 'Coverage Basis'),
+  (7, 'D', 'Benefit Description'),
+  (7, 'E', 'Exclusions'),
+  (7, 'F', 'Limitations'),
+  (7, 'G', 'Out of Pocket (Stop Loss)'),
+  (7, 'H', 'Unlimited'),
+  (7, 'I', 'Non-Covered'),
+  (7, 'J', 'Cost Containment'),
+  (7, 'K', 'Reserve'),
+  (7, 'L', 'Primary Care Provider'),
+  (7, 'M', 'Pre-existing Condition'),
+  (7, 'MC', 'Managed Care Coordinator'),
+  (7, 'N', 'Services Restricted to Following Provider'),
+  (7, 'O', 'Not Deemed a Medical Necessity'),
+  (7, 'P', 'Benefit Disclaimer'),
+  (7, 'Q', 'Second Surgical Opinion Required'),
+  (7, 'R', 'Other or Additional Payor'),
+  (7, 'S', 'Prior Year(s) History'),
+  (7, 'T', 'Card(s) Reported Lost/Stolen'),
+  (7, 'U', 'Contact Following Entity for Eligibility or Benefit Information'),
+  (7, 'V', 'Cannot Process'),
+  (7, 'W', 'Other Source of Data'),
+  (7, 'X', 'Health Care Facility'),
+  (7, 'Y', 'Spend Down');
+-- list 9: time period qualifiers (EB06)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (9, '6', 'Hour'),
+  (9, '7', 'Day'),
+  (9, '13', '24 Hours'),
+  (9, '21', 'Years'),
+  (9, '22', 'Service Year'),
+  (9, '23', 'Calendar Year'),
+  (9, '24', 'Year to Date'),
+  (9, '25', 'Contract'),
+  (9, '26', 'Episode'),
+  (9, '27', 'Visit'),
+  (9, '28', 'Outlier'),
+  (9, '29', 'Remaining'),
+  (9, '30', 'Exceeded'),
+  (9, '31', 'Not Exceeded'),
+  (9, '32', 'Lifetime'),
+  (9, '33', 'Lifetime Remaining'),
+  (9, '34', 'Month'),
+  (9, '35', 'Week'),
+  (9, '36', 'Admission');
+-- list 10: quantity qualifiers (EB09)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (10, '8H', 'Minimum'),
+  (10, '99', 'Quantity Used'),
+  (10, 'CA', 'Covered - Actual'),
+  (10, 'CE', 'Covered - Estimated'),
+  (10, 'D3', 'Number of Co-insurance Days'),
+  (10, 'DB', 'Deductible Blood Units'),
+  (10, 'DY', 'Days'),
+  (10, 'HS', 'Hours'),
+  (10, 'LA', 'Life-time Reserve - Actual'),
+  (10, 'LE', 'Life-time Reserve - Estimated'),
+  (10, 'M2', 'Maximum'),
+  (10, 'MN', 'Month'),
+  (10, 'P6', 'Number of Services or Procedures'),
+  (10, 'QA', 'Quantity Approved'),
+  (10, 'S7', 'Age, High Value'),
+  (10, 'S8', 'Age, Low Value'),
+  (10, 'VS', 'Visits'),
+  (10, 'YY', 'Years');
+-- list 12: segment syntax error codes (AK304, IK304)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (12, '1', 'Unrecognized segment ID'),
+  (12, '2', 'Unexpected segment'),
+  (12, '3', 'Mandatory segment missing'),
+  (12, '4', 'Loop Occurs Over Maximum Times'),
+  (12, '5', 'Segment Exceeds Maximum Use'),
+  (12, '6', 'Segment Not in Defined Transaction Set'),
+  (12, '7', 'Segment Not in Proper Sequence'),
+  (12, '8', 'Segment Has Data Element Errors'),
+  (12, 'I4', 'Implementation "Not Used" Segment Present'),
+  (12, 'I6', 'Implementation Dependent Segment Missing'),
+  (12, 'I7', 'Implementation Loop Occurs Under Minimum Times'),
+  (12, 'I8', 'Implementation Segment Below Minimum Use'),
+  (12, 'I9', 'Implementation Dependent "Not Used" Segment Present');
+-- list 13: element syntax error codes (AK403, IK403)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (13, '1', 'Required Data Element Missing'),
+  (13, '2', 'Conditional Required Data Element Missing'),
+  (13, '3', 'Too Many Data Elements'),
+  (13, '4', 'Data Element Too Short'),
+  (13, '5', 'Data Element Too Long'),
+  (13, '6', 'Invalid Character In Data Element'),
+  (13, '7', 'Invalid Code Value'),
+  (13, '8', 'Invalid Date'),
+  (13, '9', 'Invalid Time'),
+  (13, '10', 'Exclusion Condition Violated'),
+  (13, '12', 'Too Many Repetitions'),
+  (13, '13', 'Too Many Components'),
+  (13, 'I6', 'Code Value Not Used in Implementation'),
+  (13, 'I9', 'Implementation Dependent Data Element Missing'),
+  (13, 'I10', 'Implementation "Not Used" Data Element Present'),
+  (13, 'I11', 'Implementation Too Few Repetitions'),
+  (13, 'I12', 'Implementation Pattern Match Failure'),
+  (13, 'I13', 'Implementation Dependent "Not Used" Data Element Present');
+-- list 14: transaction set syntax error codes (AK502, IK502)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (14, '1', 'Transaction Set Not Supported'),
+  (14, '2', 'Transaction Set Trailer Missing'),
+  (14, '3', 'Transaction Set Control Number in Header and Trailer Do Not Match'),
+  (14, '4', 'Number of Included Segments Does Not Match Actual Count'),
+  (14, '5', 'One or More Segments in Error'),
+  (14, '6', 'Missing or Invalid Transaction Set Identifier'),
+  (14, '7', 'Missing or Invalid Transaction Set Control Number'),
+  (14, '18', 'Transaction Set Not in Functional Group'),
+  (14, '19', 'Invalid Transaction Set Implementation Convention Reference'),
+  (14, '23', 'Transaction Set Control Number Not Unique within the Functional Group'),
+  (14, 'I5', 'Implementation One or More Segments in Error'),
+  (14, 'I6', 'Implementation Convention Not Supported');
+-- list 15: functional group syntax error codes (AK905)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (15, '1', 'Functional Group Not Supported'),
+  (15, '2', 'Functional Group Version Not Supported'),
+  (15, '3', 'Functional Group Trailer Missing'),
+  (15, '4', 'Group Control Number in the Functional Group Header and Trailer Do Not Agree'),
+  (15, '5', 'Number of Included Transaction Sets Does Not Match Actual Count'),
+  (15, '6', 'Group Control Number Violates Syntax'),
+  (15, '19', 'Functional Group Control Number not Unique within Interchange');
+-- list 16: in plan network indicators (EB12)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (16, 'N', 'Out of Plan-Network'),
+  (16, 'U', 'Unknown'),
+  (16, 'W', 'Not Applicable'),
+  (16, 'Y', 'In Plan-Network');
+-- list 17: entity identifier codes of benefit related entities (NM101)
+INSERT INTO EdiCodeDescriptions (CodeListID, Code, Description) VALUES
+  (17, '13', 'Contracted Service Provider'),
+  (17, '1I', 'Preferred Provider Organization (PPO)'),
+  (17, '1P', 'Provider'),
+  (17, '2B', 'Third-Party Administrator'),
+  (17, '36', 'Employer'),
+  (17, '73', 'Other Physician'),
+  (17, 'FA', 'Facility'),
+  (17, 'GP', 'Gateway Provider'),
+  (17, 'GW', 'Group'),
+  (17, 'I3', 'Independent Physicians Association (IPA)'),
+  (17, 'IL', 'Insured or Subscriber'),
+  (17, 'LR', 'Legal Representative'),
+  (17, 'P3', 'Primary Care Provider'),
+  (17, 'P4', 'Prior Insurance Carrier'),
+  (17, 'P5', 'Plan Sponsor'),
+  (17, 'PR', 'Payer'),
+  (17, 'PRP', 'Primary Payer'),
+  (17, 'SEP', 'Secondary Payer'),
+  (17, 'TTP', 'Tertiary Payer'),
+  (17, 'VER', 'Party Performing Verification'),
+  (17, 'VN', 'Vendor'),
+  (17, 'X3', 'Utilization Management Organization'),
+  (17, 'Y2', 'Managed Care Organization');
+
+-- 012_BelriBexEdi Edi270MessageData: the data of a 270 eligibility request. A patient's cases with
+-- their provider, the insurance of a case by priority (1 primary, 2 secondary, 3 tertiary) with its
+-- insured (the subscriber, a patient too), the appointments, the insurances with their payer and
+-- receiver, the providers and their eligibility enrolment with a payer (password stored encrypted
+-- for Welnenix), and the receivers (clearing houses) with their URL and login.
+CREATE TABLE EdiPatient (PatientID varchar(20), LastName varchar(40), FirstName varchar(40), MiddleName varchar(40), BirthDate datetime,
+  Sex varchar(1));
+CREATE TABLE EdiCase (PatientID varchar(20), CaseID int, ProviderCode varchar(20), FacilityCode varchar(20));
+CREATE TABLE EdiCaseInsurance (PatientID varchar(20), CaseID int, Priority int, InsuranceCode varchar(20), InsuredID varchar(20),
+  PolicyNumber varchar(30), GroupNumber varchar(30));
+CREATE TABLE EdiAppointment (AppointmentID int, PatientID varchar(20), CaseID int);
+CREATE TABLE EdiInsurance (InsuranceCode varchar(20), Name varchar(60), InsuranceCategory varchar(20), PayerID varchar(20), ReceiverID int,
+  EligibilityPasswordRequired varchar(1), EligibilityUserNameRequired varchar(1));
+CREATE TABLE EdiProvider (ProviderCode varchar(20), LastName varchar(40), FirstName varchar(40), NPI varchar(10), TaxID varchar(10));
+CREATE TABLE EdiProviderEnrollment (ProviderCode varchar(20), InsuranceCode varchar(20), UserID varchar(30), Password varchar(100));
+CREATE TABLE EdiReceiver (ReceiverID int, ReceiverCode varchar(20), Name varchar(60), ServerUrl varchar(255), HostName varchar(60),
+  LoginID varchar(30), LoginPassword varchar(100), CertificateFile varchar(255), SubmitterID varchar(15));
+-- 012 Edi270EntityFactory: the XML message templates of a payer (MessageType EDI270, TemplateType DATA
+-- or OUTPUT) and the values its data tokens take (<DataToken:TemplateField> takes the message data's
+-- DataField).
+CREATE TABLE EdiMessageTemplate (PayerID varchar(20), MessageType varchar(10), TemplateType varchar(10), Template text);
+CREATE TABLE EdiTemplateFieldMapping (PayerID varchar(20), MessageType varchar(10), TemplateField varchar(60), DataField varchar(60));
+-- 012 Edi270TransactionProcessor (kept) and Edi270MessageData (read by TransactionID): the 270
+-- transactions sent, by batch.
+CREATE TABLE EdiTransaction (TransactionID INTEGER PRIMARY KEY, BatchID int, PatientID varchar(20), PayerID varchar(20),
+  ProviderCode varchar(20), AppointmentID int, CaseID int, TransactionType varchar(10), Request text, Response text, TransactionDate datetime);

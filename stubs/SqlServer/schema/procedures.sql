@@ -17,10 +17,10 @@ FROM rul_IDSet WHERE [ID Type] = @idType AND Code = @edi_code ORDER BY ID
 GO
 
 -- 012 RulesManager.cs GetDataFromDatabase: the ID sets that fit a provider, facility and payer
--- (a blank column fits any value).
+-- (a blank column fits any value), with their identifiers for the rules (RuleIDSetCollection).
 CREATE PROCEDURE dbo.rul_GetIDCollection_ForEDI @facility varchar(20), @insuranceCategory varchar(20), @insurance varchar(20),
   @provider varchar(20) AS
-SELECT ID, [ID Type], Code, [Insurance Code], [Ins Category], [Facility Code], [Provider Code]
+SELECT ID, [ID Type], Code, [Insurance Code], [Ins Category], [Facility Code], [Provider Code], NPI, [Taxonomy Code], [Tax ID]
 FROM rul_IDSet
 WHERE ISNULL([Provider Code], '') IN ('', @provider) AND ISNULL([Facility Code], '') IN ('', @facility)
   AND ISNULL([Insurance Code], '') IN ('', @insurance) AND ISNULL([Ins Category], '') IN ('', @insuranceCategory)
@@ -40,4 +40,9 @@ CREATE PROCEDURE dbo.rul_GetAddressCollection_ForEDI @provider varchar(20), @fac
   @insurance varchar(20) AS
 SELECT AddressType, Name, Last_Name, First_Name, Middle_Name, Address_1, Address_2, City, State, Zip, Entity_Type
 FROM rul_Address WHERE OwnerCode <> '' AND OwnerCode IN (@provider, @facility, @refPhys, @insurance)
+GO
+
+-- 012 Edi271DataAccess.cs SelectEdiCodeDescriptions: every X12 code description, for the 271 formatters.
+CREATE PROCEDURE dbo.edi_SelectEdiCodeDescriptions AS
+SELECT CodeListID, Code, Description FROM EdiCodeDescriptions ORDER BY CodeListID, Code
 GO

@@ -1,9 +1,5 @@
 using System;
 using BelriBex.Shared.DataAccess;
-using Shared;
-using Extensions;
-using Records;
-using DatasetDefinition;
 
 namespace BelriBex.Edi.Edi271.DataTransformation
 {

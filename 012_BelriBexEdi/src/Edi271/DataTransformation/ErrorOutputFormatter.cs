@@ -1,8 +1,5 @@
 using System;
 using System.Text;
-using Shared;
-using Extensions;
-using Records;
 
 namespace BelriBex.Edi.Edi271.DataTransformation
 {

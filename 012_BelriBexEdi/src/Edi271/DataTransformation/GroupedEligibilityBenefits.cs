@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using Records;
 
 namespace BelriBex.Edi.Edi271.DataTransformation
 {

@@ -1,10 +1,6 @@
 using System;
 using System.Text;
 using BelriBex.Shared.DataAccess;
-using Shared;
-using Extensions;
-using Records;
-using DatasetDefinition;
 
 namespace BelriBex.Edi.Edi271.DataTransformation
 {
