@@ -161,7 +161,7 @@ namespace BelriBex.ClaimsManagement
         {
             MethodName = "GetAuthenticationStatus";
             // -1 is a sentinel, not a named status. If GetServiceApproval hands it back, it
-            // becomes UNAUTHORIZED.
+            // becomes EDI_SAS_NOT_ENROLLED (0, not authenticated).
             ServiceApprovalStatus returnVal = (ServiceApprovalStatus)(-1);
             // Stays -1 only when the call throws. The caller then reads the details through
             // HasError and Error.
@@ -174,7 +174,7 @@ namespace BelriBex.ClaimsManagement
                 returnVal = WebTasks.GetServiceApproval(BelriBexInitializer.GetInitializer().PracticeTaxId, true, this._productType);
 
                 if (returnVal == (ServiceApprovalStatus)(-1))
-                    returnVal = ServiceApprovalStatus.UNAUTHORIZED;
+                    returnVal = ServiceApprovalStatus.EDI_SAS_NOT_ENROLLED;
 
                 retVal = (Int32)returnVal;
             }

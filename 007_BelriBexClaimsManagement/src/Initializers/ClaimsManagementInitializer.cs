@@ -118,11 +118,11 @@ namespace BelriBex.ClaimsManagement.Initializers
         [ComVisible(false)]
         public void CopyTo(ref ClaimsManagementInitializer init)
         {
-            // A null target gets a new instance, whose constructor resets the shared settings. An
-            // existing target is reused.
+            // A null target gets a new instance, whose constructor is given the shared settings as
+            // they are, so they keep their values. An existing target is reused.
             if (init == null)
             {
-                init = new ClaimsManagementInitializer();
+                init = new ClaimsManagementInitializer(BelriBexInitializer.GetInitializer().ApplicationID, BelriBexInitializer.GetInitializer().PracticeTaxId);
             }
             init.PracticeTaxID = this.PracticeTaxID;
         }

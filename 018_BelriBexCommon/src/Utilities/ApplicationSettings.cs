@@ -686,6 +686,12 @@ namespace BelriBex.Common.Utilities
         }
 
         /// <summary>
+        /// The service-approval web service (BelriBex.Shared.Web WebTasks.GetServiceApproval); by
+        /// default the stand-in stubs/ServiceApproval on this machine.
+        /// </summary>
+        public String ServiceApprovalWebService { get; set; } = "http://127.0.0.1:14390/";
+
+        /// <summary>
         /// The value of the failure daily.
         /// </summary>
         public DateTime FailDaily
