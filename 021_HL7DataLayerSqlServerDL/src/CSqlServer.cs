@@ -3,16 +3,12 @@ using System.Text;
 using System.Data.SqlClient;
 using System.ComponentModel;
 using System.Collections;
-using HL7.BelriBex.Common;
-using HL7.BelriBex.Common.DataSets.LineItemDB;
-using HL7.BelriBex.Common.DataSets.PracticeDB;
-using HL7.BelriBex.Common.DataSets.SharedDb;
-using HL7.BelriBex.Common.Logging;
-using HL7.BelriBex.Common.PatientDemographics;
-using HL7.BelriBex.Common.HL7;
-using HL7.BelriBex.Common.HL7.Segment;
-using HL7.BelriBex.Common.HL7.Field;
-using HL7.BelriBex.Common.Utilities;
+using BelriBex.Common;
+using static BelriBex.Common.DataSets.SharedDb;
+using BelriBex.Common.Logging;
+using BelriBex.Common.HL7;
+using BelriBex.Common.HL7.SegmentParsers;
+using BelriBex.Common.Utilities;
 
 using System.Xml.Serialization;
 using System.IO.Ports;
@@ -588,7 +584,7 @@ namespace HL7.DataLayer.SqlServerDL
             // Billing.
             values.Append("0, ");
             // Check for CS Mapping
-            if (ConnectionType == eTargetSystem.CORE && EnableMapping != null && EnableMapping != null && EnableMapping == true)
+            if (ConnectionType == eTargetSystem.PracticePartner && EnableMapping != null && EnableMapping != null && EnableMapping == true)
             {
                 //Smac them since we need to set the Provider Values
                 if (EnableMapping.Value && ApplicationSettings.appSettings().SyncLibraries)
@@ -596,9 +592,9 @@ namespace HL7.DataLayer.SqlServerDL
                     // Both tables are reloaded on every post and kept on the instance, so they
                     // replace whatever was loaded before.
                     this.SmackSettings = CSharedData.GetSharedData().GetSmackSettings(eLibraries.Provider);
-                    this.smackedValues = CSharedData.GetSharedData().GetSmackValue(eLibraries.Provider, EProducts.Practice);
+                    this.smackedValues = CSharedData.GetSharedData().GetSmackValue(eLibraries.Provider, EProducts.WELNENIX);
 
-                    Smacker.SmackLibrary(ref PostData.szProvider, ref this.smackedValues, this.SmackSettings, EProducts.Practice, inbound: false, reverse: true);
+                    Smacker.SmackLibrary(ref PostData.szProvider, ref this.smackedValues, this.SmackSettings, EProducts.WELNENIX, forceSmack: false, fromEMRtoPM: true);
                 }
             }
             // Provider.

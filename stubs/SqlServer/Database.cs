@@ -249,6 +249,7 @@ namespace SqlServerStandIn
                 return m.Groups[1].Value.Contains(".") ? new SqlError(4104, $"The multi-part identifier \"{m.Groups[1].Value}\" could not be bound.")
                     : new SqlError(207, $"Invalid column name '{m.Groups[1].Value}'.");
             if ((m = Regex.Match(msg, "near \"(.*)\": syntax error")).Success) return new SqlError(102, $"Incorrect syntax near '{m.Groups[1].Value}'.", 15);
+            if ((m = Regex.Match(msg, @"table (\S+) already exists")).Success) return new SqlError(2714, $"There is already an object named '{m.Groups[1].Value.Trim('"', '[', ']')}' in the database.");
             if (msg.Contains("UNIQUE constraint failed")) return new SqlError(2627, "Violation of PRIMARY KEY or UNIQUE KEY constraint. " + msg, 14);
             if (msg.Contains("NOT NULL constraint failed")) return new SqlError(515, "Cannot insert the value NULL into a column that does not allow nulls. " + msg);
             return new SqlError(50000, msg);

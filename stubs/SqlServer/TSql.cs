@@ -1,8 +1,9 @@
 // Stand-in for Microsoft SQL Server: turns the T-SQL this program sends into SQLite SQL. Only what
 // the program's SQL uses and SQLite lacks is rewritten. This part does what is T-SQL's own:
 // WITH (NOLOCK), dbo. and database.dbo.table names, LEFT/RIGHT, CONVERT(type, value, style),
-// string + and TRUNCATE TABLE; then the Advantage stand-in's SqlRewriter (shared, linked into this
-// project) does what both dialects need: TOP n, ISNULL, NEWID() and the @parameters.
+// string +, TRUNCATE TABLE, SCOPE_IDENTITY() and IDENTITY columns; then the Advantage stand-in's
+// SqlRewriter (shared, linked into this project) does what both dialects need: TOP n, ISNULL,
+// NEWID() and the @parameters.
 // [Bracketed names], CAST, RTRIM, NULLIF, LIKE and the rest are SQLite's own.
 using System;
 using System.Collections.Generic;
@@ -91,6 +92,18 @@ namespace SqlServerStandIn
                 {
                     t[i] = new Token(TokenKind.Word, "DELETE");
                     t[i + 1] = new Token(TokenKind.Word, "FROM");
+                }
+                // SCOPE_IDENTITY(): the number the connection's last INSERT gave its identity column
+                else if (Is(t[i], "SCOPE_IDENTITY") && Op(At(t, i + 1), "(") && Op(At(t, i + 2), ")"))
+                    t[i] = new Token(TokenKind.Word, "last_insert_rowid");
+                // column int IDENTITY(seed, step): SQLite numbers an INTEGER PRIMARY KEY column itself
+                else if (Is(t[i], "IDENTITY") && Op(At(t, i + 1), "(") && i > 0)
+                {
+                    int close = i + 1;
+                    while (close < t.Count && !Op(t[close], ")")) close++;
+                    t.RemoveRange(i, close - i + 1);
+                    t[i - 1] = new Token(TokenKind.Word, "INTEGER");
+                    i--;
                 }
             }
             for (int i = 0; i < t.Count; i++)

@@ -142,10 +142,14 @@ CREATE TABLE FeeScheduleDetail (FeeScheduleDetail_FeeScheduleTypeID varchar(20),
   FeeScheduleDetail_CarrierCode varchar(10), FeeScheduleDetail_ModCode1 varchar(2), FeeScheduleDetail_ModCode2 varchar(2),
   FeeScheduleDetail_ModCode3 varchar(2), FeeScheduleDetail_ModCode4 varchar(2));
 
--- 021_HL7DataLayerSqlServerDL CSqlServer.cs
-CREATE TABLE HL7Trigger (ID varchar(36), CharID varchar(50), IntID int, Status int, TableType int, CreateDt datetime);
-CREATE TABLE HL7Messages (MessageDataID varchar(36), TriggerID varchar(36), Direction int, Status int, [Connection] varchar(50), xFerDate datetime);
-CREATE TABLE HL7MessageData (ID varchar(36));
+-- 021_HL7DataLayerSqlServerDL CSqlServer.cs, CSqlServer.2.cs (the columns of CTrigger, CMessage and
+-- CMessageData; message IDs are given by the database)
+CREATE TABLE HL7Trigger (ID varchar(36), CharID varchar(50), IntID int, Status int, TableType int, CreateDt datetime,
+  LastProcessedDt datetime, CaseID int, ErrorMsg varchar(255), HL7MsgType int, EventType int, MergeSequence int, MergeReference varchar(50),
+  UserCode varchar(20), ProviderCode varchar(20), DiagnosisCode varchar(20), ProcedureCode varchar(20), FacilityCode varchar(20), CreatedBy int);
+CREATE TABLE HL7Messages (ID INTEGER PRIMARY KEY, MessageDataID varchar(36), TriggerID varchar(36), Direction int, Status int, [Connection] varchar(50),
+  xFerDate datetime, xFerCount int, AptRepeatDate datetime, [Ignore] tinyint, ErrorMsg varchar(255), EvtCode int, EvtDate datetime);
+CREATE TABLE HL7MessageData (ID varchar(36), CompressedMessageData text);
 CREATE TABLE [Pending Transaction] ([Unique ID] uniqueidentifier, Post bit, [Transaction Status] int, [Chart Number] varchar(20), Billing int,
   Provider varchar(20), [Date From] datetime, [Transaction Code] varchar(20), [Modifier 1] varchar(2), [Modifier 2] varchar(2), [Modifier 3] varchar(2),
   [Modifier 4] varchar(2), Units float, [Procedure Order] int, [Last Name] varchar(40), [First Name] varchar(40), [Birth Date] datetime,
@@ -154,6 +158,28 @@ CREATE TABLE [Pending Transaction] ([Unique ID] uniqueidentifier, Post bit, [Tra
   [Diagnosis 1] varchar(10), [Diagnosis 2] varchar(10), [Diagnosis 3] varchar(10), [Diagnosis 4] varchar(10), [Diagnosis 5] varchar(10),
   [Diagnosis 6] varchar(10), [Diagnosis 7] varchar(10), [Diagnosis 8] varchar(10), [Diagnosis 9] varchar(10), [Diagnosis 10] varchar(10),
   [Diagnosis 11] varchar(10), [Diagnosis 12] varchar(10));
+-- 021 CSqlServer.2.cs: the shared database's HL7 tables. HL7Cons: the HL7 connections (CConnectionInfo kept
+-- as XML in ConnectionData, with the columns they are looked up by) and each one's last activity;
+-- HL7Smack: the values of a library (Provider, Facility, Procedure, Diagnosis) mapped to the EMR's;
+-- HL7SmackSettings: each library's field size in the EMR and in the core products.
+CREATE TABLE HL7Cons (ConnectionID INTEGER PRIMARY KEY, ConnectionName varchar(50), [Database] varchar(128), Server varchar(128),
+  PracticeID varchar(50), TargetOutputPort int, UpdateDt datetime, LastActivity datetime, MessageCount int, ConnectionData text);
+CREATE TABLE HL7Smack (Library varchar(20), CoreValue varchar(50), EMRValue varchar(50));
+CREATE TABLE HL7SmackSettings (Library varchar(20), PracticePartnerSize int, WelnenixSize int, MedisoftSize int);
+-- 021 CSqlServer.2.cs, CScheduling.cs: what the HL7 service reads of the practice: patients (Patient
+-- above, with the date a patient last changed), appointments (Status an eStatus value; those a
+-- repeating appointment made carry its Repeat ID), repeating appointments, and the libraries.
+ALTER TABLE Patient ADD COLUMN [Date Modified] datetime;
+CREATE TABLE [Scheduled Appointment] ([Appointment ID] int, [Chart Number] varchar(20), [Case ID] int, [Start Time] datetime, Status int,
+  [Repeat ID] int);
+CREATE TABLE [Repeating Appointment] ([Repeat ID] int, [Chart Number] varchar(20), [Start Date] datetime, [End Date] datetime,
+  Frequency varchar(20), Interval int, [Date Modified] datetime);
+CREATE TABLE Provider (Code varchar(20), [First Name] varchar(40), [Middle Name] varchar(40), [Last Name] varchar(40));
+CREATE TABLE [Procedure Code] (Code varchar(20), Description varchar(100));
+CREATE TABLE [Diagnosis Code] (Code varchar(20), Description varchar(100));
+CREATE TABLE Facility (Code varchar(20), Name varchar(60), Status varchar(10), [Address 1] varchar(60), [Address 2] varchar(60),
+  City varchar(40), State varchar(2), Zip varchar(10), Phone varchar(20), [Alt Phone] varchar(20), Fax varchar(20), Email varchar(60),
+  [Contact First Name] varchar(40), [Contact Last Name] varchar(40), [Contact Middle Initial] varchar(5), NPI varchar(10), Type int);
 
 -- 012_BelriBexEdi RulesManager.cs: what the rul_* procedures of procedures.sql read (columns as the callers read them)
 CREATE TABLE rul_IDSet (ID INTEGER PRIMARY KEY, [ID Type] int, Code varchar(30), [Insurance Code] varchar(20), [Ins Category] varchar(20),
