@@ -2885,6 +2885,11 @@ namespace AxCommStudio {
             catch (global::System.Exception ) {
             }
         }
+
+        // Mono's AxHost never creates the control (its CreateHandle throws off Windows): the stand-in is created here, advised to the multicaster.
+        protected override void CreateHandle() {
+            if (ocx == null) ocx = new CommStudio.SaxComm(eventMulticaster = new AxSaxCommEventMulticaster(this));
+        }
         
         /// <summary>
         /// OnReceive
