@@ -14,7 +14,7 @@ Public Class PayerEdits
                      "isnull(common,0) as common, " & _
                      "isnull(custom,0) as custom, isnull(UserRuleId,'') as UserRuleId, " & _
 "isnull(ValidateDiag,0) as ValidateDiag, isnull(ValidateProc,0) as ValidateProc from insur " & _
-                     "where hidden=0 and carid in "
+                     "where hidden=0 "
 
     Private mSQLpmsins As String = "SELECT PayerID as carid, PAYERNAME as insName, PayerID as LocPayerID " & _
                     "from PMS$.dbo.payers "
@@ -179,8 +179,8 @@ Public Class PayerEdits
         Dim result As Boolean = False
         If cmd.Parameters.Count = 0 Then
             cmd.CommandType = CommandType.Text
-            cmd.CommandText = "SELECT Globally.Code FROM Globally " & _
-            "WHERE Globally.Code = ?"
+            cmd.CommandText = "SELECT Insur.CarId FROM Insur " & _
+            "WHERE Insur.CarId = ?"
             cmd.Parameters.Add("?", DbType.String)
         End If
         cmd.Parameters(0).Value = sCode
@@ -207,7 +207,7 @@ Public Class PayerEdits
                                        "Insur.CCI = ?, " & _
                                        "Insur.Common = ?, " & _
                                        "Insur.Custom = ?, " & _
-                                       "Insur.UserRuleId = ?, " & _
+                                       "Insur.UserRuleId = ? " & _
                                        "WHERE Insur.CarId = ?"
             cmd.CommandType = CommandType.Text
             cmd.CommandText = strSQL
@@ -220,6 +220,7 @@ Public Class PayerEdits
             cmd.Parameters.Add("?", DbType.Boolean)
             cmd.Parameters.Add("?", DbType.Boolean)
             cmd.Parameters.Add("?", DbType.String)
+            cmd.Parameters.Add("?", DbType.String)
         End If
         cmd.Parameters(0).Value = item.Code
         cmd.Parameters(1).Value = item.UseMCD
@@ -230,6 +231,7 @@ Public Class PayerEdits
         cmd.Parameters(6).Value = item.UseCommon
         cmd.Parameters(7).Value = item.UseCustom
         cmd.Parameters(8).Value = item.UserRule.ToString
+        cmd.Parameters(9).Value = item.Code
 
         cmd.ExecuteNonQuery()
 
@@ -245,6 +247,7 @@ Public Class PayerEdits
             cmd.CommandType = CommandType.Text
             cmd.CommandText = strSQL
             cmd.Parameters.Add("?", DbType.String)
+            cmd.Parameters.Add("?", DbType.String)
             cmd.Parameters.Add("?", DbType.Boolean)
             cmd.Parameters.Add("?", DbType.Boolean)
             cmd.Parameters.Add("?", DbType.Boolean)
@@ -255,14 +258,15 @@ Public Class PayerEdits
             cmd.Parameters.Add("?", DbType.String)
         End If
         cmd.Parameters(0).Value = item.Code
-        cmd.Parameters(1).Value = item.UseMCD
-        cmd.Parameters(2).Value = item.ValidateProcs
-        cmd.Parameters(3).Value = item.ValidateDiags
-        cmd.Parameters(4).Value = item.UseGlobals
-        cmd.Parameters(5).Value = item.UseCCI
-        cmd.Parameters(6).Value = item.UseCommon
-        cmd.Parameters(7).Value = item.UseCustom
-        cmd.Parameters(8).Value = item.UserRule.ToString
+        cmd.Parameters(1).Value = item.Code
+        cmd.Parameters(2).Value = item.UseMCD
+        cmd.Parameters(3).Value = item.ValidateProcs
+        cmd.Parameters(4).Value = item.ValidateDiags
+        cmd.Parameters(5).Value = item.UseGlobals
+        cmd.Parameters(6).Value = item.UseCCI
+        cmd.Parameters(7).Value = item.UseCommon
+        cmd.Parameters(8).Value = item.UseCustom
+        cmd.Parameters(9).Value = item.UserRule.ToString
 
         cmd.ExecuteNonQuery()
 

@@ -89,10 +89,10 @@ Public Class PMSPractice
         Dim connectionValid As Boolean = False
         Using Connection As New SqlConnection(CSBuilder.ConnectionString)
             Connection.Open()
-            Dim tables As System.Data.DataTable = Connection.GetSchema("Catalogs")
+            Dim tables As System.Data.DataTable = Connection.GetSchema("Databases")
             Connection.Close()
             For Each row As System.Data.DataRow In tables.Rows
-                If CStr(row("Catalog_Name")) = DataSetName Then
+                If CStr(row("database_name")) = DataSetName Then
                     connectionValid = True
                     Exit For
                 End If

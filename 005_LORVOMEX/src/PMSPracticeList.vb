@@ -71,12 +71,12 @@ Public Class PMSPracticeList
                 SharedConnection.Open()
                 ' The catalog table is already in memory, so the connection can close before the
                 ' loop.
-                Dim tables As System.Data.DataTable = SharedConnection.GetSchema("Catalogs")
+                Dim tables As System.Data.DataTable = SharedConnection.GetSchema("Databases")
                 SharedConnection.Close()
                 For Each row As System.Data.DataRow In tables.Rows
                     ' These comparisons ignore case. To hide another database, add one more
                     ' AndAlso clause.
-                    DataSetName = CStr(row("Catalog_Name"))
+                    DataSetName = CStr(row("database_name"))
                     'ignore the sql system databases
                     If String.Compare(DataSetName, "master", True) <> 0 _
                         AndAlso String.Compare(DataSetName, "tempdb", True) <> 0 _

@@ -255,6 +255,13 @@ Imports CMLibrary.Hints
         cmd.Parameters(8).Value = item.UserRule.ToString
         cmd.Parameters(9).Value = item.EligibilityReceiver
         cmd.ExecuteNonQuery()
+        ' The payer's row of the CM database's Insurance table, through which the fetch's second
+        ' pass reads the new 'ELIG' row.
+        Using ins As Advantage.Data.Provider.AdsCommand = CMLibrary.Declares.db.CMConnection.CreateCommand
+            ins.CommandText = "INSERT INTO Insurance (InsuranceCode) VALUES (@Code)"
+            ins.Parameters.Add("@Code", item.Code)
+            ins.ExecuteNonQuery()
+        End Using
 
     End Sub
 

@@ -61,8 +61,8 @@ Imports CMLibrary.Hints
 #Region " Data Access "
 
     ''' <summary>
-    ''' The LEFT JOIN keeps payers that have no InsuranceAddress row. Their address columns come
-    ''' back null.
+    ''' The LEFT JOINs keep payers that have no InsuranceAddress or InsurancePayerCommunication row.
+    ''' Their address and edit columns come back null.
     ''' </summary>
     Private mSQLString As String = "SELECT Insurance.InsuranceCode AS Code, " & _
                                         "Insurance.InsuranceName AS Name, " & _
@@ -79,7 +79,8 @@ Imports CMLibrary.Hints
                                         "InsurancePayerCommunication.ValidateProcs, InsurancePayerCommunication.ValidateDiags, " & _
                                         "InsurancePayerCommunication.UseGlobals " & _
                                   "FROM Insurance " & _
-                                  "LEFT JOIN InsuranceAddress ON Insurance.InsuranceCode = InsuranceAddress.InsuranceCode "
+                                  "LEFT JOIN InsuranceAddress ON Insurance.InsuranceCode = InsuranceAddress.InsuranceCode " & _
+                                  "LEFT JOIN InsurancePayerCommunication ON Insurance.InsuranceCode = InsurancePayerCommunication.InsuranceCode "
     ''' <summary>
     ''' Appended after any WHERE clause, so every branch returns rows sorted by InsuranceName.
     ''' </summary>

@@ -4,7 +4,8 @@ Imports CMLibrary
 ''' Setup > Practice: the definition of the current practice as the CM database list holds it (its
 ''' name, its PMS ID, which is the catalog of its practice database, and the SQL Server and SA
 ''' password of that database), in one row. On opening it looks the practice database up on that
-''' server (PMSPractice) and tells the result, or the error, in the status line.
+''' server (PMSPractice) and tells the result, or the error, in the status line; beside the row, it
+''' lists the practice databases on the server.
 ''' </summary>
 Public Class PracticeEditor
     Inherits EditorPart
@@ -19,7 +20,12 @@ Public Class PracticeEditor
         AddColumn("PMSPassword", "SA password")
         Source.DataSource = New List(Of CMPractice) From {Declares.practice}
         FindDatabase()
+        Controls.Add(mDatabases)
+        mDatabases.DataSource = PMSPracticeList.GetList("")
     End Sub
+
+    ''' <summary>The practice databases on the server (PMSPracticeList), beside the practice.</summary>
+    Private ReadOnly mDatabases As New ListBox With {.Name = "Databases", .Dock = DockStyle.Right, .Width = 200, .DisplayMember = "DataSetName"}
 
     Private Sub AddColumn(ByVal propertyName As String, ByVal caption As String)
         Grid.Columns.Add(New DataGridViewTextBoxColumn With {.Name = propertyName, .DataPropertyName = propertyName, .HeaderText = caption})

@@ -174,7 +174,7 @@ Public Class SmartScreen
     Public Shared Sub Save(ByVal screen As SmartScreen)
         Using cmINSERT As New SqlClient.SqlCommand
             cmINSERT.Connection = New SqlClient.SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
-            cmINSERT.CommandType = CommandType.Text
+            cmINSERT.CommandType = CommandType.StoredProcedure
 
             Dim cmCHECK As New SqlClient.SqlCommand
             cmCHECK.Connection = New SqlClient.SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)

@@ -29,12 +29,16 @@ Partial Public Class Database
 
     ''' <summary>
     ''' "name type" or "name type(size)" for a row of a schema's Columns table (COLUMN_NAME,
-    ''' TYPE_NAME, COLUMN_SIZE), as CREATE TABLE, ADD COLUMN and ALTER COLUMN take it.
+    ''' TYPE_NAME, COLUMN_SIZE, and a default where the row has a COLUMN_DEF), as CREATE TABLE, ADD
+    ''' COLUMN and ALTER COLUMN take it.
     ''' </summary>
     Private Shared Function ColumnDefinition(ByVal column As DataRow) As String
         Dim size As String = ""
         If column.Table.Columns.Contains("COLUMN_SIZE") Then size = column("COLUMN_SIZE").ToString.Trim
-        Return column("COLUMN_NAME").ToString & " " & column("TYPE_NAME").ToString & If(size = "" OrElse size = "0", "", "(" & size & ")")
+        Dim def As String = ""
+        If column.Table.Columns.Contains("COLUMN_DEF") Then def = column("COLUMN_DEF").ToString.Trim
+        Return column("COLUMN_NAME").ToString & " " & column("TYPE_NAME").ToString & If(size = "" OrElse size = "0", "", "(" & size & ")") &
+            If(def = "", "", " DEFAULT " & def)
     End Function
 
 End Class

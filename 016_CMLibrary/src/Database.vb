@@ -569,6 +569,11 @@ Partial Public Class Database
             mPracticeConnectionString = cs.ConnectionString
         End If
         mSharedConnectionString = myPMS.CommandInterpreter.SharedConnectionString
+        ' Nor a shared connection: it is that server's, where the practice databases are listed.
+        If mSharedConnectionString = "" AndAlso practice IsNot Nothing AndAlso practice.PMSServerName <> "" Then
+            mSharedConnectionString = (New SqlClient.SqlConnectionStringBuilder With {.DataSource = practice.PMSServerName, .UserID = "SA",
+                .Password = practice.PMSPassword}).ConnectionString
+        End If
         Return True
     End Function
 

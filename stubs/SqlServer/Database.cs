@@ -1,6 +1,7 @@
 // Stand-in for Microsoft SQL Server: one database of the server, kept in the SQLite file
 // <data folder>/<name>.db through Mono.Data.Sqlite. A new file gets schema/practice.sql. Runs
-// T-SQL batches, sp_executesql calls and the stored procedures of schema/procedures.sql.
+// T-SQL batches, sp_executesql calls and the stored procedures of schema/procedures.sql; the
+// server's list of databases (sysdatabases) is the data folder's files.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -107,9 +108,12 @@ namespace SqlServerStandIn
                 Execute(st, args, w);
             else if (st.Verb == "DBCC" || st.Verb == "ALTER" && TSql.Is(t[1], "INDEX") || st.Sql == "")
                 w.Done(done, Tds.More, 0, 0); // index upkeep: nothing to do in SQLite
+            else if (st.Verb == "IF")
+                If(t, args, w, done);
             else
             {
                 foreach (string db in st.Databases) Attach(db);
+                if (t.Any(x => TSql.Name(x).Equals("sysdatabases", StringComparison.OrdinalIgnoreCase))) Catalogs();
                 using (var cmd = new SqliteCommand(st.Sql, con))
                 {
                     for (int i = 0; i < st.Slots.Count; i++)
@@ -126,6 +130,48 @@ namespace SqlServerStandIn
                     }
                 }
             }
+        }
+
+        /// <summary>
+        /// IF OBJECT_ID('name') IS [NOT] NULL statement [ELSE statement]: the one form of IF the
+        /// program's SQL takes (SqlClient's GetSchema("Databases") sends it).
+        /// </summary>
+        void If(List<Token> t, IDictionary<string, object> args, TdsWriter w, byte done)
+        {
+            int isAt = t.FindIndex(x => TSql.Is(x, "IS")), elseAt = t.FindIndex(x => TSql.Is(x, "ELSE"));
+            if (isAt != 5 || !TSql.Is(t[1], "OBJECT_ID") || t[3].Kind != TokenKind.Str)
+                throw new SqlError(102, "Incorrect syntax near 'IF'.", 15);
+            bool not = TSql.Is(t[6], "NOT");
+            string name = t[3].Text.Trim('\'').Split('.').Last();
+            bool exists = name.Equals("sysdatabases", StringComparison.OrdinalIgnoreCase);
+            using (var cmd = new SqliteCommand("SELECT count(*) FROM sqlite_master WHERE name = @n", con))
+            {
+                cmd.Parameters.Add(new SqliteParameter("@n", name));
+                exists |= Convert.ToInt64(cmd.ExecuteScalar()) > 0;
+            }
+            int end = elseAt < 0 ? t.Count : elseAt;
+            List<Token> branch = exists == not ? t.GetRange(isAt + (not ? 3 : 2), end - isAt - (not ? 3 : 2))
+                : elseAt < 0 ? null : t.GetRange(elseAt + 1, t.Count - elseAt - 1);
+            if (branch == null) w.Done(done, Tds.More, 0, 0);
+            else RunStatement(TSql.Rewrite(branch, Name), args, w, done, false);
+        }
+
+        /// <summary>
+        /// sysdatabases (master..sysdatabases): the databases of the data folder, in a temporary
+        /// table filled again before each statement that reads it.
+        /// </summary>
+        void Catalogs()
+        {
+            Exec(con, "CREATE TEMP TABLE IF NOT EXISTS sysdatabases (name varchar(128) COLLATE NOCASE, dbid smallint, crdate datetime); DELETE FROM temp.sysdatabases");
+            var files = Directory.GetFiles(folder, "*.db").OrderBy(f => f, StringComparer.OrdinalIgnoreCase).ToList();
+            for (int i = 0; i < files.Count; i++)
+                using (var cmd = new SqliteCommand("INSERT INTO temp.sysdatabases VALUES (@n, @i, @d)", con))
+                {
+                    cmd.Parameters.Add(new SqliteParameter("@n", Path.GetFileNameWithoutExtension(files[i])));
+                    cmd.Parameters.Add(new SqliteParameter("@i", i + 1));
+                    cmd.Parameters.Add(new SqliteParameter("@d", ToSqlite(File.GetCreationTime(files[i]))));
+                    cmd.ExecuteNonQuery();
+                }
         }
 
         static object Value(Slot slot, IDictionary<string, object> args)
@@ -189,7 +235,13 @@ namespace SqlServerStandIn
                     : args.TryGetValue(x.Text.Substring(1).ToLowerInvariant(), out object pv) ? pv : throw new SqlError(137, $"Must declare the scalar variable \"{x.Text}\".", 15);
                 if (key == null) position.Add(v); else values[key] = v;
             }
-            CallProcedure(name, values, position, w);
+            if (name.Split('.').Last().Equals("sp_executesql", StringComparison.OrdinalIgnoreCase))
+            {
+                if (!Run((string)position[0], values, w, true)) throw new ProcedureFailed();
+                w.ReturnStatus(0);
+            }
+            else
+                CallProcedure(name, values, position, w);
             w.Done(Tds.DoneProc, Tds.More, 0, 0);
         }
 

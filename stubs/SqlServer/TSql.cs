@@ -67,7 +67,8 @@ namespace SqlServerStandIn
                 {
                     string db = Name(t[i]);
                     t.RemoveRange(i, Op(t[i + 2], ".") ? 3 : 4);
-                    if (!string.Equals(db, currentDb, StringComparison.OrdinalIgnoreCase))
+                    // master..sysdatabases is the server's catalog, which each connection keeps (Database.Catalogs)
+                    if (!string.Equals(db, currentDb, StringComparison.OrdinalIgnoreCase) && !string.Equals(db, "master", StringComparison.OrdinalIgnoreCase))
                     {
                         t.Insert(i, new Token(TokenKind.Quoted, "\"" + db + "\""));
                         t.Insert(i + 1, new Token(TokenKind.Op, "."));

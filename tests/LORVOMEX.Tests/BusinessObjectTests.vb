@@ -36,8 +36,7 @@ Public Class BusinessObjectTests
 
         list(0).EligibilityReceiver = "RCV2"
         list.Save()
-        Assert.Equal("RCV2", CMEnvironment.Scalar(Declares.db.CMConnection,
-            "SELECT PayerCommunication FROM InsurancePayerCommunication WHERE PayerTypeCode = 'ELIG' AND InsuranceCode = 'ACME'").ToString.Trim)
+        Assert.Equal("RCV2", LORVOMEX.PayerEligibility.GetPayerEligibility("ACME").EligibilityReceiver)
     End Sub
 
     <Fact>

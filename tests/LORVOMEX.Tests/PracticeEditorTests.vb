@@ -30,7 +30,7 @@ Public Class PracticeEditorTests
     End Sub
 
     <Fact>
-    Public Sub ThePracticeServerIsSavedInTheCMDatabaseList()
+    Public Sub ThePracticeServerIsSavedAndItsPracticeDatabasesListed()
         Using form As New Form, editor As New LORVOMEX.PracticeEditor
             form.Controls.Add(editor)
             form.Show()
@@ -39,10 +39,25 @@ Public Class PracticeEditorTests
             Assert.False(CType(editor, PMS.IPracticeEditor).IsDirty)
         End Using
         Assert.Equal(mServer, Listed("PM_ServerName", "Practice_Code = '" & mPractice.Id.ToString & "'"))
-        ' On that server, the given PMSPractice lists the catalogs with GetSchema("Catalogs"), which SqlClient lacks.
-        Using editor As New LORVOMEX.PracticeEditor
-            Assert.Contains("Catalogs", editor.Controls.OfType(Of Label).Single.Text)
+        ' With no command line, the practice databases are listed on that server: the practice's own
+        ' (its PMS ID) and the tests' catalog.
+        Using cn As New SqlConnection(New SqlConnectionStringBuilder(PracticeData.Practice) With {.InitialCatalog = mPractice.PMSID}.ConnectionString)
+            cn.Open()
         End Using
+        Dim pms As PMS.IPMS = Declares.myPMS
+        Declares.myPMS = CMEnvironment.PmsWithConnections("", "")
+        Try
+            Using form As New Form, editor As New LORVOMEX.PracticeEditor
+                form.Controls.Add(editor)
+                form.Show()
+                Assert.Equal("Practice database " & mPractice.PMSID & " on " & mServer, editor.Controls.OfType(Of Label).Single.Text)
+                Dim listed As String() = editor.Controls.OfType(Of ListBox).Single.Items.Cast(Of LORVOMEX.PMSPractice).Select(Function(p) p.DataSetName).ToArray
+                Assert.Contains(mPractice.PMSID, listed)
+                Assert.Contains(New SqlConnectionStringBuilder(PracticeData.Practice).InitialCatalog, listed)
+            End Using
+        Finally
+            Declares.myPMS = pms
+        End Try
     End Sub
 
     <Fact>

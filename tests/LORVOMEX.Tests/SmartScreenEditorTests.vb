@@ -58,7 +58,7 @@ Public Class SmartScreenEditorTests
     End Sub
 
     <Fact>
-    Public Sub FieldsExportedFromOneScreenAreImportedIntoAnotherButNotSaved()
+    Public Sub FieldsExportedFromOneScreenAreImportedIntoAnotherAndSaved()
         Tick(1)
         mEditor.ExportTo(mFile)
         mEditor.Controls.OfType(Of ComboBox).Single.SelectedIndex = 1
@@ -67,12 +67,14 @@ Public Class SmartScreenEditorTests
         Assert.Equal({"Employer"}, FieldNames)
         Assert.True(mEditor.IsDirty)
 
-        ' The given insert (dbo.sp_InsertScreenFields as command text) reaches the procedure without its parameters.
-        Dim shown As List(Of String) = Answering(Sub() mEditor.Save())
-        Assert.Single(shown)
-        Assert.StartsWith("Not saved: Procedure or function 'sp_InsertScreenFields' expects parameter '@ScreenID', which was not supplied.", Status)
-        Assert.Equal(0, CInt(PracticeData.Scalar("SELECT COUNT(*) FROM ScreenFields WHERE ScreenID = 2")))
-        Assert.True(mEditor.IsDirty)
+        CMEnvironment.Quietly(Sub() mEditor.Save())
+        Assert.False(mEditor.IsDirty)
+        ' Through dbo.sp_InsertScreenFields; field 11 is screen 1's, so the imported one gets 12.
+        Assert.Equal("12", PracticeData.Scalar("SELECT group_concat(FieldID) FROM ScreenFields WHERE ScreenID = 2").ToString)
+        Dim again As New LORVOMEX.SmartScreenEditor
+        mForm.Controls.Add(again)
+        again.Controls.OfType(Of ComboBox).Single.SelectedIndex = 1
+        Assert.Equal({"Employer"}, again.Controls.OfType(Of DataGridView).Single.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("Name").Value)))
     End Sub
 
     <Fact>
@@ -85,22 +87,6 @@ Public Class SmartScreenEditorTests
         Assert.Equal({"Nickname", "Employer"}, FieldNames)
         Assert.False(mEditor.IsDirty)
     End Sub
-
-    ''' <summary>Runs a job, closing the message boxes it shows; returns their texts.</summary>
-    Private Shared Function Answering(ByVal job As Action) As List(Of String)
-        Dim shown As New List(Of String)
-        Using timer As New Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                           shown.Add(f.Text)
-                                           f.Close()
-                                       Next
-                                   End Sub
-            timer.Start()
-            job()
-        End Using
-        Return shown
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         mForm.Dispose()
