@@ -77,7 +77,7 @@ Public Class ClaimServiceDetails
 
             Dim crit As Criteria = CType(criteria, Criteria)
             'Text Sql
-            sqlCmd.CommandText = mSQLString & " WHERE ePro_Obdetail.ClaimServiceNumber = " & "(SELECT ClaimServiceNumber FROM vw_OBTreeHeader WHERE vw_OBTreeHeader.OWnerID = @OWnerID )" & mSQLOrderBy
+            sqlCmd.CommandText = mSQLString & " WHERE ClaimServiceNumber = " & "(SELECT ClaimServiceNumber FROM vw_OBTreeHeader WHERE vw_OBTreeHeader.OWnerID = @OWnerID )" & mSQLOrderBy
 
             'Sql Variables
             sqlCmd.Parameters.AddWithValue("@OWnerID", crit.ClaimNumber)

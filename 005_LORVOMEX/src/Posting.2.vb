@@ -299,7 +299,7 @@ Partial Public Class Posting
 
             cmd.CommandText = "select * from PatientReceivables " & _
                                 "where Date LIKE @DateFrom " & _
-                                "AND ClaimId = @ClaimId"
+                                "AND ClaimId = @ClaimId2"
             cmd.Parameters.AddWithValue("@DateFrom", remitSvc.DateFrom)
             cmd.Parameters.AddWithValue("@ClaimId", remitSvc.Claim.CLP01)
 

@@ -260,7 +260,7 @@ Partial Public Class Posting
 
         sysBusy.Message1 = "Adding Batch ACK History item..."
         Using AuditCmd As AdsCommand = db.CMConnection.CreateCommand
-            AuditCmd.CommandType = CommandType.Text
+            AuditCmd.CommandType = CommandType.StoredProcedure
             AuditCmd.CommandTimeout = 0
             AuditCmd.CommandText = "AddBatchHistoryActivity"
             AuditCmd.Parameters.Add("@ActivityDate", Now)
@@ -364,7 +364,7 @@ Partial Public Class Posting
         End If
 
         Using LogCmd As AdsCommand = db.CMConnection.CreateCommand
-            LogCmd.CommandType = CommandType.Text
+            LogCmd.CommandType = CommandType.StoredProcedure
             LogCmd.CommandTimeout = 0
             LogCmd.CommandText = "AddBatchHistoryActivity"
             LogCmd.Parameters.Add("@ActivityDate", Now)
@@ -412,8 +412,8 @@ Partial Public Class Posting
 
                                 ' Reuses the @BatchNumber parameter to mark every transmission
                                 ' that carries this batch as rejected.
-                                db1Cmd.CommandText = "UPDATE Transmission t1 INNER JOIN TransmissionBatch t2 ON t1.ID=t2.Transmission " & _
-                                    "SET t1.Status='J' WHERE t1.Status<>'J' AND t2.BatchNumber=@BatchNumber"
+                                db1Cmd.CommandText = "UPDATE t1 SET t1.Status='J' FROM Transmission t1 INNER JOIN TransmissionBatch t2 ON t1.ID=t2.Transmission " & _
+                                    "WHERE t1.Status<>'J' AND t2.BatchNumber=@BatchNumber"
                                 result = db.PostingMgr.ExecuteSQL(db1Cmd, "Posting Transmission status", "Error posting transmission status")
                                 If result <> DialogResult.OK Then
                                     Return False
@@ -430,13 +430,13 @@ Partial Public Class Posting
     ''' <summary>
     ''' Looks up the batch processor three ways in turn: FileNumber as text, FileNumber as a
     ''' FileSequence integer, then FileSequence plus a ClaimFile ending in the FileNumber text. The
-    ''' newest BatchLog row (SysTimeStamp DESC) wins each time.
+    ''' newest Batch_log row (BatchLog lists by Date_Created DESC) wins each time.
     ''' </summary>
     Private Function IdentifyMachineResponse(ByVal myResponseXchg As ReportLib.MachineResponseXchg) As Boolean
         Dim receivers As BatchLog
 
         If Not String.IsNullOrEmpty(myResponseXchg.ResponseViews(0).FileNumber) Then
-            receivers = BatchLog.GetList(String.Format("SELECT * FROM BatchLog WHERE FileNumber = '{0}' ORDER BY SysTimeStamp DESC", Replace(myResponseXchg.ResponseViews(0).FileNumber, "'", "''")))
+            receivers = BatchLog.GetList(String.Format("FileNumber = '{0}'", Replace(myResponseXchg.ResponseViews(0).FileNumber, "'", "''")))
             If receivers.Count > 0 Then
                 mReceiver = Receiver.GetReceiver(receivers(0).Receiver)
                 ' An IsNew receiver means the logged processor name matched no stored batch
@@ -449,7 +449,7 @@ Partial Public Class Posting
             End If
         End If
 
-        receivers = BatchLog.GetList(String.Format("SELECT * FROM BatchLog WHERE FileSequence = {0} ORDER BY SysTimeStamp DESC", CMLibrary.Utilities.SafeInt(myResponseXchg.ResponseViews(0).FileNumber, 0)))
+        receivers = BatchLog.GetList(String.Format("FileSequence = {0}", CMLibrary.Utilities.SafeInt(myResponseXchg.ResponseViews(0).FileNumber, 0)))
         If receivers.Count > 0 Then
             mReceiver = Receiver.GetReceiver(receivers(0).Receiver)
             If mReceiver.IsNew Then
@@ -460,8 +460,8 @@ Partial Public Class Posting
         End If
 
         Try
-            receivers = BatchLog.GetList("SELECT * FROM BatchLog WHERE " & _
-                    String.Format("FileSequence = {0} AND Right(ClaimFile,{1})='{0}' ORDER BY SysTimeStamp DESC", _
+            receivers = BatchLog.GetList( _
+                    String.Format("FileSequence = {0} AND Right(ClaimFile,{1})='{0}'", _
                        CMLibrary.Utilities.SafeInt(myResponseXchg.ResponseViews(0).FileNumber, 0), _
                        myResponseXchg.ResponseViews(0).FileNumber.Length))
 

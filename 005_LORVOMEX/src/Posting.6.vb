@@ -37,12 +37,12 @@ Partial Public Class Posting
             cmd.Parameters.Add("Note", "")
             cmd.Parameters.Add("Comments", "")
             cmd.Parameters.Add("BatchID", 0)
+            cmd.Parameters.Add("Note", "N/A")
             ' The path is relative to the archive folder. For example, ArchiveID 42 gives
             ' "Archives\42.txt".
             cmd.Parameters.Add("FileName", "Archives\" & mSRXchg.ArchiveID.ToString & ".txt")
             cmd.Parameters.Add("UserName", Declares.loginUserName)
             cmd.Parameters.Add("PayerCode", "")
-            cmd.Parameters.Add("Note", "N/A")
 
             Dim hi As Integer = 0
 
@@ -157,7 +157,7 @@ Partial Public Class Posting
             XtraMessageBox.Show("Warning, could Not find the insurance profile ID " & Declares.db.PracticeChooser.ReceiverCode & ". The '277' and '271' can Not be fully processed until this is corrected. If prompted, enter the exact ID to import this batch. When you exit the software, correct the profile and try.")
             Return False
         End If
-        Dim myPayers As Payers = Payers.GetPayers("List", Declares.db.PracticeChooser.InsuranceCode)
+        Dim myPayers As Payers = Payers.GetPayers(ECode.ListByCode, Declares.db.PracticeChooser.InsuranceCode)
         ' Both zero matches and duplicate matches are rejected, so mPayer is only set when the
         ' code is unambiguous.
         If myPayers.Count <> 1 Then
@@ -265,7 +265,7 @@ Partial Public Class Posting
         ' When no receiver was passed in, the receiver comes from the eligibility profile of the
         ' single matching payer.
         If db.PracticeChooser.Selected.ReceiverCode.Length <= 0 Then
-            Dim mypayers As Payers = Payers.GetPayers("List", myInsuranceCode)
+            Dim mypayers As Payers = Payers.GetPayers(ECode.ListByCode, myInsuranceCode)
 
             ' Both zero matches and duplicate matches stop processing here.
             If mypayers.Count <> 1 Then
@@ -283,7 +283,7 @@ Partial Public Class Posting
             db.PracticeChooser.Selected.InsuranceCode = mypayers(0).Code
             ' If the payer code is empty, the insurance ID from the response is used instead.
             If db.PracticeChooser.Selected.InsuranceCode.Length <= 0 Then db.PracticeChooser.Selected.InsuranceCode = myResponse.InsuranceID
-            Dim mypayers2 As Payers = Payers.GetPayers("List", db.PracticeChooser.Selected.InsuranceCode)
+            Dim mypayers2 As Payers = Payers.GetPayers(ECode.ListByCode, db.PracticeChooser.Selected.InsuranceCode)
             If mypayers2.Count <> 1 Then
                 XtraMessageBox.Show("Warning, could Not find the insurance profile ID " & Declares.db.PracticeChooser.Selected.InsuranceCode & ". The could Not be fully prepared until this is corrected. When prompted, enter the exact ID to import this payment. DO NOT mis-post this payment.")
                 Return False
@@ -305,7 +305,7 @@ Partial Public Class Posting
             End If
             If db.PracticeChooser.Selected.InsuranceCode.Length <= 0 Then db.PracticeChooser.Selected.InsuranceCode = myResponse.InsuranceID
             If db.PracticeChooser.Selected.InsuranceCode.Length <= 0 Then
-                Dim myPayers As Payers = Payers.GetPayers("List", Declares.db.PracticeChooser.Selected.InsuranceCode)
+                Dim myPayers As Payers = Payers.GetPayers(ECode.ListByCode, Declares.db.PracticeChooser.Selected.InsuranceCode)
                 If myPayers.Count <> 1 Then
                     XtraMessageBox.Show("Warning, could Not find the insurance profile ID " & Declares.db.PracticeChooser.Selected.InsuranceCode & ". The '271' can Not be fully processed until this is corrected. If prompted, enter the exact ID to import this batch. When you exit the software, correct the profile and try.")
                     Return False

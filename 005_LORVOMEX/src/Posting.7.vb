@@ -105,7 +105,7 @@ Partial Public Class Posting
             sPayerName = GetPayerByInsuranceID(sInsureId, "INMFGBILLNAME", "INSMEDICAREID")
         End If
         If String.IsNullOrEmpty(sPayerName) Then
-            sPayerName = GetPayerByInsuranceID(sInsureId, "insuranceco.insconame", "insuranceco.INSMEDICAREID")
+            sPayerName = GetPayerByInsuranceID(sInsureId, "insconame", "INSMEDICAREID")
         End If
         Return sPayerName
     End Function
@@ -285,6 +285,15 @@ Partial Public Class Posting
         cmd.Parameters.AddWithValue("@ModifiedUserID", loginUserName)
 
         cmd.Parameters.AddWithValue("@ModifiedDate", DateTime.Now)
+        cmd.Parameters.AddWithValue("@ApptID", practice.ActiveRequest.ApptID)
+        cmd.Parameters.AddWithValue("@PatientID", If(CObj(practice.ActiveRequest.PatientID), DBNull.Value))
+        cmd.Parameters.AddWithValue("@InsuranceCode", If(CObj(practice.ActiveRequest.InsuranceCode), DBNull.Value))
+        cmd.Parameters.AddWithValue("@ApptIDCalc", practice.ActiveRequest.ApptID)
+        cmd.Parameters.AddWithValue("@CaseID", practice.ActiveRequest.CaseID)
+        ' The status, check and company columns are those of the status row written below.
+        For Each name As String In New String() {"@TransStatus", "@TransStatusMsg", "@CheckDate", "@CheckID", "@CommID", "@InsCoID"}
+            cmd.Parameters.AddWithValue(name, DBNull.Value)
+        Next
         Try
             cmd.Connection.Open()
             cmd.ExecuteNonQuery()
@@ -368,9 +377,9 @@ Partial Public Class Posting
         End If
         ' These messages replace the validation text above. "Eligibility Request" survives only
         ' when the status is neither 0 nor 1 and no AAA text replaces it.
-        If (transStatus = 0) Then
+        If (transStatus = 1) Then
             myStatusMsg = "Eligibility is Active"
-        ElseIf (transStatus = 1) Then
+        ElseIf (transStatus = 0) Then
             myStatusMsg = "Eligibility Not Active"
         ElseIf ((transStatus = -1) AndAlso (IsNothing(mERXchg) = False)) Then
             'If further work will need done on parsing the 271. We will need to add two more columns before the errors could 
@@ -423,7 +432,7 @@ Partial Public Class Posting
     ''' <summary>
     ''' Passes run in priority order: service type "30" first, then any type containing "UB", then
     ''' every service. The first service with a recognised code decides; unrecognised codes are
-    ''' skipped. 1 means not active, 0 means active, and -1 means nothing matched, including an
+    ''' skipped. 1 means active, 0 means not active, and -1 means nothing matched, including an
     ''' empty list.
     ''' </summary>
     Private Function FindStatusFromEB03(ByVal services As EligibilityResponseServices) As Integer
@@ -432,8 +441,8 @@ Partial Public Class Posting
                 Select Case service.EBStatusCode
                     Case ""
                         Return STATUS_PENDING
-                    ' Codes 1, 2, 3, 4 and 6 give 1, which is logged as "Eligibility Not Active";
-                    ' codes 5, 7 and A give 0, which is logged as "Eligibility is Active".
+                    ' Codes 1, 2, 3, 4 and 6 give 1, which is logged as "Eligibility is Active";
+                    ' codes 5, 7 and A give 0, which is logged as "Eligibility Not Active".
                     Case "1", "2", "3", "4", "6"
                         Return 1
                     Case "5", "7", "A"

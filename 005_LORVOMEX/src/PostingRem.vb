@@ -89,6 +89,10 @@ Partial Public Class Posting
             cmd.Parameters.AddWithValue("@DateFrom", remitSvc.DateFrom)
             cmd.Parameters.AddWithValue("@ClpNo", clpNumber)
             cmd.Parameters.AddWithValue("@ClaimNumber", claimNumber)
+            ' The assignment joined is the one of the remit's payer, in whichever slot holds it.
+            For Each slot As String In New String() {"@PrimaryCode", "@SecondaryCode", "@TertiaryCode"}
+                cmd.Parameters.AddWithValue(slot, mPayer.Code)
+            Next
             cmd.Connection.Open()
             Using rdr As New Csla.Data.SafeDataReader(cmd.ExecuteReader)
                 Dim responsibility As String = ""
@@ -284,8 +288,6 @@ Partial Public Class Posting
                               " and p.InsuredsPatientRecordNumber = PD.RecordNumber and p.PatientNumber = c.CaseNumber" & _
                               " and C.CaseStatus<>'C'"
             cmd.Parameters.AddWithValue("@InsNum", remitsvc.Claim.InsuredID)
-            cmd.Parameters.AddWithValue("@InsNum", remitsvc.Claim.InsuredID)
-            cmd.Parameters.AddWithValue("@InsNum", remitsvc.Claim.InsuredID)
             ' Names are upper-cased before comparison. The first name is matched as a LIKE prefix,
             ' so "JO" matches "JOHN", and an empty first name matches any first name.
             cmd.Parameters.AddWithValue("@LastName", remitsvc.Claim.PatientName03.ToUpper)
@@ -321,10 +323,18 @@ Partial Public Class Posting
 " p.policynumberforpatient = @ClaimNumber AND " & _
  "p.InsuredsPatientRecordNumber = s.RecordNumber " & _
 "and p.PatientNumber = c.CaseNumber " & _
-"and C.CaseStatus<>'C' and PD.PatientNumber in ({0})" & _
+"and C.CaseStatus<>'C' and s.PatientNumber in ({0})" & _
 "ORDER BY p.CreationDate DESC", inList)
 
             cmd.Parameters.AddWithValue("@DateFrom", remitsvc.DateFrom)
+            ' The insured's number in each slot's test, the payer's assignment and the claim.
+            For i As Integer = 1 To 6
+                cmd.Parameters.AddWithValue("@InsNum" & i, remitsvc.Claim.InsuredID)
+            Next
+            For Each slot As String In New String() {"@PrimaryCode", "@SecondaryCode", "@TertiaryCode"}
+                cmd.Parameters.AddWithValue(slot, mPayer.Code)
+            Next
+            cmd.Parameters.AddWithValue("@ClaimNumber", remitsvc.Claim.CLP01)
             cmd.Connection.Open()
             Using rdr2 As New Csla.Data.SafeDataReader(cmd.ExecuteReader)
                 Dim responsibility As String = ""

@@ -17,7 +17,7 @@ Imports Csla.Data
     Private mPMSServerName As String = ""
     Private mPMSPassword As String = ""
     Private mUseImmediateFolder As Boolean = False
-    Private mActiveRequest As EVRequest
+    Private mActiveRequest As New EVRequest
     <NonSerialized()> Private mOptions As CMOptions
 
     Protected Overrides Function GetIdValue() As Object
@@ -123,7 +123,7 @@ Imports Csla.Data
         End Set
     End Property
 
-    ''' <summary>The eligibility request being worked on.</summary>
+    ''' <summary>The eligibility request being worked on; one with no patient when there is none.</summary>
     Public Property ActiveRequest() As EVRequest
         Get
             Return mActiveRequest

@@ -296,8 +296,8 @@ WaitForEnabled:
 
     ''' <summary>
     ''' Steps run in a fixed order: lock, a 200 ms pause, create tables, update columns, reindex,
-    ''' then the optional extra SQL. Tables are created before columns are updated, and reindexing
-    ''' runs last. Failures are rethrown wrapped, so this never returns False.
+    ''' create the missing stored procedures, then the optional extra SQL. Tables are created before
+    ''' columns are updated. Failures are rethrown wrapped, so this never returns False.
     ''' </summary>
     Private Function UpgradeSchema(ByVal conn As IDbConnection, _
                                     ByVal curSchema As DataSet, _
@@ -317,6 +317,7 @@ WaitForEnabled:
                 CreateTables(cmd, curSchema, newSchema)
                 UpdateColumns(cmd, curSchema, newSchema)
                 ReIndexDB(cmd, curSchema, newSchema)
+                CreateProcedures(cmd, curSchema, newSchema)
 
                 If Not String.IsNullOrEmpty(sql) Then
                     ' This is set again because the helpers above share this command and may have

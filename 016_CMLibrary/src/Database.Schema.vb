@@ -10,7 +10,8 @@ Partial Public Class Database
 
     ''' <summary>
     ''' The tables Tables (key TABLE_NAME), Columns (key TABLE_NAME, COLUMN_NAME; with TYPE_NAME and
-    ''' COLUMN_SIZE) and Indices (key TABLE_NAME, INDEX_NAME, COLUMN_NAME) of the database on conn.
+    ''' COLUMN_SIZE), Indices (key TABLE_NAME, INDEX_NAME, COLUMN_NAME) and Procedures (key
+    ''' PROCEDURE_NAME) of the database on conn.
     ''' </summary>
     Private Shared Function CurrentSchema(ByVal conn As AdsConnection) As DataSet
         Dim ds As New DataSet("Schema")
@@ -24,8 +25,24 @@ Partial Public Class Database
         ds.Tables.Add(tables)
         ds.Tables.Add(columns)
         ds.Tables.Add(indices)
+        Dim procedures As DataTable = conn.GetSchema("PROCEDURES")
+        procedures.PrimaryKey = New DataColumn() {procedures.Columns("PROCEDURE_NAME")}
+        ds.Tables.Add(procedures)
         Return ds
     End Function
+
+    ''' <summary>
+    ''' Creates the stored procedures of the new schema's Procedures table (PROCEDURE_NAME, SQL: its
+    ''' CREATE PROCEDURE statement) that the database does not hold.
+    ''' </summary>
+    Private Shared Sub CreateProcedures(ByVal cm As IDbCommand, ByVal curSchema As DataSet, ByVal newSchema As DataSet)
+        If Not newSchema.Tables.Contains("Procedures") Then Return
+        For Each procedure As DataRow In newSchema.Tables("Procedures").Rows
+            If curSchema.Tables("Procedures").Rows.Contains(procedure("PROCEDURE_NAME")) Then Continue For
+            cm.CommandText = procedure("SQL").ToString
+            cm.ExecuteNonQuery()
+        Next
+    End Sub
 
     ''' <summary>
     ''' "name type" or "name type(size)" for a row of a schema's Columns table (COLUMN_NAME,

@@ -1,7 +1,8 @@
 // Stand-in for the Advantage .NET Data Provider's AdsCommand. Written for this program from its callers:
 // the text goes through SqlRewriter and runs on the connection's SQLite file; ? markers take the
 // parameters in order, @name and :name markers the parameter of that name, and a marker with no
-// parameter is NULL (as in SQLite). Errors come back as AdsException.
+// parameter is NULL (as in SQLite). CREATE PROCEDURE and stored procedure calls go to Procedures.
+// Errors come back as AdsException.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -62,6 +63,15 @@ namespace Advantage.Data.Provider
 
         public override int ExecuteNonQuery()
         {
+            try
+            {
+                if (CommandType == CommandType.StoredProcedure) return Procedures.Run(this, Connection.Sqlite);
+                if (Procedures.TryCreate(Connection.Sqlite, CommandText)) return 0;
+            }
+            catch (SqliteException e)
+            {
+                throw AdsException.FromSqlite(e);
+            }
             using (SqliteCommand cmd = Build())
             {
                 try
@@ -154,7 +164,12 @@ namespace Advantage.Data.Provider
                     if (i >= 0) p = (AdsParameter)_parameters[i];
                     break;
             }
-            object value = p == null ? null : p.Value;
+            return Bindable(p == null ? null : p.Value);
+        }
+
+        /// <summary>A parameter's value as SQLite binds it: NULL for none, an enum as its number.</summary>
+        internal static object Bindable(object value)
+        {
             if (value == null) return DBNull.Value;
             return value is Enum ? Convert.ChangeType(value, Enum.GetUnderlyingType(value.GetType())) : value;
         }

@@ -124,11 +124,19 @@ namespace Advantage.Data.Provider
         /// <summary>
         /// The structure of the database, as the collections Tables (TABLE_NAME), Columns (TABLE_NAME,
         /// COLUMN_NAME, TYPE_NAME, COLUMN_SIZE: the declared type split at its size) and Indexes
-        /// (TABLE_NAME, INDEX_NAME, COLUMN_NAME), read from SQLite's catalogue.
+        /// (TABLE_NAME, INDEX_NAME, COLUMN_NAME), read from SQLite's catalogue, and Procedures
+        /// (PROCEDURE_NAME).
         /// </summary>
         public override DataTable GetSchema(string collectionName)
         {
             string kind = (collectionName ?? "").ToUpperInvariant();
+            if (kind == "PROCEDURES")
+            {
+                var procedures = new DataTable("Procedures");
+                procedures.Columns.Add("PROCEDURE_NAME", typeof(string));
+                foreach (string name in Procedures.Names(Sqlite)) procedures.Rows.Add(name);
+                return procedures;
+            }
             if (kind != "TABLES" && kind != "COLUMNS" && kind != "INDEXES")
                 throw new NotSupportedException("The schema collection " + collectionName + " is not supported.");
             var result = new DataTable(kind == "TABLES" ? "Tables" : kind == "COLUMNS" ? "Columns" : "Indexes");
@@ -144,7 +152,7 @@ namespace Advantage.Data.Provider
                 result.Columns.Add("INDEX_NAME", typeof(string));
                 result.Columns.Add("COLUMN_NAME", typeof(string));
             }
-            foreach (string table in Catalogue("SELECT name FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite_%' ORDER BY name", 0))
+            foreach (string table in Catalogue("SELECT name FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite_%' AND name <> '" + Procedures.Table + "' ORDER BY name", 0))
             {
                 if (kind == "TABLES")
                 {

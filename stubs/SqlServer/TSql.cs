@@ -1,9 +1,9 @@
 // Stand-in for Microsoft SQL Server: turns the T-SQL this program sends into SQLite SQL. Only what
 // the program's SQL uses and SQLite lacks is rewritten. This part does what is T-SQL's own:
 // WITH (NOLOCK), dbo. and database.dbo.table names, LEFT/RIGHT, CONVERT(type, value, style),
-// string +, TRUNCATE TABLE, SCOPE_IDENTITY() and IDENTITY columns; then the Advantage stand-in's
-// SqlRewriter (shared, linked into this project) does what both dialects need: TOP n, ISNULL,
-// NEWID() and the @parameters.
+// string +, TRUNCATE TABLE, SCOPE_IDENTITY(), IDENTITY columns and UPDATE ... FROM ... JOIN; then the
+// Advantage stand-in's SqlRewriter (shared, linked into this project) does what both dialects need:
+// TOP n, ISNULL, NEWID() and the @parameters.
 // [Bracketed names], CAST, RTRIM, NULLIF, LIKE and the rest are SQLite's own.
 using System;
 using System.Collections.Generic;
@@ -56,6 +56,7 @@ namespace SqlServerStandIn
             var st = new Statement { Tokens = new List<Token>(tokens) };
             var t = st.Tokens;
             if (t.Count > 0 && t[0].Kind == TokenKind.Word) st.Verb = t[0].Text.ToUpperInvariant();
+            if (st.Verb == "UPDATE") UpdateFrom(t);
             for (int i = 0; i < t.Count; i++)
             {
                 // WITH (NOLOCK) table hints
@@ -111,6 +112,44 @@ namespace SqlServerStandIn
                 if (Op(t[i], "+") && i > 0 && EndsOperand(t[i - 1])) Concat(t, i--);
             st.Sql = SqlRewriter.Rewrite(string.Join(" ", t), st.Slots);
             return st;
+        }
+
+        /// <summary>
+        /// UPDATE a SET ... FROM t a JOIN ... [WHERE ...], T-SQL's update through a join, becomes
+        /// UPDATE t SET ... WHERE rowid IN (SELECT a.rowid FROM t a JOIN ... [WHERE ...]).
+        /// </summary>
+        static void UpdateFrom(List<Token> t)
+        {
+            int from = -1;
+            for (int i = 3, depth = 0; i < t.Count && from < 0; i++)
+            {
+                if (Op(t[i], "(")) depth++;
+                else if (Op(t[i], ")")) depth--;
+                else if (depth == 0 && Is(t[i], "FROM")) from = i;
+            }
+            if (from < 0 || t.Count < 4 || !Is(t[2], "SET")) return;
+            string alias = Name(t[1]);
+            string table = alias;
+            for (int i = from + 1; i + 1 < t.Count; i++)
+            {
+                int a = Is(t[i + 1], "AS") ? i + 2 : i + 1;
+                if (IsName(t[i]) && !Keywords.Contains(t[i].Text) && IsName(At(t, a), alias) && !Op(At(t, i - 1), "."))
+                {
+                    table = Name(t[i]);
+                    break;
+                }
+            }
+            var set = new List<Token>();
+            for (int i = 3; i < from; i++)
+                if (IsName(t[i], alias) && Op(At(t, i + 1), ".") && !Op(At(t, i - 1), ".")) i++;
+                else set.Add(t[i]);
+            var rest = t.GetRange(from + 1, t.Count - from - 1);
+            t.Clear();
+            t.AddRange(Tokenize("UPDATE \"" + table + "\" SET"));
+            t.AddRange(set);
+            t.AddRange(Tokenize("WHERE rowid IN (SELECT \"" + alias + "\".rowid FROM"));
+            t.AddRange(rest);
+            t.Add(new Token(TokenKind.Op, ")"));
         }
 
         /// <summary>

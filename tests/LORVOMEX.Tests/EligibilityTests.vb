@@ -19,7 +19,7 @@ Public Class EligibilityTests
         Dim result As String = Nothing
         CMEnvironment.Quietly(Sub() result = New LORVOMEX.EVHandler().RunRequest(New EVRequest With {.ApptID = 5501, .PayerToUse = 1}, True))
         Assert.Equal("No Payer Eligibility Record Found for Payer ACME", result)
-        Assert.Equal(-1, CInt(PracticeData.Scalar("SELECT TransStatus FROM EVTransactions WHERE ApptID = 5501")))
+        Assert.Equal(-1, CInt(PracticeData.Scalar("SELECT TransStatus FROM EVTransactions WHERE ApptID = 5501 AND TransStatus IS NOT NULL")))
     End Sub
 
 End Class

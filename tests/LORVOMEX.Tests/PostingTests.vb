@@ -1,36 +1,160 @@
+Imports System.Windows.Forms
 Imports CMLibrary
 Imports ReportLib
 Imports Xunit
 
 ' Received reports read by ReportLib and handed to LORVOMEX's posting, as the program's report
-' browser does once the back end is loaded; the tests read back the rows the posting writes.
+' browser does once the back end is loaded; the tests read back the rows the posting writes. The
+' report's payer (BCBS), its receiver (ACMEGATE) and the aliases the practice chooser finds them by
+' are set up as a practice has them.
 <Collection("CM")>
 Public Class PostingTests
 
     Public Sub New(ByVal env As CMEnvironment)
         env.CurrentPractice()
-        PracticeData.Execute("DELETE FROM EVTransactions", "DELETE FROM appointments", "DELETE FROM INSCO",
+        PracticeData.Execute("DELETE FROM EVTransactions", "DELETE FROM appointments", "DELETE FROM INSCO", "DELETE FROM Insurance",
+                             "DELETE FROM PatientReceivables", "DELETE FROM PatientReceivablePayments", "DELETE FROM Claim",
+                             "DELETE FROM Transmission", "DELETE FROM TransmissionBatch",
                              "INSERT INTO appointments (ApptID, PatientID) VALUES (5501, 'C100')",
-                             "INSERT INTO INSCO (INSCONAME, INSCODATAPAYERID) VALUES ('ACME INSURANCE', 'W123')")
+                             "INSERT INTO INSCO (INSCONAME, INSCODATAPAYERID) VALUES ('ACME INSURANCE', 'W123')",
+                             "INSERT INTO Insurance (InsuranceCode, InsuranceName) VALUES ('BCBS', 'BLUE CROSS')")
+        For Each sql As String In {"DELETE FROM tblReceiver", "DELETE FROM History", "DELETE FROM Claim", "DELETE FROM ERAPostingCodes",
+                                   "INSERT INTO tblReceiver (Code, Name, ClaimNumberFormat) VALUES ('ACMEGATE', 'ACME GATEWAY', 'Numeric No Prefix >0')"}
+            CMEnvironment.Execute(Declares.db.CMConnection, sql)
+        Next
+        CMEnvironment.Execute(Declares.db.CMDBListConnection, "DELETE FROM aliases")
         Declares.db.PostingMgr = New LORVOMEX.Posting
         Declares.db.PracticeChooser = New LORVOMEX.PracticeChooser
     End Sub
 
+    ''' <summary>An alias of the practice chooser: reports of this type and these names belong to ACMEGATE and BCBS.</summary>
+    Private Shared Sub Alias_(ByVal type As String, ByVal practiceAlias As String, ByVal receiverAlias As String)
+        CMEnvironment.Execute(Declares.db.CMDBListConnection, "INSERT INTO aliases (PracticeID, AliasType, Practicealias, Receiveralias, ReceiverCode, InsuranceCode) " &
+                              "VALUES (?, ?, ?, ?, 'ACMEGATE', 'BCBS')", Declares.practice.Id.ToString, type, practiceAlias, receiverAlias)
+    End Sub
+
+    Private Shared Function Posted(ByVal text As String, ByVal fileType As String) As ReportDescriptor
+        Dim rd As ReportDescriptor = Nothing
+        CMEnvironment.Quietly(Sub() rd = Samples.Open(text, Samples.Descriptor(fileType)))
+        Return rd
+    End Function
+
     <Fact>
     Public Sub AnEligibilityReplyIsPostedForTheAppointmentAskedAbout()
         Declares.practice.ActiveRequest = New EVRequest With {.ApptID = 5501, .PatientID = "C100"}
+        Dim subscriberOnly As String = Samples.Eligibility.Replace("HL*4*3*23*0~TRN*2*5502*9MAINST~NM1*03*1*DOE*JANE~AAA*N**67*C~", "")
         Dim rd As ReportDescriptor = Nothing
-        CMEnvironment.Quietly(Sub() rd = Samples.Open(Samples.Eligibility, Samples.Descriptor("271"), "RCV1"))
+        CMEnvironment.Quietly(Sub() rd = Samples.Open(subscriberOnly, Samples.Descriptor("271"), "RCV1"))
         Assert.True(rd.Posted)
-        Assert.Equal(1, CInt(PracticeData.Scalar("SELECT COUNT(*) FROM EVTransactions")))
-        Assert.Equal("C100", PracticeData.Scalar("SELECT PatientID FROM EVTransactions WHERE ApptID = 5501"))
+        ' The reply's text, then its status (EB01 1, Active Coverage).
+        Assert.Contains("EB*1**30", CStr(PracticeData.Scalar("SELECT TransactionData FROM EVTransactions WHERE [Transaction] = 'REC' AND ApptID = 5501 AND PatientID = 'C100'")))
+        Assert.Equal("Eligibility is Active", PracticeData.Scalar("SELECT TransStatusMsg FROM EVTransactions WHERE [Transaction] IS NULL AND ApptID = 5501 AND PatientID = 'C100'"))
+    End Sub
+
+    ''' <summary>
+    ''' A reply opened in the report browser, with no request active (the practice as the program
+    ''' opens it): the payer is found by the insured's ID (INSCO), its receiver by its eligibility
+    ''' entry, and the appointment is the one the reply names.
+    ''' </summary>
+    <Fact>
+    Public Sub AnEligibilityReplyOpenedOnItsOwnIsPostedForTheAppointmentItNames()
+        PracticeData.Execute("DELETE FROM Address", "DELETE FROM PayerCommunication",
+                             "INSERT INTO Insurance (InsuranceCode, InsuranceName) VALUES ('ACME INSURANCE', 'ACME INSURANCE')",
+                             "INSERT INTO Address (AddressName) VALUES ('ACME INSURANCE')",
+                             "INSERT INTO PayerCommunication (AddressName, PayerTypeCode, PayerCommunication) VALUES ('ACME INSURANCE', 'ELIG', 'ACMEGATE')")
+        Dim opened As CMPractice = Declares.practice
+        Declares.practice = CMPracticeList.GetList("Practice_Code = '" & opened.Id.ToString & "'")(0)
+        Try
+            Assert.True(Posted(Samples.Eligibility.Replace("REF*EJ*C100", "REF*EJ*5501").Replace("HL*4*3*23*0~TRN*2*5502*9MAINST~NM1*03*1*DOE*JANE~AAA*N**67*C~", ""), "271").Posted)
+        Finally
+            Declares.practice = opened
+        End Try
+        Assert.Equal("ACME INSURANCE Eligibility is Active", PracticeData.Scalar("SELECT InsuranceCode || ' ' || TransStatusMsg FROM EVTransactions " &
+                                                                               "WHERE [Transaction] IS NULL AND ApptID = 5501 AND PatientID = 'C100'"))
     End Sub
 
     <Fact>
     Public Sub ARequestWithNoReplyIsPostedWithWhatTheSendingSaid()
         Declares.practice.ActiveRequest = New EVRequest With {.ApptID = 5501, .PatientID = "C100"}
         CMEnvironment.Quietly(Sub() Assert.True(Declares.db.PostingMgr.Post271_NoResponse(New EligibilityResponse, "No connection to the receiver")))
-        Assert.Equal(1, CInt(PracticeData.Scalar("SELECT COUNT(*) FROM EVTransactions")))
+        Assert.Equal("No connection to the receiver", PracticeData.Scalar("SELECT TransactionData FROM EVTransactions WHERE [Transaction] = 'REC'"))
+    End Sub
+
+    ''' <summary>
+    ''' The claim token 1042-BCBS names the payer; the first line is found by its REF*6R, the second
+    ''' (of another case) by its date and claim. Post on the remittance writes a payment row for each
+    ''' line paid and an adjustment for the contractual one.
+    ''' </summary>
+    <Fact>
+    Public Sub ARemittanceIsPostedToTheReceivablesItPays()
+        Alias_("", "", "")
+        CMEnvironment.Execute(Declares.db.CMDBListConnection, "UPDATE aliases SET AliasType = ?", CType(Declares.db.PracticeChooser, LORVOMEX.PracticeChooser).Type)
+        For Each code As String() In {New String() {"PaymentCode", "INSPAY", "2"}, New String() {"45", "WO45", "8"}}
+            CMEnvironment.Execute(Declares.db.CMConnection, "INSERT INTO ERAPostingCodes (Receiver, ERACode, PMSCode, PMSCodeType) VALUES ('ACMEGATE', ?, ?, ?)", code(0), code(1), CInt(code(2)))
+        Next
+        With Declares.practice.Options
+            .ERADefaultPostingCodeDeductible = "DED"
+            .ERADefaultPostingCodeAdjustment = "ADJ"
+            .ERADefaultPostingCodeTakeBack = "TKB"
+        End With
+        PracticeData.Execute("INSERT INTO PatientReceivables (Id, ClaimId, CaseNumber, PatientId, PatientLastName, Date, Code, Mod1, Units, Amount, InsurerId, InsurerLookupCode) " &
+                             "VALUES (777, 1042, 3, 'C100', 'DOE', '2019-12-16 00:00:00', '99213', '25', 1, 120, 'BCBS', 'BCBS')",
+                             "INSERT INTO PatientReceivables (Id, ClaimId, CaseNumber, PatientId, PatientLastName, Date, Code, Units, Amount, InsurerId, InsurerLookupCode) " &
+                             "VALUES (778, 1042, 4, 'C100', 'DOE', '2019-12-15 00:00:00', '85025', 1, 80, 'BCBS', 'BCBS')")
+        Dim asked As New List(Of String)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                           If TypeOf f Is LORVOMEX.RemitViewer Then
+                                               f.Controls.OfType(Of FlowLayoutPanel).Single.Controls.OfType(Of Button).Single(Function(b) b.Text = "Post").PerformClick()
+                                           Else
+                                               asked.Add(f.Text)
+                                               f.Close()
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            Assert.True(Samples.Open(Samples.Remit, Samples.Descriptor("835")).Posted)
+        End Using
+        Assert.Empty(asked)
+        Assert.Equal("3:2:100 3:8:-20 4:2:60", PracticeData.Scalar("SELECT group_concat(CaseNumber || ':' || FromType || ':' || CAST(Amount AS int), ' ') FROM " &
+                                                                   "(SELECT * FROM PatientReceivablePayments WHERE AppliedTo = 1042 ORDER BY CaseNumber, FromType)"))
+    End Sub
+
+    <Fact>
+    Public Sub AClaimStatusReplyIsWrittenToEachClaimsHistory()
+        Alias_("StatusReceived", "S123", "12345")
+        Assert.True(Posted(Samples.Status, "277").Posted)
+        Assert.StartsWith("1042 Archives\", CStr(CMEnvironment.Scalar(Declares.db.CMConnection,
+            "SELECT Code || ' ' || FileName FROM History WHERE ActivityType = " & CInt(HistoryActivityType.StatusReceived))))
+    End Sub
+
+    ''' <summary>Group 17's first claim file was accepted and its second rejected: the rejected batch is marked acknowledged.</summary>
+    <Fact>
+    Public Sub AnAcknowledgementMarksTheBatchesItNames()
+        For Each batch As String() In {New String() {"0001", "H"}, New String() {"0002", "P"}}
+            CMEnvironment.Execute(Declares.db.CMConnection, "INSERT INTO Claim (BatchNumber, Status) VALUES (?, ?)", batch(0), batch(1))
+        Next
+        PracticeData.Execute("INSERT INTO Claim (ClaimID, BatchNumber, Status) VALUES ('1042', 2, 'P')")
+        Assert.True(Posted(Samples.Acknowledgement, "999").Posted)
+        Assert.Equal("ACK", PracticeData.Scalar("SELECT Status FROM Claim WHERE BatchNumber = 2"))
+        Assert.Equal("1:[Accepted]: report.999 2:[Rejected]: report.999", CMEnvironment.Scalar(Declares.db.CMConnection,
+            "SELECT group_concat(BatchID || ':' || Note, ' ') FROM (SELECT * FROM History WHERE ActivityType = " & CInt(HistoryActivityType.ClaimAcknowledged) & " ORDER BY BatchID)"))
+    End Sub
+
+    ''' <summary>The machine response to file F0042 (sent through ACMEGATE): claim 1043 was rejected.</summary>
+    <Fact>
+    Public Sub AMachineResponseMarksTheRejectedBatches()
+        CMEnvironment.Execute(Declares.db.CMDBListConnection, "DELETE FROM Batch_log")
+        CMEnvironment.Execute(Declares.db.CMDBListConnection, "INSERT INTO Batch_log (Practice_ID, Receiver, FileNumber, Date_Created) VALUES (?, 'ACMEGATE', 'F0042', NOW())", Declares.practice.Id.ToString)
+        PracticeData.Execute("INSERT INTO Claim (ClaimID, BatchNumber, Status, Processed) VALUES ('1043', 1043, 'P', 0)",
+                             "INSERT INTO Transmission (ID, Status) VALUES (9, 'S')", "INSERT INTO TransmissionBatch (Transmission, BatchNumber) VALUES (9, 1043)")
+        Dim rd As ReportDescriptor = Nothing
+        CMEnvironment.Quietly(Sub() rd = Samples.OpenResponse(Samples.MachineResponse, Samples.Descriptor("MRR")))
+        Assert.True(rd.Posted)
+        Assert.Equal("J J", PracticeData.Scalar("SELECT (SELECT Status FROM Claim WHERE BatchNumber = 1043) || ' ' || (SELECT Status FROM Transmission WHERE ID = 9)"))
+        Assert.Equal("1042 1043", CMEnvironment.Scalar(Declares.db.CMConnection,
+            "SELECT group_concat(BatchID, ' ') FROM (SELECT * FROM History WHERE ActivityType = " & CInt(HistoryActivityType.StatusReceived) & " ORDER BY BatchID)"))
     End Sub
 
 End Class

@@ -1,4 +1,3 @@
-Imports System.Text
 Imports CMLibrary
 Imports Moq
 Imports ReportLib
@@ -36,14 +35,7 @@ Public Class PostingRouteTests
 
     <Fact>
     Public Sub AMachineResponseGoesToPostResponse()
-        Dim rd As ReportDescriptor = Samples.Descriptor("MRR")
-        Using stream As New MachineInboundStream
-            stream.ParentDescriptor = rd
-            Dim bytes As Byte() = Encoding.Default.GetBytes(Samples.MachineResponse)
-            stream.Write(bytes, 0, bytes.Length)
-            stream.ViewReport(True)
-        End Using
-        Assert.True(rd.Posted)
+        Assert.True(Samples.OpenResponse(Samples.MachineResponse, Samples.Descriptor("MRR")).Posted)
         mPosting.Verify(Function(p) p.PostResponse(It.Is(Of MachineResponseXchg)(Function(x) _
             x.ResponseViews(0).FileNumber = "F0042" AndAlso
             Not x.ResponseViews(0).Payers(0).Responses(0).Rejected AndAlso

@@ -23,6 +23,17 @@ Friend Module Samples
         Return rd
     End Function
 
+    ''' <summary>Opens a machine response silently, as Open does an X12 report, and returns its descriptor.</summary>
+    Public Function OpenResponse(ByVal text As String, ByVal rd As ReportDescriptor) As ReportDescriptor
+        Using stream As New MachineInboundStream
+            stream.ParentDescriptor = rd
+            Dim bytes As Byte() = Encoding.Default.GetBytes(text)
+            stream.Write(bytes, 0, bytes.Length)
+            stream.ViewReport(True)
+        End Using
+        Return rd
+    End Function
+
     Private Const Envelope As String = "ISA*00*          *00*          *ZZ*ACMEPAYER      *ZZ*MAINST         *200105*1200*^*00501*000000001*0*P*:~" & vbCrLf
 
     Private Function Interchange(ByVal group As String, ByVal body As String) As String

@@ -55,7 +55,6 @@ CREATE TABLE vw_OBTreeHeader (ClaimServiceNumber int, OwnerID int);
 CREATE TABLE vw_OBTreeDetails (ClaimServiceNumber int, DetailNumber int, TransactionCode varchar(20), CPTCode varchar(10), DateFrom datetime,
   Modifier1 varchar(2), Modifier2 varchar(2), Modifier3 varchar(2), Modifier4 varchar(2),
   Diagnosis1 varchar(10), Diagnosis2 varchar(10), Diagnosis3 varchar(10), Diagnosis4 varchar(10), Units real, Amount money);
-CREATE TABLE ePro_Obdetail (ClaimServiceNumber int);
 
 -- Posting.vb, Posting.2.vb, Posting.3.vb, Posting.4.vb, Posting.5.vb
 CREATE TABLE Claim (ClaimID varchar(20), AppointmentID int, ClaimNumber varchar(20), ClaimTranNo varchar(20), BatchNumber int, Status varchar(5), Processed bit);
