@@ -4,8 +4,9 @@
 #   ./start.sh add-practice NAME PMSID      add a practice to the CM database list (after a first start);
 #                                           its practice database is the catalog PMSID of the SQL
 #                                           Server stand-in
-#   ./start.sh set-password NAME USER PASS  set a CM user's password in that practice's CM database
-#                                           (after the practice was chosen once)
+#   ./start.sh set-password NAME USER PASS [ROLES]  set a CM user's password in that practice's CM
+#                                           database (after the practice was chosen once), and with
+#                                           ROLES (comma-separated) the user's roles
 #   ./start.sh set-pms-password CATALOG PASS  set the PMS system user's password in a practice
 #                                           database of the SQL Server stand-in
 # Data live under $RM_HOME (default ~/.revenue-manager): cmdata/ (the CM root data folder),
@@ -55,26 +56,27 @@ print("Practice", name, "added; its CM folder is", folder)
 PY
     exit ;;
   set-password)
-    [ $# -eq 4 ] || { echo "usage: $0 set-password PRACTICE USER PASSWORD"; exit 2; }
+    [ $# -eq 4 ] || [ $# -eq 5 ] || { echo "usage: $0 set-password PRACTICE USER PASSWORD [ROLES]"; exit 2; }
     db=$(listdb); [ -n "$db" ] || { echo "Start the program once first."; exit 1; }
-    python3 - "$db" "$2" "$3" "$4" <<'PY'
+    python3 - "$db" "$2" "$3" "$4" ${5+"$5"} <<'PY'
 import glob, hashlib, sqlite3, sys
-db, name, user, password = sys.argv[1:]
+db, name, user, password = sys.argv[1:5]
+roles = sys.argv[5] if len(sys.argv) > 5 else None
 row = sqlite3.connect(db).execute("SELECT CM_Datapath FROM Practices WHERE Practice_Name = ?", (name,)).fetchone()
 if row is None:
     sys.exit("No practice " + name)
 files = glob.glob(row[0].rstrip("/\\") + "/*advantage.sqlite")
 try:
     c = sqlite3.connect(files[0])
-    n = c.execute("UPDATE CMUsers SET Password = ? WHERE UserName = ?",
-                  (hashlib.sha512(password.encode("utf-8")).hexdigest(), user)).rowcount
+    n = c.execute("UPDATE CMUsers SET Password = ?, Roles = IFNULL(?, Roles) WHERE UserName = ?",
+                  (hashlib.sha512(password.encode("utf-8")).hexdigest(), roles, user)).rowcount
 except (IndexError, sqlite3.OperationalError):
     sys.exit("Choose the practice in the program once first: that makes its CM database.")
 if n == 0:
-    c.execute("INSERT INTO CMUsers (UserName, Password, Roles) VALUES (?, ?, '')",
-              (user, hashlib.sha512(password.encode("utf-8")).hexdigest()))
+    c.execute("INSERT INTO CMUsers (UserName, Password, Roles) VALUES (?, ?, ?)",
+              (user, hashlib.sha512(password.encode("utf-8")).hexdigest(), roles or ""))
 c.commit()
-print("Password of", user, "set in", name)
+print("Password of", user, "set in", name, "" if roles is None else "with the roles " + roles)
 PY
     exit ;;
   set-pms-password)

@@ -13,8 +13,9 @@ namespace RCMIntegration
         /// EVHandler: the appointment, patient, case and insurance code go into a CMLibrary.EVRequest;
         /// quiet runs it with nobody to answer questions. The last four say whom to ask about:
         /// policy or tax id, NPI, payer id and the first date of service (yyyyMMdd). True when the
-        /// handler reports no error; False when the practice is not the current one, a detail is
-        /// missing or the date is not a date, no back end is loaded, or the handler reports an error.
+        /// handler reports the request completed ("Request Completed"); False when the practice is not
+        /// the current one, a detail is missing or the date is not a date, no back end is loaded, or
+        /// the handler answers with the reason the request stopped.
         /// </summary>
         public static bool EV_SendRequest(string practicePMSID, int apptID, string patientID, int caseID, string insuranceCode,
             bool quiet, string policyID, string npi, string payerID, string firstServiceDate)
@@ -36,8 +37,7 @@ namespace RCMIntegration
                 CaseID = caseID,
                 InsuranceCode = insuranceCode ?? ""
             };
-            string error = Declares.myPMS.EVHandler.RunRequest(request, quiet);
-            return string.IsNullOrEmpty(error);
+            return Declares.myPMS.EVHandler.RunRequest(request, quiet) == "Request Completed";
         }
     }
 }

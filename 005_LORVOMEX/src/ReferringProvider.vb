@@ -539,6 +539,11 @@ Public Class ReferringProvider
 
 #Region " Factory Methods "
 
+    ''' <summary>A new, active referring provider of the ReferringProviders list (a child, saved through the list).</summary>
+    Friend Shared Function NewReferringProvider() As ReferringProvider
+        Return Csla.DataPortal.Create(Of ReferringProvider)()
+    End Function
+
     Friend Shared Function GetReferringProvider(ByVal dr As SafeDataReader) As ReferringProvider
         Return New ReferringProvider(dr)
     End Function
@@ -546,6 +551,9 @@ Public Class ReferringProvider
 #End Region
 
 #Region " Constructors "
+
+    Private Sub New()
+    End Sub
 
     ''' <summary>
     ''' Marked as a child, so it is saved only through ReferringProviders.
@@ -558,6 +566,11 @@ Public Class ReferringProvider
 #End Region
 
 #Region " Data Access "
+
+    Protected Overrides Sub DataPortal_Create()
+        MarkAsChild()
+        mStatus = "ACTIVE"
+    End Sub
 
     Private Sub Fetch(ByVal dr As SafeDataReader)
         mRpID = dr.GetInt32("rp_id")

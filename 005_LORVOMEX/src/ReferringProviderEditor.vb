@@ -1,7 +1,6 @@
 ''' <summary>
 ''' The panel of the active referring providers (ReferringProviders): one row each, changed in place
-''' and saved together. ReferringProvider has no
-''' factory for a new row, so rows are not added here, and none are deleted (CanDeleteObject).
+''' or added with Add, and saved together; none are deleted (CanDeleteObject).
 ''' </summary>
 Public Class ReferringProviderEditor
     Inherits EditorPart
@@ -11,6 +10,7 @@ Public Class ReferringProviderEditor
 
     Public Sub New()
         MyBase.New("Referring Providers")
+        AddRowButtons(False)
         Try
             mList = ReferringProviders.GetReferringProviders("")
             Source.DataSource = mList
@@ -28,6 +28,7 @@ Public Class ReferringProviderEditor
         Source.EndEdit()
         If mList Is Nothing Then Return
         mList.Save()
+        Source.ResetBindings(False)
     End Sub
 
 #Region " IReferringProviderEditor "

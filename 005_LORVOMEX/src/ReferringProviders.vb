@@ -85,7 +85,15 @@ Public Class ReferringProviders
     Private mSQLOrderBy As String = " ORDER BY rp.last_name, rp.first_name"
 
     Private Sub New()
+        AllowNew = True
     End Sub
+
+    ''' <summary>A new row of the grid: a new referring provider, added to the list.</summary>
+    Protected Overrides Function AddNewCore() As Object
+        Dim item As ReferringProvider = ReferringProvider.NewReferringProvider()
+        Add(item)
+        Return item
+    End Function
 
 #End Region
 

@@ -4,9 +4,10 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
 ''' <summary>
 ''' Reads a connection file written by VarConnExporter and shows what it holds. The guide it
-''' carries is saved to the Guides folder; the receiver, session, password and licence connection
-''' and screen are kept in Imported for the practice's set-up, which has no store for them here.
-''' Closes with OK once a file was imported.
+''' carries is saved to the Guides folder, the receiver and the session to the practice's CM
+''' database as Setup > Receivers and Communications save them; the password and licence
+''' connection and screen, which have no store here, are kept in Imported. Closes with OK once a
+''' file was imported.
 ''' </summary>
 Public Class VarConnImporter
     Inherits Form
@@ -64,12 +65,41 @@ Public Class VarConnImporter
                 conn = CType(bf.Deserialize(fs), VarConnection)
             End Using
             If conn.IGuide IsNot Nothing Then conn.IGuide.Save(ImpGuide.IGuide.Folder)
+            If conn.Receiver IsNot Nothing Then StoreReceiver(conn.Receiver)
+            If conn.Session IsNot Nothing Then StoreSession(conn.Session)
             mImported = conn
             mContents.Text = Describe(conn)
             mStatus.Text = "Imported from " & mFile.Text.Trim
         Catch ex As Exception
             mStatus.Text = "Not imported: " & ex.Message
         End Try
+    End Sub
+
+    ''' <summary>The receiver in the Receivers list: the stored one of its code changed, or a new one.</summary>
+    Private Shared Sub StoreReceiver(ByVal imported As Receiver)
+        Dim list As Receivers = Receivers.GetReceivers()
+        Dim stored As Receiver = list.FirstOrDefault(Function(r) String.Compare(r.Code, imported.Code, True) = 0)
+        If stored Is Nothing Then
+            stored = list.AddNew()
+            stored.Code = imported.Code
+        End If
+        stored.Name = imported.Name
+        stored.ClaimNumberFormat = imported.ClaimNumberFormat
+        list.Save()
+    End Sub
+
+    ''' <summary>The session in the Sessions list: the stored one of its receiver and name changed, or a new one.</summary>
+    Private Shared Sub StoreSession(ByVal imported As CMLibrary.Session)
+        Dim list As Sessions = Sessions.GetList()
+        Dim stored As CMLibrary.Session = list.FirstOrDefault(Function(s) String.Compare(s.Receiver, imported.Receiver, True) = 0 AndAlso
+                                                                          String.Compare(s.Name, imported.Name, True) = 0)
+        If stored Is Nothing Then
+            list.Add(imported)
+        Else
+            stored.Address = imported.Address
+            stored.UserName = imported.UserName
+        End If
+        list.Save()
     End Sub
 
     Private Shared Function Describe(ByVal conn As VarConnection) As String

@@ -87,6 +87,25 @@ Public Class ProviderEditorTests
     End Sub
 
     <Fact>
+    Public Sub ReferringProvidersAreAddedAndListedAgain()
+        Using form As New Form
+            Dim editor As New LORVOMEX.ReferringProviderEditor
+            Dim grid As DataGridView = Shown(form, editor)
+            For Each name As String In {"WELBY", "KILDARE"}
+                editor.Controls.OfType(Of FlowLayoutPanel).Single.Controls.OfType(Of Button).Single(Function(b) b.Text = "Add").PerformClick()
+                Type(grid, grid.RowCount - 1, "LastName", name)
+            Next
+            editor.Save()
+            Assert.False(editor.IsDirty)
+        End Using
+        Assert.Equal(2, CInt(PracticeData.Scalar("SELECT COUNT(*) FROM referring_provider WHERE status = 'ACTIVE'")))
+        Using form As New Form
+            Dim grid As DataGridView = Shown(form, New LORVOMEX.ReferringProviderEditor)
+            Assert.Equal({"KILDARE", "WELBY"}, grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("LastName").Value)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub APINIsChangedAndSaved()
         PracticeData.Execute("INSERT INTO [CustomerData].[dbo].[Payer_Address] (Addresscode, Insurancecode, Insurer_ID, IDQualifier) VALUES ('MAIN', 'AC', 'P123', 'G2')",
                              "INSERT INTO Insurers (insurancecode, Insurancename) VALUES ('AC', 'ACME')",

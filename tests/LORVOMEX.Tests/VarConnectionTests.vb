@@ -14,6 +14,7 @@ Public Class VarConnectionTests
 
     Public Sub New(ByVal env As CMEnvironment)
         env.CurrentPractice()
+        CMEnvironment.Execute(Declares.db.CMConnection, "DELETE FROM tblSession")
         CMEnvironment.Execute(Declares.db.CMConnection, "DELETE FROM tblReceiver")
         CMEnvironment.Execute(Declares.db.CMConnection, "INSERT INTO tblReceiver (Code, Name) VALUES (?, ?)", "RCV1", "Clearing House")
     End Sub
@@ -45,6 +46,7 @@ Public Class VarConnectionTests
         Field(Of TextBox)(exporter, "FileName").Text = mFile
     End Sub
 
+    ''' <summary>The receiver, the session and the guide, deleted after the export, are stored again by the import.</summary>
     <Fact>
     Public Sub AConnectionIsExportedAndImportedBack()
         Dim guide As IGuide = IGuide.Eligibility270
@@ -57,6 +59,7 @@ Public Class VarConnectionTests
             Assert.Equal("Exported to " & mFile, Field(Of Label)(exporter, "Status").Text)
         End Using
         guide.Delete()
+        CMEnvironment.Execute(Declares.db.CMConnection, "DELETE FROM tblReceiver")
 
         Using importer As New LORVOMEX.VarConnImporter
             importer.Show()
@@ -71,6 +74,8 @@ Public Class VarConnectionTests
             Assert.Equal(guide.Loops.Count, back.Loops.Count)
             back.Delete()
         End Using
+        Assert.Equal("RCV1 Clearing House", LORVOMEX.Receivers.GetReceivers().Select(Function(r) r.Code & " " & r.Name).Single)
+        Assert.Equal("Portal RCV1 edi.example.com", LORVOMEX.Sessions.GetList().Select(Function(s) s.Name & " " & s.Receiver & " " & s.Address).Single)
     End Sub
 
     <Fact>
