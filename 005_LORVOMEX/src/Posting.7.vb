@@ -441,11 +441,11 @@ Partial Public Class Posting
                 Select Case service.EBStatusCode
                     Case ""
                         Return STATUS_PENDING
-                    ' Codes 1, 2, 3, 4 and 6 give 1, which is logged as "Eligibility is Active";
-                    ' codes 5, 7 and A give 0, which is logged as "Eligibility Not Active".
-                    Case "1", "2", "3", "4", "6"
+                    ' Codes 1, 2, 3, 4 and 5 give 1, which is logged as "Eligibility is Active";
+                    ' codes 6, 7 and A give 0, which is logged as "Eligibility Not Active".
+                    Case "1", "2", "3", "4", "5"
                         Return 1
-                    Case "5", "7", "A"
+                    Case "6", "7", "A"
                         Return 0
                 End Select
             End If
@@ -455,9 +455,9 @@ Partial Public Class Posting
                 Select Case service.EBStatusCode
                     Case ""
                         Return STATUS_PENDING
-                    Case "1", "2", "3", "4", "6"
+                    Case "1", "2", "3", "4", "5"
                         Return 1
-                    Case "5", "7", "A"
+                    Case "6", "7", "A"
                         Return 0
                 End Select
             End If
@@ -466,9 +466,9 @@ Partial Public Class Posting
             Select Case service.EBStatusCode
                 Case ""
                     Return STATUS_PENDING
-                Case "1", "2", "3", "4", "6"
+                Case "1", "2", "3", "4", "5"
                     Return 1
-                Case "5", "7", "A"
+                Case "6", "7", "A"
                     Return 0
             End Select
         Next

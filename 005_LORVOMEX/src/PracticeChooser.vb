@@ -6,8 +6,9 @@ Imports CMLibrary.Declares
 ''' list's aliases map a type of report ("3" remits, "StatusReceived", "EligibilityVerificationReceived",
 ''' "" other replies) with the practice's and the receiver's names in the report to a practice,
 ''' receiver code and insurance code. Choose takes the stored alias when one matches and the
-''' choice is not forced; otherwise the user picks them in this dialog, and the choice is stored
-''' as an alias for the next report. ReceiverCode and InsuranceCode are those of Selected.
+''' choice is not forced; otherwise the user picks them in this dialog, and a choice whose receiver
+''' code names a receiver is stored as an alias for the next report. ReceiverCode and InsuranceCode
+''' are those of Selected.
 ''' </summary>
 Public Class PracticeChooser
     Inherits Form
@@ -163,10 +164,15 @@ Public Class PracticeChooser
 #End Region
 
     ''' <summary>
-    ''' Chooses the receiver of a payer known by its insurance code: the stored alias of this type
-    ''' for that code, else the user's choice.
+    ''' Chooses the receiver of a remittance (type "3") from a payer known by its insurance code:
+    ''' the stored alias for that code, else the user's choice, stored under that code.
     ''' </summary>
     Public Sub ChooseReceiver(ByVal insuranceCode As String)
+        mType = "3"
+        mPracticeAlias = ""
+        mReceiverAlias = insuranceCode
+        Title = "Receiver of the remittance from " & insuranceCode
+        Description = "Please choose the receiver of the remittance from payer " & insuranceCode & "."
         Dim aliases As New AliasItems
         aliases.Fetch()
         For Each item As AliasItem In aliases
@@ -181,7 +187,7 @@ Public Class PracticeChooser
         Ask(aliases, guess)
     End Sub
 
-    ''' <summary>Shows the dialog, filled from the guess; on OK stores the choice as an alias.</summary>
+    ''' <summary>Shows the dialog, filled from the guess; on OK stores the choice as an alias when its receiver exists.</summary>
     Private Function Ask(ByVal aliases As AliasItems, ByVal guess As AliasItem) As Boolean
         Dim practices As CMPracticeList = CMPracticeList.GetList("")
         mPractices.DataSource = practices
@@ -201,10 +207,13 @@ Public Class PracticeChooser
         item.Practicealias = mPracticeAlias
         item.Receiveralias = mReceiverAlias
         item.ReceiverCode = mReceiverCode.Text.Trim
-        item.ReceiverName = Receiver.GetReceiver(item.ReceiverCode).Name
+        Dim chosenReceiver As Receiver = Receiver.GetReceiver(item.ReceiverCode)
+        item.ReceiverName = chosenReceiver.Name
         item.InsuranceCode = mInsuranceCode.Text.Trim
-        aliases.Add(item)
-        aliases.Update()
+        If Not chosenReceiver.IsNew Then
+            aliases.Add(item)
+            aliases.Update()
+        End If
         mSelected = item
         Return True
     End Function

@@ -181,7 +181,7 @@ Partial Public Module Utilities
                         ' elapsed.
                         If practice.Options.UseCommonReportFolder = False Then
                             System.IO.File.Move(String.Format("{0}{1}", practice.ActiveReportFolder, report.FileName), _
-                            String.Format("{0}{1}", String.Concat(practice.CMDataPath, "\Archives"), report.FileName))
+                            String.Format("{0}{1}", String.Concat(practice.CMDataPath, "\Archives\"), report.FileName))
                         End If
                     Catch ex As Exception
                     End Try

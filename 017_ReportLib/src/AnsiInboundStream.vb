@@ -5,7 +5,7 @@ Imports System.Text
 ''' A received X12 report, written into the stream from its ReportDescriptor. ViewReport reads it as
 ''' the exchange of its transaction set, shows it, and on Post (or at once when silent) hands it to
 ''' the PMS back end's posting (Declares.db.PostingMgr): an 835 to PostRemit, a 277 to Post277, a
-''' 271 to Post271, a 999 or 997 to PostAck. A report handed on is marked Posted.
+''' 271 to Post271, a 999 or 997 to PostAck. A report is marked Posted unless its posting answers False.
 ''' </summary>
 Public Class AnsiInboundStream
     Inherits MemoryStream
@@ -37,40 +37,43 @@ Public Class AnsiInboundStream
         End If
         If Not canPost Then Return
 
+        Dim posted As Boolean = True
         Select Case kind
             Case "835"
                 posting.PostRemit(xchg)
             Case "277"
-                posting.Post277(xchg)
+                posted = posting.Post277(xchg)
             Case "271"
                 ChooseResponsesToPost(CType(xchg, EligibilityResponseXchg))
-                posting.Post271(xchg, receiver, "")
+                posted = posting.Post271(xchg, receiver, "")
             Case "999", "997"
-                PostAcknowledgement(posting, xchg, kind)
+                posted = PostAcknowledgement(posting, xchg, kind)
         End Select
-        If ParentDescriptor IsNot Nothing Then ParentDescriptor.Posted = True
+        If posted AndAlso ParentDescriptor IsNot Nothing Then ParentDescriptor.Posted = True
     End Sub
 
     ''' <summary>
-    ''' Marks the response of each patient asked about as the one to post: a dependent, or a
-    ''' subscriber that has no dependent after it.
+    ''' Inserts, before the response of each patient asked about (a dependent, or a subscriber that
+    ''' has no dependent after it), its image to post; the responses read stay as they were read.
     ''' </summary>
     Private Shared Sub ChooseResponsesToPost(ByVal xchg As EligibilityResponseXchg)
         For Each view As EligibilityResponseView In xchg.ResponseViews
-            For i As Integer = 0 To view.Responses.Count - 1
-                Dim dependentFollows As Boolean = i + 1 < view.Responses.Count AndAlso view.Responses(i + 1).AnsiSourceLoop = "2100D"
-                If view.Responses(i).AnsiSourceLoop = "2100D" OrElse Not dependentFollows Then
-                    view.Responses(i).AnsiSourceLoop = EligibilityResponseXchg.ImageInsertLoop
-                End If
+            Dim read As New List(Of EligibilityResponse)(view.Responses)
+            view.Responses.Clear()
+            For i As Integer = 0 To read.Count - 1
+                Dim dependentFollows As Boolean = i + 1 < read.Count AndAlso read(i + 1).AnsiSourceLoop = "2100D"
+                If read(i).AnsiSourceLoop = "2100D" OrElse Not dependentFollows Then view.Responses.Add(read(i).ImageToPost)
+                view.Responses.Add(read(i))
             Next
         Next
     End Sub
 
     ''' <summary>
     ''' Hands on the transaction sets an acknowledgement answers (AK2, by control number) for the
-    ''' group it names (AK1): those accepted (IK5 or AK5 A or E) and those rejected, apart.
+    ''' group it names (AK1): those accepted (IK5 or AK5 A or E) and those rejected, apart. False when
+    ''' a posting answers False.
     ''' </summary>
-    Private Sub PostAcknowledgement(ByVal posting As PMS.IPosting, ByVal xchg As AnsiInboundXchg, ByVal kind As String)
+    Private Function PostAcknowledgement(ByVal posting As PMS.IPosting, ByVal xchg As AnsiInboundXchg, ByVal kind As String)
         Dim group As Integer = 0
         Dim accepted As New List(Of String)
         Dim rejected As New List(Of String)
@@ -87,8 +90,10 @@ Public Class AnsiInboundStream
             End Select
         Next
         Dim fileName As String = If(ParentDescriptor Is Nothing, "", ParentDescriptor.FileName)
-        If accepted.Count > 0 Then posting.PostAck(accepted, False, fileName, group, kind)
-        If rejected.Count > 0 Then posting.PostAck(rejected, True, fileName, group, kind)
-    End Sub
+        Dim posted As Boolean = True
+        If accepted.Count > 0 Then posted = posting.PostAck(accepted, False, fileName, group, kind)
+        If rejected.Count > 0 Then posted = posting.PostAck(rejected, True, fileName, group, kind) AndAlso posted
+        Return posted
+    End Function
 
 End Class

@@ -8,7 +8,7 @@
 Public Class EligibilityResponseXchg
     Inherits AnsiInboundXchg
 
-    ''' <summary>The source loop of the response a viewer's Post hands on to the PMS.</summary>
+    ''' <summary>The source loop of the image of a response that a viewer's Post hands on to the PMS.</summary>
     Public Const ImageInsertLoop As String = "ImageInsertLoop"
 
     Private ReadOnly mViews As New List(Of EligibilityResponseView)
@@ -122,7 +122,7 @@ Public Class EligibilityResponse
         End Get
     End Property
 
-    ''' <summary>The loop the response was read from: 2100C, 2100D, or ImageInsertLoop once chosen to post.</summary>
+    ''' <summary>The loop the response was read from, 2100C or 2100D; ImageInsertLoop for its image to post.</summary>
     Public Property AnsiSourceLoop() As String = ""
     ''' <summary>The patient's account number (REF*EJ).</summary>
     Public Property PatientID() As String = ""
@@ -136,6 +136,13 @@ Public Class EligibilityResponse
     Public Property InsurancePlanCode() As String = ""
     Public Property InsuredID() As String = ""
     Public Property Validation() As String = "Success"
+
+    ''' <summary>A copy of the response, with its benefits, in loop ImageInsertLoop.</summary>
+    Public Function ImageToPost() As EligibilityResponse
+        Dim image As EligibilityResponse = CType(MemberwiseClone(), EligibilityResponse)
+        image.AnsiSourceLoop = EligibilityResponseXchg.ImageInsertLoop
+        Return image
+    End Function
 
 End Class
 

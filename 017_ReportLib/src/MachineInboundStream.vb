@@ -4,7 +4,7 @@ Imports System.Text
 ''' <summary>
 ''' A received machine response, written into the stream from its ReportDescriptor. ViewReport reads
 ''' it, shows it, and on Post (or at once when silent) hands it to the PMS back end's PostResponse;
-''' a report handed on is marked Posted.
+''' the report is marked Posted unless that answers False.
 ''' </summary>
 Public Class MachineInboundStream
     Inherits MemoryStream
@@ -21,8 +21,7 @@ Public Class MachineInboundStream
             If Not ReportViewer.ShowReport(If(ParentDescriptor Is Nothing, MachineResponseXchg.HeaderRecord, ParentDescriptor.FileName), text, posting IsNot Nothing) Then Return
         End If
         If posting Is Nothing Then Return
-        posting.PostResponse(xchg)
-        If ParentDescriptor IsNot Nothing Then ParentDescriptor.Posted = True
+        If posting.PostResponse(xchg) AndAlso ParentDescriptor IsNot Nothing Then ParentDescriptor.Posted = True
     End Sub
 
 End Class

@@ -33,9 +33,9 @@ Public Class PostingTests
                               "VALUES (?, ?, ?, ?, 'ACMEGATE', 'BCBS')", Declares.practice.Id.ToString, type, practiceAlias, receiverAlias)
     End Sub
 
-    Private Shared Function Posted(ByVal text As String, ByVal fileType As String) As ReportDescriptor
+    Private Shared Function Posted(ByVal text As String, ByVal fileType As String, Optional ByVal quietly As Boolean = True) As ReportDescriptor
         Dim rd As ReportDescriptor = Nothing
-        CMEnvironment.Quietly(Sub() rd = Samples.Open(text, Samples.Descriptor(fileType)))
+        If quietly Then CMEnvironment.Quietly(Sub() rd = Samples.Open(text, Samples.Descriptor(fileType))) Else rd = Samples.Open(text, Samples.Descriptor(fileType))
         Return rd
     End Function
 
@@ -73,6 +73,99 @@ Public Class PostingTests
                                                                                "WHERE [Transaction] IS NULL AND ApptID = 5501 AND PatientID = 'C100'"))
     End Sub
 
+    ''' <summary>A reply for two subscribers (no dependents): each one's reply and status are written for the appointment it names.</summary>
+    <Fact>
+    Public Sub EachSubscriberOfAReplyIsPosted()
+        Assert.Equal("5501:Eligibility is Active,5502:Eligibility Not Active", PostedStatuses(Subscribers("EB*1**30", "EB*7**30")))
+        Assert.Equal("5501,5502", PracticeData.Scalar("SELECT group_concat(ApptID) FROM (SELECT ApptID FROM EVTransactions WHERE [Transaction] = 'REC' ORDER BY rowid)"))
+    End Sub
+
+    ''' <summary>
+    ''' EB01 1 to 5 are active, 6, 7 and A not: read from the benefit of service type 30, else of a
+    ''' UB type, else from the first benefit.
+    ''' </summary>
+    <Fact>
+    Public Sub ACoverageIsActiveOrNotByItsEB01()
+        Assert.Equal("5501:Eligibility Not Active,5502:Eligibility is Active,5503:Eligibility Not Active,5504:Eligibility is Active",
+                     PostedStatuses(Subscribers("EB*6**30", "EB*5**30", "EB*1**98~EB*6**UB", "EB*5**98")))
+    End Sub
+
+    ''' <summary>
+    ''' The sample reply with subscribers, of the benefits given, in place of the first and its
+    ''' dependent; each names its appointment (5501 on), as a reply to the program's request does.
+    ''' </summary>
+    Private Shared Function Subscribers(ByVal ParamArray benefits() As String) As String
+        For i As Integer = 1 To benefits.Length - 1
+            PracticeData.Execute(String.Format("INSERT INTO appointments (ApptID, PatientID) VALUES ({0}, 'C{1}')", 5501 + i, 100 + i))
+        Next
+        Dim loops As String = String.Concat(benefits.Select(Function(eb, i) String.Format("HL*{0}*2*22*0~TRN*2*{1}*9MAINST~NM1*IL*1*DOE*JOHN{0}****MI*W123~REF*EJ*{1}~{2}~", i + 3, 5501 + i, eb)))
+        Return Samples.Eligibility.Substring(0, Samples.Eligibility.IndexOf("HL*3*")) & loops & Samples.Eligibility.Substring(Samples.Eligibility.IndexOf("SE*"))
+    End Function
+
+    ''' <summary>Posts the reply with no request active and returns the appointments and statuses written, in order.</summary>
+    Private Shared Function PostedStatuses(ByVal reply As String) As String
+        Declares.practice.ActiveRequest = New EVRequest
+        Dim rd As ReportDescriptor = Nothing
+        CMEnvironment.Quietly(Sub() rd = Samples.Open(reply, Samples.Descriptor("271"), "RCV1"))
+        Assert.True(rd.Posted)
+        Return CStr(PracticeData.Scalar("SELECT group_concat(ApptID || ':' || TransStatusMsg) FROM (SELECT * FROM EVTransactions WHERE [Transaction] IS NULL ORDER BY rowid)"))
+    End Function
+
+    ''' <summary>A reply from a payer the practice does not know is not posted, so it stays listed.</summary>
+    <Fact>
+    Public Sub AReplyOfAnUnknownPayerIsNotMarkedPosted()
+        Dim shown As New List(Of String)
+        Answering(Function(f)
+                      shown.Add(f.Text)
+                      Return False
+                  End Function, Sub() Assert.False(Posted(Samples.Eligibility.Replace("MI*W123", "MI*Z999"), "271", False).Posted))
+        Assert.Single(shown)
+        Assert.Equal(0L, PracticeData.Scalar("SELECT COUNT(*) FROM EVTransactions"))
+    End Sub
+
+    ''' <summary>
+    ''' A remittance from BCBS with no alias: the chooser asks by the payer's code. An answer naming
+    ''' no receiver is not kept, so the next remittance asks again; one naming ACMEGATE is kept as a
+    ''' remittance's alias, even after a reply of another type.
+    ''' </summary>
+    <Fact>
+    Public Sub AChoosersAnswerIsKeptOnlyWhenItsReceiverExists()
+        Dim asked As New List(Of String)
+        Dim answers As New Queue(Of String)({"NOSUCH", "ACMEGATE"})
+        Dim chooser As New Func(Of Form, Boolean)(
+            Function(f)
+                If TypeOf f IsNot LORVOMEX.PracticeChooser Then Return False
+                asked.Add(f.Text)
+                f.Controls.OfType(Of TableLayoutPanel).Single.Controls.OfType(Of TextBox).First.Text = answers.Dequeue
+                CType(f.AcceptButton, Button).PerformClick()
+                Return True
+            End Function)
+        Answering(chooser, Sub() Posted(Samples.Remit, "835", False))
+        Answering(chooser, Sub() Posted(Samples.Remit, "835", False))
+        Assert.Equal({"Receiver of the remittance from BCBS", "Receiver of the remittance from BCBS"}, asked)
+        Dim saved As New AliasItems
+        saved.Fetch()
+        Assert.Equal("3 BCBS ACMEGATE", String.Join("|", saved.Cast(Of AliasItem).Select(Function(a) a.AliasType & " " & a.InsuranceCode & " " & a.ReceiverCode)))
+        Declares.db.PracticeChooser.Type = "EligibilityVerificationReceived"
+        Answering(chooser, Sub() Posted(Samples.Remit, "835", False))
+        Assert.Equal(2, asked.Count)
+    End Sub
+
+    ''' <summary>Runs the job, handing each dialog it opens to answer; one not answered (False) is cancelled.</summary>
+    Private Shared Sub Answering(ByVal answer As Func(Of Form, Boolean), ByVal job As Action)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                           If answer(f) Then Continue For
+                                           f.DialogResult = DialogResult.Cancel
+                                           f.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            job()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ARequestWithNoReplyIsPostedWithWhatTheSendingSaid()
         Declares.practice.ActiveRequest = New EVRequest With {.ApptID = 5501, .PatientID = "C100"}
@@ -87,8 +180,7 @@ Public Class PostingTests
     ''' </summary>
     <Fact>
     Public Sub ARemittanceIsPostedToTheReceivablesItPays()
-        Alias_("", "", "")
-        CMEnvironment.Execute(Declares.db.CMDBListConnection, "UPDATE aliases SET AliasType = ?", CType(Declares.db.PracticeChooser, LORVOMEX.PracticeChooser).Type)
+        Alias_("3", "", "")
         For Each code As String() In {New String() {"PaymentCode", "INSPAY", "2"}, New String() {"45", "WO45", "8"}}
             CMEnvironment.Execute(Declares.db.CMConnection, "INSERT INTO ERAPostingCodes (Receiver, ERACode, PMSCode, PMSCodeType) VALUES ('ACMEGATE', ?, ?, ?)", code(0), code(1), CInt(code(2)))
         Next

@@ -4,7 +4,7 @@ Imports ReportLib
 Imports Xunit
 
 ' A report opened silently is handed to the PMS back end's posting member of its kind and marked
-' posted; with no back end it is left as it is.
+' posted when that answers True; with no back end it is left as it is.
 <Collection("CM")>
 Public Class PostingRouteTests
 
@@ -12,6 +12,10 @@ Public Class PostingRouteTests
 
     Public Sub New(ByVal env As CMEnvironment)
         Declares.db.PostingMgr = mPosting.Object
+        mPosting.Setup(Function(p) p.Post277(It.IsAny(Of Object))).Returns(True)
+        mPosting.Setup(Function(p) p.Post271(It.IsAny(Of Object), It.IsAny(Of String), It.IsAny(Of String))).Returns(True)
+        mPosting.Setup(Function(p) p.PostAck(It.IsAny(Of List(Of String)), It.IsAny(Of Boolean), It.IsAny(Of String), It.IsAny(Of Integer), It.IsAny(Of String))).Returns(True)
+        mPosting.Setup(Function(p) p.PostResponse(It.IsAny(Of Object))).Returns(True)
     End Sub
 
     <Fact>
@@ -22,11 +26,12 @@ Public Class PostingRouteTests
         Assert.True(Samples.Open(Samples.Status, Samples.Descriptor("277")).Posted)
         mPosting.Verify(Sub(p) p.Post277(It.Is(Of StatusResponseXchg)(Function(x) x.ResponseViews(0).Responses(0).ClaimID = "1042")), Times.Once)
 
-        ' Of a subscriber and the dependent asked about, the dependent's answer is the one posted.
+        ' Of a subscriber and the dependent asked about, the dependent's answer is the one posted:
+        ' its image stands before it.
         Assert.True(Samples.Open(Samples.Eligibility, Samples.Descriptor("271"), "RCV1").Posted)
         mPosting.Verify(Sub(p) p.Post271(It.Is(Of EligibilityResponseXchg)(Function(x) _
-            x.ResponseViews(0).Responses(0).AnsiSourceLoop = "2100C" AndAlso
-            x.ResponseViews(0).Responses(1).AnsiSourceLoop = EligibilityResponseXchg.ImageInsertLoop), "RCV1", ""), Times.Once)
+            String.Join(" ", x.ResponseViews(0).Responses.Select(Function(r) r.AnsiSourceLoop & ":" & r.PatientName)) =
+            "2100C:DOE,JOHN ImageInsertLoop:DOE,JANE 2100D:DOE,JANE"), "RCV1", ""), Times.Once)
 
         Assert.True(Samples.Open(Samples.Acknowledgement, Samples.Descriptor("999")).Posted)
         mPosting.Verify(Function(p) p.PostAck(It.Is(Of List(Of String))(Function(l) l.SequenceEqual({"0001"})), False, "report.999", 17, "999"), Times.Once)
