@@ -15,7 +15,7 @@ namespace RCMIntegration
         /// policy or tax id, NPI, payer id and the first date of service (yyyyMMdd). True when the
         /// handler reports the request completed ("Request Completed"); False when the practice is not
         /// the current one, a detail is missing or the date is not a date, no back end is loaded, or
-        /// the handler answers with the reason the request stopped.
+        /// the handler answers with the reason the request stopped or the request throws.
         /// </summary>
         public static bool EV_SendRequest(string practicePMSID, int apptID, string patientID, int caseID, string insuranceCode,
             bool quiet, string policyID, string npi, string payerID, string firstServiceDate)
@@ -37,7 +37,14 @@ namespace RCMIntegration
                 CaseID = caseID,
                 InsuranceCode = insuranceCode ?? ""
             };
-            return Declares.myPMS.EVHandler.RunRequest(request, quiet) == "Request Completed";
+            try
+            {
+                return Declares.myPMS.EVHandler.RunRequest(request, quiet) == "Request Completed";
+            }
+            catch (Exception)
+            {
+                return false;
+            }
         }
     }
 }

@@ -30,6 +30,11 @@ Public MustInherit Class EditorPart
         ' typed into its new row, or when the current row of a bound list is deleted.
         Grid.AllowUserToAddRows = False
         Grid.AllowUserToDeleteRows = False
+        ' A value the cell's type refuses is shown on the status line, and the cell keeps its value.
+        AddHandler Grid.DataError, Sub(s, e)
+                                       Status.Text = e.Exception.Message
+                                       Grid.CancelEdit()
+                                   End Sub
         ' The business objects' state flags and broken rules are no columns.
         AddHandler Grid.ColumnAdded, Sub(s, e) If StateColumns.Contains(e.Column.DataPropertyName) Then e.Column.Visible = False
         Grid.DataSource = Source

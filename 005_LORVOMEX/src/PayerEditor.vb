@@ -13,7 +13,6 @@ Public Class PayerEditor
     Public Sub New()
         MyBase.New("Payers")
         Grid.AutoGenerateColumns = False
-        AddHandler Grid.DataError, Sub(s, e) Status.Text = e.Exception.Message
         Try
             Grid.Columns.AddRange(TextColumn("Code", "Code", True), TextColumn("Name", "Name"), TextColumn("AddressName", "Address name"),
                 TextColumn("AddressLine1", "Address line 1"), TextColumn("AddressLine2", "Address line 2"), TextColumn("City", "City"),

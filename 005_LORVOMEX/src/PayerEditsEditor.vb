@@ -13,7 +13,6 @@ Public Class PayerEditsEditor
     Public Sub New()
         MyBase.New("Payer Edits")
         Grid.AutoGenerateColumns = False
-        AddHandler Grid.DataError, Sub(s, e) Status.Text = e.Exception.Message
         Try
             Grid.Columns.AddRange(TextColumn("Code", "Payer ID", True), TextColumn("Name", "Name", True), TextColumn("LocPayerID", "Local payer ID", True),
                 CheckColumn("UseMCD", "MCD"), CheckColumn("ValidateDiags", "Validate diagnoses"), CheckColumn("ValidateProcs", "Validate procedures"),

@@ -48,7 +48,8 @@ Public Class IGuideEditor
             AddHandler box.TextChanged, AddressOf Changed
         Next
         AddHandler mTemplates.CellValueChanged, AddressOf Changed
-        AddHandler mTemplates.RowsRemoved, AddressOf Changed
+        ' Mono's grid removes its new-row line, the last row, when the grid is shown: that is no change.
+        AddHandler mTemplates.RowsRemoved, Sub(s, e) If e.RowIndex < mTemplates.RowCount Then Changed(s, e)
         AddHandler mGuides.SelectedIndexChanged, AddressOf GuideChosen
         LoadGuides(Nothing)
     End Sub

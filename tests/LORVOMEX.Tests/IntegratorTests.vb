@@ -3,7 +3,8 @@ Imports Moq
 Imports Xunit
 
 ' The integration entry point hands an eligibility request to the back end's handler, which answers
-' "Request Completed" when it sent the request, else the reason it stopped.
+' "Request Completed" when it sent the request, else the reason it stopped; a request that throws
+' is not sent.
 <Collection("CM")>
 Public Class IntegratorTests
 
@@ -25,6 +26,22 @@ Public Class IntegratorTests
                 Assert.Equal(answer.Value, RCMIntegration.Integrator.EV_SendRequest(Declares.practice.PMSID, 5501, "C100", 1, "ACME", True,
                                                                                     "W123", "1234567893", "PAYER01", "20240105"))
             Next
+        Finally
+            Declares.myPMS = loaded
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ARequestThatThrowsIsNotSent()
+        Dim loaded As PMS.IPMS = Declares.myPMS
+        Try
+            Dim handler As New Mock(Of PMS.IEVHandler)
+            handler.Setup(Function(h) h.RunRequest(It.IsAny(Of Object), False)).Throws(New ArgumentException("Format of the initialization string does not conform to specification"))
+            Dim backEnd As New Mock(Of PMS.IPMS)
+            backEnd.SetupGet(Function(p) p.EVHandler).Returns(handler.Object)
+            Declares.myPMS = backEnd.Object
+            Assert.False(RCMIntegration.Integrator.EV_SendRequest(Declares.practice.PMSID, 13, "", 0, "test001", False,
+                                                                 "123456789", "1234567893", "PAYER01", "20240105"))
         Finally
             Declares.myPMS = loaded
         End Try

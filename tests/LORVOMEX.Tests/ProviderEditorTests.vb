@@ -86,6 +86,22 @@ Public Class ProviderEditorTests
         Assert.Equal("1234567893", PracticeData.Scalar("SELECT NPI FROM referring_provider WHERE rp_id = 7"))
     End Sub
 
+    ''' <summary>Text typed into a whole-number cell is refused on the status line; the cell keeps its value and the row's other edit is saved.</summary>
+    <Fact>
+    Public Sub AValueOfTheWrongTypeIsRefusedAndTheRestSaved()
+        PracticeData.Execute("INSERT INTO referring_provider (rp_id, name, last_name, first_name, status, group_id) VALUES (7, 'WELBY, MARCUS', 'WELBY', 'MARCUS', 'ACTIVE', 3)")
+        Using form As New Form
+            Dim editor As New LORVOMEX.ReferringProviderEditor
+            Dim grid As DataGridView = Shown(form, editor)
+            Type(grid, 0, "GroupID", "abc")
+            Assert.Contains("abc", StatusOf(editor))
+            Type(grid, 0, "NPI", "1234567893")
+            editor.Save()
+            Assert.False(editor.IsDirty)
+        End Using
+        Assert.Equal("3 1234567893", PracticeData.Scalar("SELECT group_id || ' ' || NPI FROM referring_provider WHERE rp_id = 7"))
+    End Sub
+
     <Fact>
     Public Sub ReferringProvidersAreAddedAndListedAgain()
         Using form As New Form

@@ -170,6 +170,23 @@ namespace RevenueManager.Tests
         }
 
         [Fact]
+        public void AGuideOpenedAndClosedUnchangedIsNotAskedAbout()
+        {
+            IGuide guide = IGuide.Eligibility270();
+            guide.Name = "ACME 270";
+            guide.Save(IGuide.Folder);
+            // The editor is opened anew: one left open by another test is closed first.
+            foreach (IGuideEditor open in Driver.Panel1(mProgram.Main).Controls.OfType<IGuideEditor>().ToList())
+                Driver.Answering(f => false, () => Driver.Press(open, "Close"));
+            Driver.Asked.Clear();
+            Driver.Answering(f => false, () => Driver.Click(mProgram.Main, "Tools", "Implementation Guides"));
+            IGuideEditor editor = Driver.Panel1(mProgram.Main).Controls.OfType<IGuideEditor>().Single();
+            Driver.Answering(f => false, () => Driver.Press(editor, "Close"));
+            Assert.Empty(Driver.Panel1(mProgram.Main).Controls.OfType<IGuideEditor>());
+            Assert.Empty(Driver.Asked);
+        }
+
+        [Fact]
         public void RulesEditorSavesARuleSet()
         {
             string file = Path.Combine(mProgram.Home, "payer.ruleset");
