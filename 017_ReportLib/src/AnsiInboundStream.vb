@@ -73,7 +73,7 @@ Public Class AnsiInboundStream
     ''' group it names (AK1): those accepted (IK5 or AK5 A or E) and those rejected, apart. False when
     ''' a posting answers False.
     ''' </summary>
-    Private Function PostAcknowledgement(ByVal posting As PMS.IPosting, ByVal xchg As AnsiInboundXchg, ByVal kind As String)
+    Private Function PostAcknowledgement(ByVal posting As PMS.IPosting, ByVal xchg As AnsiInboundXchg, ByVal kind As String) As Boolean
         Dim group As Integer = 0
         Dim accepted As New List(Of String)
         Dim rejected As New List(Of String)
