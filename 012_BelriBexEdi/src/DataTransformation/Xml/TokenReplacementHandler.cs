@@ -229,8 +229,8 @@ namespace BelriBex.Edi.DataTransformation.Xml
                 System.Xml.XmlDocumentFragment xFrag = xmlTemplateWithTokensReplaced.CreateDocumentFragment();
                 xFrag.InnerXml = GetXMLTemplate_REF(rule.Value[0], rule.Value[1], rule.Value[2]);
                 // Each REF segment goes at the end of the first matching loop. If that loop is
-                // missing, oNode is null and this throws.
-                oNode.AppendChild(xFrag);
+                // missing, the segment is skipped.
+                if (oNode != null) oNode.AppendChild(xFrag);
             }
 
             #endregion
@@ -318,8 +318,7 @@ namespace BelriBex.Edi.DataTransformation.Xml
 
 
         /// <summary>
-        /// Arguments are inserted unescaped into attribute values, so a quote or ampersand in them
-        /// breaks fragment parsing.
+        /// Arguments are escaped before they are inserted into attribute values.
         /// </summary>
         private string GetXMLTemplate_REF(string sQualifier, string sValue, string sDesc)
         {
@@ -327,17 +326,17 @@ namespace BelriBex.Edi.DataTransformation.Xml
             sbXML.AppendLine("<SEGMENT ImageIndex=\"6\" ItemID=\"287\" Name=\"Information Receiver Additional Identification\" MessageIdentifier=\"REF\" Suppress=\"-1\">");
 
             sbXML.AppendLine("<ELEMENT ImageIndex=\"10\" ItemID=\"288\" Name=\"Reference Identification Qualifier\" MessageIdentifier=\"REF01\" MinLength=\"2/0\" MaxLength=\"3\" Required=\"-1\" DefaultMessageValue=\"289\" MessageValue=\"289\" DefaultRequired=\"-1\" DefaultMinLength=\"2/0\" DefaultMaxLength=\"3\">");
-            sbXML.AppendFormat("<VALUE ImageIndex=\"2\" ItemID=\"289\" Name=\"Federal Taxpayer's Identification Number\" MessageIdentifier=\"{0}\" />", sQualifier);
+            sbXML.AppendFormat("<VALUE ImageIndex=\"2\" ItemID=\"289\" Name=\"Federal Taxpayer's Identification Number\" MessageIdentifier=\"{0}\" />", System.Security.SecurityElement.Escape(sQualifier));
             sbXML.AppendLine("");
             sbXML.AppendLine("</ELEMENT>");
 
             sbXML.AppendLine("<ELEMENT ImageIndex=\"10\" ItemID=\"290\" Name=\"Reference Identification\" MessageIdentifier=\"REF02\" MinLength=\"1/0\" MaxLength=\"30\" Required=\"-1\" DefaultMessageValue=\"291\" MessageValue=\"291\" DefaultRequired=\"-1\" DefaultMinLength=\"1/0\" DefaultMaxLength=\"30\">");
-            sbXML.AppendFormat("<VALUE ImageIndex=\"2\" ItemID=\"291\" Name=\"\" MessageIdentifier=\"{0}\" />", sValue);
+            sbXML.AppendFormat("<VALUE ImageIndex=\"2\" ItemID=\"291\" Name=\"\" MessageIdentifier=\"{0}\" />", System.Security.SecurityElement.Escape(sValue));
             sbXML.AppendLine("</ELEMENT>");
 
             sbXML.AppendLine("");
             sbXML.AppendLine("<ELEMENT ImageIndex=\"10\" ItemID=\"292\" Name=\"Description\" MessageIdentifier=\"REF03\" MinLength=\"1/0\" MaxLength=\"80\" DefaultMessageValue=\"293\" MessageValue=\"293\" DefaultMinLength=\"1/0\" DefaultMaxLength=\"80\">");
-            sbXML.AppendFormat("<VALUE ImageIndex=\"2\" ItemID=\"293\" Name=\"\" MessageIdentifier=\"{0}\" />", sDesc);
+            sbXML.AppendFormat("<VALUE ImageIndex=\"2\" ItemID=\"293\" Name=\"\" MessageIdentifier=\"{0}\" />", System.Security.SecurityElement.Escape(sDesc));
             sbXML.AppendLine("</ELEMENT>");
             sbXML.AppendLine("</SEGMENT>");
 
