@@ -1,6 +1,7 @@
 using System;
 using System.Xml.XPath;
 using System.Xml;
+using System.Globalization;
 
 namespace BelriBex.Edi.DataTransformation.Xml
 {
@@ -54,8 +55,8 @@ namespace BelriBex.Edi.DataTransformation.Xml
                     string itemValue = FormatValue(itemID, valueFormat);
                     itemValue = FormatValueLengthAndPadding(itemValue, itemValueMinLength, itemValueMaxLength);
                     item.MoveToAttribute("MessageIdentifier", string.Empty);
-                    // The formatted text becomes the VALUE's content, and the MessageIdentifier
-                    // attribute keeps the unformatted source.
+                    // The navigator stands on the MessageIdentifier attribute, so the formatted text
+                    // replaces its value, which the 270 writer reads.
                     item.InnerXml = itemValue;
 
 
@@ -148,10 +149,10 @@ namespace BelriBex.Edi.DataTransformation.Xml
             {
                // The length of each "<ASCIIVALUEFORHEX:...>" tag is added back so that tags do not
                // count against MaxLength. If the widened limit exceeds the value's length,
-               // Substring throws.
+               // the whole value is kept.
                formatItemValueMaxLength = formatItemValueMaxLength + CalculateSpecialTagLength(itemValue);    
 
-                itemValueFormatted = itemValue.Substring(0, formatItemValueMaxLength);
+                itemValueFormatted = itemValue.Substring(0, Math.Min(formatItemValueMaxLength, itemValue.Length));
             }
             return itemValueFormatted;
 
@@ -213,8 +214,8 @@ namespace BelriBex.Edi.DataTransformation.Xml
         }
 
         /// <summary>
-        /// Unparsable or empty dates fall back to the current time rather than failing. "hhmm" is
-        /// the 12-hour clock, so 14:30 becomes "0230".
+        /// Unparsable or empty dates fall back to the current time rather than failing. Times are
+        /// written on the 24-hour clock, so 14:30 becomes "1430".
         /// </summary>
         private string FormatValue(string itemValue, string valueFormat)
         {
@@ -235,13 +236,13 @@ namespace BelriBex.Edi.DataTransformation.Xml
                             {
                                 case "yyyyMMdd":
                                     DateTime formatDateyMd;
-                                    if (!DateTime.TryParse(itemValue, out formatDateyMd))
+                                    if (!DateTime.TryParse(itemValue, out formatDateyMd) && !DateTime.TryParseExact(itemValue, "yyyyMMdd", CultureInfo.InvariantCulture, DateTimeStyles.None, out formatDateyMd))
                                         formatDateyMd = DateTime.Now;
                                     formatedItemValue = String.Format("{0:yyyyMMdd}", formatDateyMd);
                                     break;
                                 case "yyMMdd":
                                     DateTime formatDateyyMd;
-                                    if (!DateTime.TryParse(itemValue, out formatDateyyMd))
+                                    if (!DateTime.TryParse(itemValue, out formatDateyyMd) && !DateTime.TryParseExact(itemValue, "yyyyMMdd", CultureInfo.InvariantCulture, DateTimeStyles.None, out formatDateyyMd))
                                         formatDateyyMd = DateTime.Now;
                                     formatedItemValue = String.Format("{0:yyMMdd}", formatDateyyMd);
                                     break;
@@ -249,7 +250,7 @@ namespace BelriBex.Edi.DataTransformation.Xml
                                     DateTime formatDatehm;
                                     if (!DateTime.TryParse(itemValue, out formatDatehm))
                                         formatDatehm = DateTime.Now;
-                                    formatedItemValue = String.Format("{0:hhmm}", formatDatehm);
+                                    formatedItemValue = String.Format("{0:HHmm}", formatDatehm);
                                     break;
                             }
                             break;
@@ -267,14 +268,14 @@ namespace BelriBex.Edi.DataTransformation.Xml
                         case "D6":
                         case "1":
                             DateTime formatDateyyMd;
-                            if (!DateTime.TryParse(itemValue, out formatDateyyMd))
+                            if (!DateTime.TryParse(itemValue, out formatDateyyMd) && !DateTime.TryParseExact(itemValue, "yyyyMMdd", CultureInfo.InvariantCulture, DateTimeStyles.None, out formatDateyyMd))
                                 formatDateyyMd = DateTime.Now;
                             formatedItemValue = String.Format("{0:yyMMdd}", formatDateyyMd);
                             break;
                         case "D8":
                         case "2":
                             DateTime formatDateyMd;
-                            if (!DateTime.TryParse(itemValue, out formatDateyMd))
+                            if (!DateTime.TryParse(itemValue, out formatDateyMd) && !DateTime.TryParseExact(itemValue, "yyyyMMdd", CultureInfo.InvariantCulture, DateTimeStyles.None, out formatDateyMd))
                                 formatDateyMd = DateTime.Now;
                             formatedItemValue = String.Format("{0:yyyyMMdd}", formatDateyMd);
                             break;
@@ -290,7 +291,7 @@ namespace BelriBex.Edi.DataTransformation.Xml
                             DateTime formatDatehm;
                             if (!DateTime.TryParse(itemValue, out formatDatehm))
                                 formatDatehm = DateTime.Now;
-                            formatedItemValue = String.Format("{0:hhmm}", formatDatehm);
+                            formatedItemValue = String.Format("{0:HHmm}", formatDatehm);
                             break;
                     }
                 }
