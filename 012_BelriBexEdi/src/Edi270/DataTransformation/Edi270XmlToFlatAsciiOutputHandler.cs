@@ -357,7 +357,10 @@ namespace BelriBex.Edi.Edi270.DataTransformation
                 // Get Node with the ItemID = MessageValue
                 childNode = node.SelectSingleNode("./*[@ItemID='" + messageValue + "']");
 
-                ProcessNode(childNode);
+                if (childNode != null)
+                {
+                    ProcessNode(childNode);
+                }
             }
 
         }
