@@ -936,6 +936,7 @@ namespace BelriBex.Edi.Edi271.DataTransformation
 				// a null one.
 				FunctionalAcknowledgementTransaction transaction			   = new FunctionalAcknowledgementTransaction();
 				FunctionalAcknowledgementTransactionNotes transactionNotes	   = new FunctionalAcknowledgementTransactionNotes();
+				bool notesPending = false;
 					
 				FunctionalAcknowledgementGroupHeader groupHeader			   = new FunctionalAcknowledgementGroupHeader();
 				FunctionalAcknowledgementTransactionHeader transactionHeader   = new FunctionalAcknowledgementTransactionHeader();
@@ -987,9 +988,12 @@ namespace BelriBex.Edi.Edi271.DataTransformation
 							break;
 						case "AK3":
 							// Each AK3 starts a new notes group. The AK4 segments that follow add
-							// element notes to it, and the next AK5 attaches it to the
+							// element notes to it, and the next AK3 or AK5 attaches it to the
 							// transaction.
+							if(notesPending)
+								transaction.Notes.Add(transactionNotes);
 							transactionNotes = new FunctionalAcknowledgementTransactionNotes();
+							notesPending = true;
 							segmentNote      = new FunctionalAcknowledgementSegmentNote();
 							
 							foreach(EdiElement element in segment.Elements)
@@ -1042,6 +1046,8 @@ namespace BelriBex.Edi.Edi271.DataTransformation
 							// far and adds the transaction to the acknowledgement. An AK2 with no
 							// AK5 after it is never added.
 							transaction.Notes.Add(transactionNotes);
+							transactionNotes = new FunctionalAcknowledgementTransactionNotes();
+							notesPending = false;
 							transactionTrailer = new FunctionalAcknowledgementTransactionTrailer();
 							
 							foreach(EdiElement element in segment.Elements)
