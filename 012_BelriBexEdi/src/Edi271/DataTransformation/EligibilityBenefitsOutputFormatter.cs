@@ -103,10 +103,11 @@ namespace BelriBex.Edi.Edi271.DataTransformation
                     // Identify if the benefit has expired.
                     if (benefit.DateQualifier == "357")
                     {
-                        // DatePeriod must be exactly eight digits in yyyyMMdd form, otherwise
-                        // ParseExact throws and the whole table fails.
-                        DateTime expirationDate = DateTime.ParseExact(benefit.DatePeriod, "yyyyMMdd", new System.Globalization.CultureInfo("en-US"));
-                        if (DateTime.Now > expirationDate)
+                        // Only a DatePeriod of exactly eight digits in yyyyMMdd form is checked
+                        // for expiry; any other form leaves the information code as it is.
+                        DateTime expirationDate;
+                        if (DateTime.TryParseExact(benefit.DatePeriod, "yyyyMMdd", new System.Globalization.CultureInfo("en-US"), System.Globalization.DateTimeStyles.None, out expirationDate)
+                            && DateTime.Now.Date > expirationDate)
                         {
                             benefit.InformationCode = "6";  // Inactive
                         }
