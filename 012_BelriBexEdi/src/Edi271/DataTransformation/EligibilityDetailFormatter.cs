@@ -355,13 +355,20 @@ namespace BelriBex.Edi.Edi271.DataTransformation
 
             if (edr != null)
             {
-                while (edr.Read())
+                try
                 {
-                    int codeListID = edr.GetInt32("CodeListID");
-                    string code = edr.GetNullableString("Code");
-                    string description = edr.GetNullableString("Description");
+                    while (edr.Read())
+                    {
+                        int codeListID = edr.GetInt32("CodeListID");
+                        string code = edr.GetNullableString("Code");
+                        string description = edr.GetNullableString("Description");
 
-                    mEdiCodeDescriptions.AddCodeDescription(codeListID, code, description);
+                        mEdiCodeDescriptions.AddCodeDescription(codeListID, code, description);
+                    }
+                }
+                finally
+                {
+                    edr.Close();
                 }
             }
         }
