@@ -217,7 +217,7 @@ namespace BelriBex.Edi
                         dtValue = DateTime.MinValue;
                     }
 
-                    returnValue = string.Format("{0:hh:mm}", dtValue);
+                    returnValue = string.Format("{0:HH:mm}", dtValue);
                     break;
                 case EdiOutputFormat.Currency:
                     inputFormatString = GetInputFormatString(inputFormat);
