@@ -412,6 +412,7 @@ namespace BelriBex.Edi.Rules
                 sb.Append(String.Format("{0}={1}|\n", dr.GetName(i), myCol1Val));
             }
             sIDSet = sb.ToString();
+            dr.Close();
 
             return sIDSet ;
         }
@@ -1325,7 +1326,7 @@ namespace BelriBex.Edi.Rules
                         //Execute Rules
                         RuleExecution re = new RuleExecution(new RuleValidation(ruleResult.GetType(), null), ruleResult);
                         ruleSet.Execute(re);
-                        if (inputData.TransactionType == "837" && inputData.LoopRule_XMT != null)
+                        if (inputData.TransactionType == "837" && !string.IsNullOrEmpty(inputData.LoopRule_XMT))
                         {
                             try
                             {
