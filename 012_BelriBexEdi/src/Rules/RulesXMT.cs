@@ -84,7 +84,7 @@ namespace BelriBex.Edi.Rules
 			{
 				string _sLoop_Segment = "Loop" + sLoop_Segment;
 				// This writes into the array split from the row, so a field index past the row's
-				// field count ends in the IndexOutOfRange branch and the value is dropped.
+				// field count ends in the IndexOutOfRange branch, which extends the row.
 				_xmt_dict[_sLoop_Segment][iFieldIdx] = sValue;
 
 				// add the 'claim items to be printed' to the sorted dict
@@ -102,6 +102,14 @@ namespace BelriBex.Edi.Rules
 			{
 				Console.WriteLine(sLoop_Segment + ":Index NOT Found");
 				// actually, this should not happen!
+				if (iFieldIdx >= 0)
+				{
+					string[] _row = _xmt_dict["Loop" + sLoop_Segment];
+					Array.Resize(ref _row, iFieldIdx + 1);
+					_row[iFieldIdx] = sValue;
+					_xmt_dict["Loop" + sLoop_Segment] = _row;
+					Add_Claim_Item(XMT_LIST, sLoop_Segment);
+				}
 			}
 		}
 
@@ -215,8 +223,8 @@ namespace BelriBex.Edi.Rules
 			return _size;
 		}
 		/// <summary>
-		/// Returns a one-item list that holds only the segment name. The last "_" part has any
-		/// "|qualifier" removed, so "2300_REF|G1" gives "REF".
+		/// Returns a list that holds the segment name, then the qualifier when there is one. The
+		/// last "_" part is split at "|", so "2300_REF|G1" gives "REF", "G1".
 		/// </summary>
 		private List<string> GetFieldList(string sLoop_Segment)
 		{
@@ -228,6 +236,9 @@ namespace BelriBex.Edi.Rules
 			int iLastScopeIndex = sLoop_Segment.LastIndexOf('_');
 			sLoop_Segment = sLoop_Segment.Substring(iLastScopeIndex + 1);
 			_field[0] = GetSegmentNameOnly(sLoop_Segment);
+			string sQualifier = GetQualifier(sLoop_Segment);
+			if (sQualifier != string.Empty)
+				_field.Add(sQualifier);
 			
 			return _field;
 		}
