@@ -642,7 +642,7 @@ namespace BelriBex.Common.Cryptography
 
             algObj = GetEncryptionProviderObject(encryptionMode);
 
-            byte[] plainText = System.Text.Encoding.ASCII.GetBytes(text);
+            byte[] plainText = System.Text.Encoding.UTF8.GetBytes(text);
 
             MemoryStream memoryStream = new MemoryStream();
             algObj.Key = GetLegalKey(key, encryptionMode);
