@@ -60,8 +60,8 @@ namespace BelriBex.Common.HL7.SegmentParsers
 		{
 			SegmentType = eSegmentType.MSH;
 
-			// MessageType is index 8, so fewer than nine fields cannot carry a message type.
-			if(Fields.Length < 9)
+			// ControlID is index 9, so fewer than ten fields cannot carry a control ID.
+			if(Fields.Length < 10)
 			{
 				ParseError = "Insufficient fields in MSH segment";
 				return;
