@@ -89,16 +89,16 @@ namespace BelriBex.Common.HL7.SegmentParsers
 
             SegmentType = eSegmentType.PV1;
 
-            PatientClass = Fields[(int)eFieldPositions.PatientClass];
+            PatientClass = Fields.Length > (int)eFieldPositions.PatientClass ? Fields[(int)eFieldPositions.PatientClass] : "";
 
-            field = Fields[(int)eFieldPositions.AssignedPatientLocation];
+            field = Fields.Length > (int)eFieldPositions.AssignedPatientLocation ? Fields[(int)eFieldPositions.AssignedPatientLocation] : "";
             FieldComponents = field.Split(ComponentDelimiters);
             if (FieldComponents.Length >= 1) PointOfCare = FieldComponents[0];
             // The location description is the ninth component (index 8), so it is only read when
             // at least nine components are present.
             if (FieldComponents.Length >= 9) LocationDescription = FieldComponents[8];
 
-            field = Fields[(int)eFieldPositions.AttendingDoctor];
+            field = Fields.Length > (int)eFieldPositions.AttendingDoctor ? Fields[(int)eFieldPositions.AttendingDoctor] : "";
             FieldComponents = field.Split(ComponentDelimiters);
             if (FieldComponents.Length >= 1) AttendingDoctorID = FieldComponents[0];
             if (FieldComponents.Length >= 2) AttendingDoctorLastName = FieldComponents[1];
