@@ -39,6 +39,10 @@ namespace BelriBex.Common.HL7.SegmentParsers
         case "AA": AckResult = eAckResult.Success;  break;
         case "AE": AckResult = eAckResult.Error;    break;
         case "AR": AckResult = eAckResult.Reject;   break;
+        case "CA": AckResult = eAckResult.Success;  break;
+        case "CE": AckResult = eAckResult.Error;    break;
+        case "CR": AckResult = eAckResult.Reject;   break;
+        default:   AckResult = eAckResult.Error;    return;
 
       } // switch(Fields[(int) eFieldPositions.MSA_1] )
 
