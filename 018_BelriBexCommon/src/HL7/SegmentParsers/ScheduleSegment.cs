@@ -30,12 +30,12 @@ namespace BelriBex.Common.HL7.SegmentParsers
         }
 
         /// <summary>
-        /// Fields[8] is read before the length check, so a message with fewer than 9 fields throws
-        /// IndexOutOfRange from the constructor. Any 'R' in that field rejects the message.
+        /// Fields[8] is read before the length check only when present; a message with fewer than
+        /// 9 fields falls through to the length check. Any 'R' in that field rejects the message.
         /// </summary>
         public ScheduleSegment(string[] Fields, CSegmentDelimiters Delimiters)
         {
-            if (Fields[8].Contains("R"))
+            if (Fields.Length > 8 && Fields[8].Contains("R"))
             {
                 string errorMessage = Resource.RepeatApptError;
                 if (ApplicationSettings.appSettings().LogEvents)
