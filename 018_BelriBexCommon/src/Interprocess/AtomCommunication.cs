@@ -291,6 +291,9 @@ namespace BelriBex.Common.Interprocess
 				case eMessageType.mtBroadcast:
 					s = "1";
 					break;
+				default:
+					s = GetMessageTypeChar(msgType).ToString();
+					break;
 			}
 
 			s += GetAtomMessageOrdinalString(AtomMessage);
