@@ -305,7 +305,7 @@ namespace BelriBex.Common.Logging
 		#endregion
 		public static bool DeleteEventLog()
 		{
-			string filepath = StartupPath + EventLogFile;
+			string filepath = PathEndsWithSlash(StartupPath) + EventLogFile;
 
 			switch (LogFormat)
 			{
@@ -329,7 +329,7 @@ namespace BelriBex.Common.Logging
 
 		public static bool DeleteProductLog()
 		{
-			string filepath = StartupPath + ProductLogFile;
+			string filepath = PathEndsWithSlash(StartupPath) + ProductLogFile;
 
 			switch (LogFormat)
 			{
@@ -471,7 +471,7 @@ namespace BelriBex.Common.Logging
 
 		public static bool ShowProductLogFile()
 		{
-			string filepath = StartupPath + ProductLogFile;
+			string filepath = PathEndsWithSlash(StartupPath) + ProductLogFile;
 			switch (LogFormat)
 			{
 				case "xml":
@@ -494,7 +494,7 @@ namespace BelriBex.Common.Logging
 
 		public static bool ShowUpdatesLogFile()
 		{
-			string filepath = StartupPath + UpdatesLogFile;
+			string filepath = PathEndsWithSlash(StartupPath) + UpdatesLogFile;
 			switch (LogFormat)
 			{
 				case "xml":
