@@ -106,6 +106,7 @@ namespace BelriBex.Common
                                 smackValues = UpdateSmackTable(new UpdateSmackTableEventArgs(currentSavedPvIds, eLibraries.Provider));
 
                                 //recheck this provider id for smacking
+                                valueToSmack = originalValueToSmack;
                                 providerSmacked = CreatedNewSmackValue(ref valueToSmack, needToSaveSmackedValue, practicePartnerSize, smackValues, fromEMRtoPM);
 
                                 // Still new after the merge: the recursive call passes forceSmack
