@@ -1889,10 +1889,10 @@ namespace BelriBex.Common.Utilities
                             throw new Exception("Error finding the All Users Application Data path: " + allUsersAppDataPath);
                         }
                         xprodAppDataPath = testPath + @"\Welnenix" + @"\" + version + @"\Dashboard\";
-                        // The Welnenix Dashboard branch points logFilePath at AllUserAppDataPath as
-                        // it was before this method. AllUserAppDataPath is not reassigned in this
-                        // branch.
-                        logFilePath = AllUserAppDataPath;
+                        // The Welnenix Dashboard branch points AllUserAppDataPath and logFilePath
+                        // at the product folder.
+                        AllUserAppDataPath = xprodAppDataPath;
+                        logFilePath = xprodAppDataPath;
                     }
 
 
