@@ -125,7 +125,7 @@ namespace BelriBex.Common.Utilities
         /// <summary>
         /// Recursive search of the subfolders of rootDirectory. Files directly in rootDirectory
         /// itself are never checked. IO errors are ignored and other system errors are logged, and
-        /// either one ends the scan of that level.
+        /// an error on one subfolder skips only that subfolder.
         /// </summary>
         public void GetLocationOfFile(string rootDirectory, string fileName)
 		{
@@ -140,14 +140,25 @@ namespace BelriBex.Common.Utilities
                 foreach (string directory in directories)
                 {
                     dir = directory;
-                    string[] files = Directory.GetFiles(dir,fileName);
-                    foreach (string eFile in files)
+                    try
                     {
-                        file = eFile;
-                        FilesFound.Add(file);
-                    }
+                        string[] files = Directory.GetFiles(dir,fileName);
+                        foreach (string eFile in files)
+                        {
+                            file = eFile;
+                            FilesFound.Add(file);
+                        }
 
-                    GetLocationOfFile(dir, fileName);
+                        GetLocationOfFile(dir, fileName);
+                    }
+                    catch (IOException )
+                    {
+                    }
+                    catch (SystemException ex)
+                    {
+                        BelriBexLogging.WriteErrorLogFile("Error finding file " + 
+                            fileName + " in " + dir + ex.Message + ex.StackTrace);
+                    }
                 }
 
             }
