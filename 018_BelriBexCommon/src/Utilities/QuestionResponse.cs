@@ -12,6 +12,7 @@ namespace BelriBex.Common.Utilities
         private string QuestionStringValue;
         private DateTime QuestionDate;
         private int QuestionType;
+        private bool QuestionDateChosen;
         /// <summary>
         /// Minutes a question stays answerable in TestResponse. The 10- and 20-minute spans in
         /// InNetwork are separate limits.
@@ -272,7 +273,8 @@ namespace BelriBex.Common.Utilities
                 // the next read rebuilds it.
                 if (this.QuestionStringValue == null || this.QuestionStringValue.Length <= 0)
                 {
-                    QuestionDate = DateTime.Now;
+                    if (!QuestionDateChosen)
+                        QuestionDate = DateTime.Now;
                     // Cut to whole seconds because the question holds only seconds and
                     // TestResponse needs an exact match with QuestionDate.
                     QuestionDate = new DateTime(QuestionDate.Year, QuestionDate.Month, QuestionDate.Day, QuestionDate.Hour, QuestionDate.Minute, QuestionDate.Second);
@@ -301,6 +303,7 @@ namespace BelriBex.Common.Utilities
             set
             {
                 this.QuestionDate = value;
+                this.QuestionDateChosen = true;
                 this.QuestionStringValue = null;
             }
         }
