@@ -293,7 +293,10 @@ namespace BelriBex.Common.Utilities
                                 // ParseState stays Initial and the group is still returned as one
                                 // token.
                                 if (MatchEnd >= MaxPos) //break for rouge looking code
+                                {
+                                    nCurChar = MatchEnd;
                                     break;
+                                }
                             }
 
                             if (ParseState == TokenParseState.ParseState_BracketEndParse)
