@@ -28,9 +28,9 @@ namespace BelriBex.Common.Utilities
         /// <returns></returns>
         public static string PrepareDate(DateTime DateConstant)
         {
-            // DateTime.ToString follows the current culture, so the quoted text differs between
-            // machines. Existing quotes are never checked, so the date is always wrapped.
-            return PrepareIdentifier(DateConstant.ToString(), IdentifierType.identifierSingleQuote, false);
+            // The date is written with the invariant culture, so the quoted text is the same on
+            // every machine. Existing quotes are never checked, so the date is always wrapped.
+            return PrepareIdentifier(DateConstant.ToString(CultureInfo.InvariantCulture), IdentifierType.identifierSingleQuote, false);
         }
 
 		/// <summary>
@@ -126,11 +126,13 @@ namespace BelriBex.Common.Utilities
 			// An empty string comes back unchanged, not as [] or ''. A null throws.
 			if(IdentifierSend.Length > 0)
 			{
-				// When checking is on, a value that already starts and ends with the delimiter is
-				// returned untouched and nothing inside it is doubled. For example, 'x' stays 'x'.
+				// When checking is on, a value that already starts and ends with the delimiter and
+				// has every inner delimiter doubled is returned untouched. For example, 'x' stays 'x'.
 				if(!CheckForExistingBrackets ||
-					(IdentifierSend.Substring(0,1) != BeginningBracket ||
-					IdentifierSend.Substring(IdentifierSend.Length-1,1) != EndingBracket))
+					(IdentifierSend.Length < 2 ||
+					IdentifierSend.Substring(0,1) != BeginningBracket ||
+					IdentifierSend.Substring(IdentifierSend.Length-1,1) != EndingBracket ||
+					IdentifierSend.Substring(1, IdentifierSend.Length-2).Replace(EatBracket, "").Contains(EndingBracket)))
 				{
 					IdentifierSend = IdentifierSend.Replace(EndingBracket,EatBracket);
 					IdentifierSend = BeginningBracket + IdentifierSend + EndingBracket; 
