@@ -791,7 +791,7 @@ namespace BelriBex.Common.Utilities
 
             if (dt == new DateTime())
             {
-                DateTime d = new DateTime(0, 0, 0);
+                DateTime d = new DateTime();
                 return d.ToShortDateString() + " 00:00:00";
             }
             else
@@ -972,7 +972,7 @@ namespace BelriBex.Common.Utilities
             }
             else
             {
-                return new DateTime(fiscalStart.Year - 1, fiscalStart.Month, fiscalStart.Day);
+                return new DateTime(fiscalStart.Year, fiscalStart.Month, fiscalStart.Day).AddDays(-1);
             }
         }
         /// <summary>
@@ -1086,7 +1086,7 @@ namespace BelriBex.Common.Utilities
                     break;
 
                 case "Last Quarter":
-                    returnVal = new KeyValuePair<DateTime, DateTime>(FirstDayOfQuarter(DateTime.Now, calendarFilter, fiscalStart).AddMonths(-3), LastDayOfQuarter(DateTime.Now, calendarFilter, fiscalStart).AddMonths(-3));
+                    returnVal = new KeyValuePair<DateTime, DateTime>(FirstDayOfQuarter(DateTime.Now, calendarFilter, fiscalStart).AddMonths(-3), LastDayOfQuarter(DateTime.Now, calendarFilter, fiscalStart).AddDays(1).AddMonths(-3).AddDays(-1));
                     break;
 
                 case "Last Week":
@@ -1101,7 +1101,7 @@ namespace BelriBex.Common.Utilities
                     break;
 
                 case "Next Quarter":
-                    returnVal = new KeyValuePair<DateTime, DateTime>(FirstDayOfQuarter(DateTime.Now, calendarFilter, fiscalStart).AddMonths(3), LastDayOfQuarter(DateTime.Now, calendarFilter, fiscalStart).AddMonths(3));
+                    returnVal = new KeyValuePair<DateTime, DateTime>(FirstDayOfQuarter(DateTime.Now, calendarFilter, fiscalStart).AddMonths(3), LastDayOfQuarter(DateTime.Now, calendarFilter, fiscalStart).AddDays(1).AddMonths(3).AddDays(-1));
                     break;
                 case "Next Week":
                     returnVal = new KeyValuePair<DateTime, DateTime>(FirstDayOfWeek(DateTime.Now).AddDays(7), LastDayOfWeek(DateTime.Now).AddDays(7));
@@ -1113,12 +1113,12 @@ namespace BelriBex.Common.Utilities
 
                 case "Tomorrow":
                     returnVal = new KeyValuePair<DateTime, DateTime>(DateTime.Today.AddDays(1),
-                        DateTime.Today.AddDays(1).Add(new TimeSpan(11, 59, 59)));
+                        DateTime.Today.AddDays(1).Add(new TimeSpan(23, 59, 59)));
                     break;
 
                 case "Yesterday" :
                     returnVal = new KeyValuePair<DateTime, DateTime>(DateTime.Today.AddDays(-1),
-                        DateTime.Today.AddDays(-1).Add(new TimeSpan(11, 59, 59)));
+                        DateTime.Today.AddDays(-1).Add(new TimeSpan(23, 59, 59)));
                     break;
             }
             return returnVal;
