@@ -129,8 +129,8 @@ namespace BelriBex.Common.Utilities
         /// </summary>
         public static string GetPracticeListServerName()
         {
-            // This returns the shared data database name, not a server name.
-            return GetSharedDataDatabaseName();
+            // The server name comes from the practice list information.
+            return GetSharedDataServerName();
         }
 
         /// <summary>
@@ -351,10 +351,9 @@ namespace BelriBex.Common.Utilities
                     strDbUser = strResponseStr.Substring(idx + strDelim.Length);
 
                     System.TimeSpan DiffResult = dtCur - DateTime.Parse(strDbLogTime);
-                    // TimeSpan.Minutes is only the minutes component, so hours and days are
-                    // ignored, and any gap under 60 seconds in either direction passes. A stamp
-                    // exactly one day old also has Minutes of 0 and passes.
-                    if (DiffResult.Minutes > -1 && DiffResult.Minutes < 1)
+                    // TimeSpan.TotalMinutes covers the whole gap, so only a stamp under one
+                    // minute from the current time in either direction passes.
+                    if (DiffResult.TotalMinutes > -1 && DiffResult.TotalMinutes < 1)
                     {
                         // An empty UserLogin takes the user name from the response. The check
                         // below then also passes, so both branches set the same result.
