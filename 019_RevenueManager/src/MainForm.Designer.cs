@@ -166,10 +166,12 @@ namespace RevenueManager
                     CMLibrary.Declares.practice = chosenPractice;
                 }
                 startup = false;
+                chosenPractice = null;
                 if (CMLibrary.Declares.practice is null)
                 {
                     // bail
                     EndMe();
+                    return DialogResult.Cancel;
                 }
                 else
                 {
