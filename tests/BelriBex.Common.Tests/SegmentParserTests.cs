@@ -84,6 +84,7 @@ namespace BelriBex.Common.Tests
 			Assert.Equal(eAckResult.Error, msa.AckResult);
 			Assert.Equal("MSG0001", msa.ControlID);
 			Assert.Equal("Unknown provider", msa.ErrorMsg);
+			Assert.Equal(eAckResult.Reject, ((CMessageAcknowledgeSegment)Parse("MSA|CR|MSG0002")).AckResult);
 
 			var orc = (CCommonOrderSegment)Parse("ORC|NW|42");
 			Assert.Equal("NW", orc.OrderControl);
@@ -115,6 +116,9 @@ namespace BelriBex.Common.Tests
 
 			var adt = Parse(@"MSH|^~\&|EMR|Clinic|PM|Clinic|200901021530||ADT^A04|1|P|2.3");
 			Assert.Equal("Invalid Message type in MSG segment", adt.ParseError);
+			Assert.Equal("Insufficient fields in MSH segment", Parse(@"MSH|^~\&|EMR|Clinic|PM|Clinic|200901021530||DFT^P03").ParseError);
+			Assert.Equal("Insufficient fields in SIU segment", Parse("SCH|1|2").ParseError);
+			Assert.True(Parse("PV1|1|O").ParsedSuccessfully);
 
 			var unknown = Parse("ZXY|1|2");
 			Assert.IsType<CUnknownSegment>(unknown);

@@ -1,3 +1,4 @@
+using System.Linq;
 using System.Text;
 using BelriBex.Edi.Edi271.DataTransformation;
 using BelriBex.Shared.DataAccess;
@@ -121,6 +122,17 @@ namespace BelriBex.Edi.Tests
 			Assert.Null(reply.Subscriber);
 		}
 
+		// Each AK3 group stays with its transaction; an accepted transaction after it has none.
+		[Fact]
+		public void A997KeepsEverySegmentErrorWithItsOwnTransaction()
+		{
+			FunctionalAcknowledgement ack = Parse(Interchange("FA", "997", "005010", "AK1*HS*1", "AK2*270*0001",
+				"AK3*NM1*8*2100C*8", "AK4*9*67*7", "AK3*DMG*10*2100C*8", "AK5*R*5", "AK2*270*0002", "AK5*A", "AK9*P*2*2*1")).FunctionalAcknowledgement;
+
+			Assert.Equal(new[] { "NM1", "DMG" }, ack.Transactions[0].Notes.Select(n => n.SegmentNote.IdCode));
+			Assert.Equal("", Assert.Single(ack.Transactions[1].Notes).SegmentNote.IdCode);
+		}
+
 		[Fact]
 		public void FormatsTheBenefitsWithTheirCodeDescriptions()
 		{
@@ -132,6 +144,15 @@ namespace BelriBex.Edi.Tests
 			Assert.Contains("\n" + "Professional (Physician) Visit - Office".PadRight(60) + "80%\n", text);
 			Assert.Contains("\n" + "Chiropractic".PadRight(60) + "20Visits per Calendar Year\n", text);
 			Assert.Contains("\nPrimary Care Provider\n" + new string('\u00af', 21) + "\nJOHN SMITH\n200 OAK AVENUE\nSPRINGFIELD, IL 62704\nTelephone: (217) 555-1212\n", text);
+		}
+
+		// An eligibility end given as a date range (RD8) is written, not checked for expiry.
+		[Fact]
+		public void AnEligibilityEndGivenAsARangeIsFormatted()
+		{
+			string text = Formatter().FormatOutput(Parse(Reply271("EB*1**30**GOLD PLAN", "DTP*357*RD8*20240101-20241231")));
+
+			Assert.Contains("\nActive Coverage", text);
 		}
 
 		// A subscriber ID the payer does not know: the AAA is kept on the subscriber, nothing is
