@@ -9,7 +9,7 @@ using Xunit;
 
 namespace BelriBex.ClaimsManagement.Tests
 {
-	// J6: a host sets the claims-management initializer (application and practice tax ID) and asks
+	// A host sets the claims-management initializer (application and practice tax ID) and asks
 	// ClaimsManager whether the practice may use the claims web tools; the service-approval
 	// stand-in enrols no practice and refuses a request without a tax ID.
 	public class AuthenticationStatusTests : IDisposable

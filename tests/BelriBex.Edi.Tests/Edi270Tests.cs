@@ -12,9 +12,9 @@ using Xunit;
 
 namespace BelriBex.Edi.Tests
 {
-	// The 270 eligibility request (J1): built from the practice data for an appointment with the
+	// The 270 eligibility request: built from the practice data for an appointment with the
 	// payer's template (Edi270Template.xml), and sent to the clearing-house stand-in through the COM
-	// class EdiRequest, which keeps it in a batch (J5). The payer's ID usage rules put the NPI of the
+	// class EdiRequest, which keeps it in a batch. The payer's ID usage rules put the NPI of the
 	// provider's ID set for the payer in the provider's NM1 (the REF segments they add are written
 	// with Suppress="-1", which the output handler always drops).
 	public class Edi270Tests : IDisposable

@@ -7,8 +7,8 @@ using Xunit;
 namespace BelriBex.Edi.Tests
 {
 	/// <summary>
-	/// 271 eligibility replies: parsed by Edi271AsciiToParsedResponse (J2) and written as text by
-	/// EligibilityDetailFormatter with the code descriptions of the practice database (J3).
+	/// 271 eligibility replies: parsed by Edi271AsciiToParsedResponse and written as text by
+	/// EligibilityDetailFormatter with the code descriptions of the practice database.
 	/// </summary>
 	public class Edi271Tests
 	{
