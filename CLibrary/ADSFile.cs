@@ -1,5 +1,5 @@
-// CLibrary.ADSFile, missing from the tree, written from its users in 016 (Utilities.2.vb and
-// Utilities.3.vb): a named text stream kept with a file. On Windows that is an NTFS alternate data
+// CLibrary.ADSFile, missing from the tree, written from its users in 016 (Utilities.ReportFiles.vb and
+// Utilities.AckAndStatusArchives.vb): a named text stream kept with a file. On Windows that is an NTFS alternate data
 // stream ("file:name"); Linux file systems have none, so the stream lives in a side-car file
 // "file:name" beside the file.
 using System.IO;

@@ -1,4 +1,4 @@
-// Written for this tree from its callers (016 Database.vb and Database.4.vb) and its two
+// Written for this tree from its callers (016 Database.vb and Database.Connections.vb) and its two
 // implementations (010 SoltaLio.Practice, 011 MS17Data.Practice).
 using System.Data;
 

@@ -1,4 +1,4 @@
-// Written for this tree from its callers (016 Database.4.vb) and its two implementations
+// Written for this tree from its callers (016 Database.Connections.vb) and its two implementations
 // (010 SoltaLio.dbSchema, 011 MS17Data.dbSchema).
 using System.Collections.Generic;
 using System.Data;

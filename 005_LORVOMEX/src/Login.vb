@@ -1,107 +1,182 @@
-Imports System
-<Serializable()> _
-Public Class InsuranceTypePickList
-    Inherits Csla.NameValueListBase(Of Integer, String)
+Imports CMLibrary.Declares
 
-#Region " Business Methods "
+Public Class Login
+    Implements PMS.ILogin
 
-    Private Shared mList As InsuranceTypePickList
+    Private mRoles As New List(Of String)
+    Private mIsAuthenticated As Boolean = False
+    Private mUserName As String = ""
+    Private mPassword As String = ""
 
-    Public Shared Function GetList() As InsuranceTypePickList
+    Public Sub New(ByVal UserName As String, ByVal Password As String)
 
-        If mList Is Nothing Then
-            mList = Csla.DataPortal.Fetch(Of InsuranceTypePickList)(New Csla.NameValueListBase(Of Integer, String).Criteria(GetType(InsuranceTypePickList)))
+        mUserName = UserName
+        mPassword = Password
+
+        ValidateLogin()
+
+
+        If mIsAuthenticated Then
+            SetPermissions()
         End If
 
-        Return mList
+    End Sub
 
+    Public ReadOnly Property Roles() As List(Of String) Implements PMS.ILogin.Roles
+        Get
+            Return mRoles
+        End Get
+    End Property
+
+    Public ReadOnly Property IsAuthenticated() As Boolean Implements PMS.ILogin.IsAuthenticated
+        Get
+            Return mIsAuthenticated
+        End Get
+    End Property
+
+    Private Sub ValidateLogin()
+        If SkipCredentialCheck() And gCmdLinePracticeConnString <> "" Then
+            Dim CS As Object
+            CS = GetPracticeConnectionString()
+
+            db.PracticeConnectionString = CS
+            mIsAuthenticated = True
+        Else
+            Dim CS As Object
+            CS = GetPracticeConnectionString()
+
+            If IsEligibility() Then
+                mIsAuthenticated = True
+            Else
+                mIsAuthenticated = ValidateCredentials(CS)
+            End If
+
+            If mIsAuthenticated Then
+                db.PracticeConnectionString = CS
+            End If
+        End If
+    End Sub
+
+    Private Function ValidateCredentials(connStr As String) As Boolean
+        Dim ret As Boolean = False
+        Dim WelnenixUserPwd As String = ""
+
+        Try
+            WelnenixUserPwd = GetWelnenixUserPassword(connStr)
+
+            If WelnenixUserPwd <> "" Then
+                If mPassword.ToUpper <> WelnenixUserPwd.ToUpper Then
+                    Return False
+                Else
+                    ret = True
+                End If
+            Else
+                ret = False
+            End If
+
+        Catch ex As Exception
+            ret = False
+        End Try
+
+        Return ret
     End Function
 
-#End Region
+    Private Function IsEligibility() As Boolean
+        Dim ret As Boolean = False
 
-#Region " Data Access "
+        If gCmdLinePracticeConnString = "" And mPassword = "" Then
+            ret = True
+        End If
 
-    Private Sub New()
-        ' Prevent direct creation.
-    End Sub
-    Protected Overrides Sub DataPortal_Fetch(ByVal criteria As Object)
-        RaiseListChangedEvents = False
-        IsReadOnly = False
-
-
-        Add(New NameValuePair(0, "Primary"))
-        Add(New NameValuePair(1, "Secondary"))
-        Add(New NameValuePair(2, "Tertiary"))
-        Add(New NameValuePair(3, "Workers Compensation"))
-        Add(New NameValuePair(4, "Auto"))
-        Add(New NameValuePair(5, ""))
-        Add(New NameValuePair(6, "Patient"))
-        Add(New NameValuePair(7, "Capitation"))
-        Add(New NameValuePair(8, "Civilian"))
-        Add(New NameValuePair(9, "Military"))
-
-        RaiseListChangedEvents = True
-        IsReadOnly = True
-        RaiseListChangedEvents = True
-
-    End Sub
-
-#End Region
-
-End Class
-
-<Serializable()> _
-Public Class LocationPickList
-    Inherits Csla.NameValueListBase(Of String, String)
-
-#Region " Business Methods "
-
-    Private Shared mList As LocationPickList
-
-    Public Shared Function GetList() As LocationPickList
-
-        mList = Csla.DataPortal.Fetch(Of LocationPickList)(New Csla.NameValueListBase(Of String, String).Criteria(GetType(LocationPickList)))
-
-        Return mList
-
+        Return ret
     End Function
 
-    Public Shared Sub InvalidateCache()
+    Private Function GetWelnenixUserPassword(connStr As String) As String
+        Dim ret As String = ""
+        Dim WelnenixUserPwd As Object = ""
 
-        mList = Nothing
+        Using cmd As New SqlClient.SqlCommand
+            cmd.Connection = New SqlClient.SqlConnection(connStr)
+            cmd.CommandText = "select WelnenixUserPwd from WelnenixSystem"
+            cmd.Parameters.AddWithValue("@UserName", mUserName.ToUpper)
+            cmd.Connection.Open()
+            WelnenixUserPwd = cmd.ExecuteScalar
 
+            If WelnenixUserPwd IsNot Nothing Then
+                ret = CLibrary.DecryptForWelnenixDatabase.Decrypt(CType(WelnenixUserPwd, Byte()))
+                ret = ret.Substring(1)
+            End If
+
+            cmd.Connection.Close()
+        End Using
+
+        Return ret
+    End Function
+
+    Private Function SkipCredentialCheck() As Boolean
+        Dim ret As Boolean = False
+
+        If loginUserName = mUserName And loginPassword = mPassword Then
+            ret = True
+        End If
+
+        Return ret
+    End Function
+
+    Private Sub SetPermissions()
+        mRoles.Add("Add Appointment")
+        mRoles.Add("Add Flagealert")
+        mRoles.Add("Add LYEComm")
+        mRoles.Add("Delete Appointment")
+        mRoles.Add("Delete Flagalert")
+        mRoles.Add("Change alert severity")
+        mRoles.Add("Reschedule Appointments")
+        mRoles.Add("Change Appointment status")
+        mRoles.Add("Override default length requirements")
+        mRoles.Add("Block Entry of Appointment")
+        mRoles.Add("View Appointment Information")
+        mRoles.Add("View Flagalert")
+        mRoles.Add("View LyeComm")
+        mRoles.Add("Update Flagalert")
+        mRoles.Add("Update LyeComm")
     End Sub
 
-#End Region
+    Private Function GetPracticeConnectionString() As Object
+        Dim arr As String()
+        Dim CS As String = gCmdLinePracticeConnString
 
-#Region " Data Access "
+        If gCmdLinePracticeConnString = "" Then
+            CS = db.PracticeConnectionString
+        End If
 
-    Private Sub New()
-        ' Prevent direct creation.
+        arr = CS.Split(";"c)
+
+
+        SetConnectionStringToken(arr, "Server Name|Windows Domain|Database", practice.PMSID)
+
+        CS = String.Join(";", arr)
+
+        Return CS
+    End Function
+
+
+    Private Sub SetConnectionStringToken(ByRef arr As String(), pattern As String, replaceValue As String)
+        Dim searchStrings As String() = pattern.Split("|"c)
+        Dim value As String = ""
+        Dim indexOfEqualSign As Integer
+
+        For i = 0 To arr.Length - 1
+            For j = 0 To searchStrings.Length - 1
+                If arr(i).Contains(searchStrings(j)) Then
+                    value = ""
+                    indexOfEqualSign = arr(i).IndexOf("=")
+                    value = arr(i).Remove(indexOfEqualSign + 1)
+                    value += replaceValue
+                    arr(i) = value
+                    Return
+                End If
+            Next
+        Next
     End Sub
-    Protected Overrides Sub DataPortal_Fetch(ByVal criteria As Object)
-        Dim cmd As New SqlClient.SqlCommand
-        Dim dr As Csla.Data.SafeDataReader
-        'use license ID to compile picklist
-        RaiseListChangedEvents = False
-        IsReadOnly = False
-        cmd.Connection = New SqlClient.SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
-        cmd.CommandType = CommandType.Text
-        cmd.CommandText = "select licenseid, licenseid from pmslicenses"
-        cmd.Connection.Open()
-        dr = New Csla.Data.SafeDataReader(cmd.ExecuteReader)
-        While dr.Read()
-            Add(New NameValuePair(dr.GetString(0), dr.GetString(1)))
-        End While
-        cmd.Connection.Close()
-        dr.Close()
-        cmd.Dispose()
-
-        IsReadOnly = True
-        RaiseListChangedEvents = True
-
-    End Sub
-
-#End Region
 
 End Class

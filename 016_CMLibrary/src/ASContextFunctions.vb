@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The values 005's remittance posting (Posting.vb) works with: who is liable for a remitted
-''' amount (the same letters Posting.2 writes: P, S, T, U) and where a claim number stands in a
+''' amount (the same letters Posting.FindServices writes: P, S, T, U) and where a claim number stands in a
 ''' patient account number. The module was not in the tree.
 ''' </summary>
 Public Module ASContextFunctions

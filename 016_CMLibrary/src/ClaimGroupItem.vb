@@ -1,6 +1,6 @@
 ''' <summary>
 ''' A claim of a sent interchange and the functional group (GS06) it went in (ImpGuide.AnsiXchg.ClaimList,
-''' read by 005 Posting.8).
+''' read by 005 Posting.ClaimStatus).
 ''' </summary>
 Public Class ClaimGroupItem
     Public Property ClaimID As String

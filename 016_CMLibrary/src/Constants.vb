@@ -2,17 +2,17 @@
 ''' Constants and small lists the code names (missing from the tree; written from their users).
 ''' </summary>
 Public Module Constants
-    ' What PracticeDialog returns (Utilities.8.vb LocateCM).
+    ' What PracticeDialog returns (Utilities.PracticeLocation.vb LocateCM).
     Public Const _cancelResult As String = "Cancel"
     Public Const _useDialogResult As String = "Dialog"
     Public Const _useFolderResult As String = "Folder"
-    ' Parts of the path of an assembly built by Visual Studio in its own project (Utilities.8.vb).
+    ' Parts of the path of an assembly built by Visual Studio in its own project (Utilities.PracticeLocation.vb).
     Public Const _binDebugPath As String = "\bin\Debug"
     Public Const _objDebugPath As String = "\obj\Debug"
 End Module
 
 Namespace Enums
-    ''' <summary>The PMS versions that share a rule set (Database.2.vb CreateCMDBList).</summary>
+    ''' <summary>The PMS versions that share a rule set (Database.Versions.vb CreateCMDBList).</summary>
     Public NotInheritable Class enumPMSVersions
         Public Const vbv2 As String = "2"
         Public Const vbv2a As String = "2a"

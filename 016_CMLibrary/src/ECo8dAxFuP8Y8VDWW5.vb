@@ -1,5 +1,5 @@
 ''' <summary>
-''' Stand-in for the obfuscator's string decoder that Database.4.vb calls for its hidden literals
+''' Stand-in for the obfuscator's string decoder that Database.Connections.vb calls for its hidden literals
 ''' (ECo8dAxFuP8Y8VDWW5.f.Ygi2Fh0hm(n)) and for the administrator password (apwS()). The real
 ''' decoder and its encoded data are not in the tree. This one decodes NOTHING: every call returns
 ''' an empty string. What depends on it: the user names and passwords of the CMDBList, CM and MCD

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' What a payer's explanation of benefits says about a claim (ClaimEOB) or about one service line
-''' (missing from the tree; written from its users in 016 Database.4 and 005). Its values are laid
+''' (missing from the tree; written from its users in 016 Database.Connections and 005). Its values are laid
 ''' out as one table row, so the claim runners and the schema catalogue see them like PMS data.
 ''' </summary>
 <Serializable()> Public Class EOB

@@ -3,7 +3,7 @@ Imports System.Text
 
 ''' <summary>
 ''' A report file the program received or made (missing from the tree; written from its users in
-''' 016 Database.3/Utilities.10, 005 EVHandler and 013 ReportBrowser). The file holds one line that
+''' 016 Database.Maintenance/Utilities.ArchivingAndMisc, 005 EVHandler and 013 ReportBrowser). The file holds one line that
 ''' describes it (the text of ToString) and then the report itself.
 ''' </summary>
 <Serializable()> Public Class ReportDescriptor

@@ -4,7 +4,7 @@ Imports Csla.Data
 
 ''' <summary>
 ''' The sets of claim-edit rules (missing from the tree; written from their users in 016
-''' Database.2 and 005 ClaimEditRunner), kept in the RuleSets and Rules tables of the CM database
+''' Database.Versions and 005 ClaimEditRunner), kept in the RuleSets and Rules tables of the CM database
 ''' list (CMDBList). A rule's text is the script the claim editor compiles.
 ''' </summary>
 <Serializable()> Public Class RuleSets

@@ -3,7 +3,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
 ''' <summary>
 ''' The catalogue of a PMS's data that the claim and eligibility runners read (missing from the
-''' tree; written from its users in 016 Database.4/.5 and 005): bands, the tables of each band and
+''' tree; written from its users in 016 Database.Connections/Database.Practicedb and 005): bands, the tables of each band and
 ''' the fields of each table, as one list of items linked by their parent ids.
 ''' </summary>
 <Serializable()> Public Class Schema

@@ -2,7 +2,7 @@ Imports System.Security.Cryptography
 Imports System.Text
 
 ''' <summary>
-''' The data, hash and symmetric-cipher helpers that License.vb and Database.2.vb name under
+''' The data, hash and symmetric-cipher helpers that License.vb and Database.Versions.vb name under
 ''' CMLibrary.Crypto (missing from the tree), written from their users over
 ''' System.Security.Cryptography.
 ''' </summary>

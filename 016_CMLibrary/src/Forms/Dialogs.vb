@@ -42,7 +42,7 @@ Public Class ChoiceDialog
     End Sub
 End Class
 
-''' <summary>How to find a practice's CM data that is not where it was looked for (Utilities.8 LocateCM).</summary>
+''' <summary>How to find a practice's CM data that is not where it was looked for (Utilities.PracticeLocation LocateCM).</summary>
 Public Class PracticeDialog
     Inherits ChoiceDialog
 
@@ -54,7 +54,7 @@ Public Class PracticeDialog
     End Sub
 End Class
 
-''' <summary>Where to take the CM database list from (Utilities.6 LocateCMDBList).</summary>
+''' <summary>Where to take the CM database list from (Utilities.CMDBListLocation LocateCMDBList).</summary>
 Public Class DBListDialog
     Inherits ChoiceDialog
 

@@ -5,7 +5,7 @@
 -- CustomerData and PMS$ (named in three-part names) have these tables too. Text columns get
 -- COLLATE NOCASE when applied, as T-SQL compares text without regard to case.
 
--- Login.1.vb, Login.vb, LORVOMEX.vb, TakeBackCodePickList.vb, DeductibleCodePickList.vb
+-- Login.vb, PickLists.vb, LORVOMEX.vb, TakeBackCodePickList.vb, DeductibleCodePickList.vb
 CREATE TABLE WelnenixSystem (WelnenixUserPwd varbinary(256));
 CREATE TABLE pmslicenses (licenseid varchar(50));
 CREATE TABLE seModelDocs (sd_letterSendTo varchar(100));
@@ -13,7 +13,7 @@ CREATE TABLE pmPartners (p_Auto_Key varchar(20), p_lname varchar(50), p_fname va
 CREATE TABLE Reversal (ReversalCode varchar(20), Description varchar(100));
 CREATE TABLE ben (code_number varchar(20), type_of_ben varchar(50));
 
--- Payers.vb, PayerEligibilityS.vb, Posting.5.vb
+-- Payers.vb, PayerEligibilityS.vb, Posting.Acknowledgements.vb
 CREATE TABLE Insurance (InsuranceCode varchar(20), InsuranceName varchar(60), AddressName varchar(60), Code varchar(20), Address varchar(20));
 CREATE TABLE InsuranceAddress (InsuranceCode varchar(20), AddressLine1 varchar(60), AddressLine2 varchar(60), City varchar(40), State varchar(2), Zip varchar(10), Phone varchar(20));
 CREATE TABLE InsurancePayerCommunication (InsuranceCode varchar(20), PayerTypeCode varchar(10), PayerCommunication varchar(50), UsersRule varchar(50),
@@ -56,7 +56,7 @@ CREATE TABLE vw_OBTreeDetails (ClaimServiceNumber int, DetailNumber int, Transac
   Modifier1 varchar(2), Modifier2 varchar(2), Modifier3 varchar(2), Modifier4 varchar(2),
   Diagnosis1 varchar(10), Diagnosis2 varchar(10), Diagnosis3 varchar(10), Diagnosis4 varchar(10), Units real, Amount money);
 
--- Posting.vb, Posting.2.vb, Posting.3.vb, Posting.4.vb, Posting.5.vb
+-- Posting.vb, Posting.FindServices.vb, Posting.ClaimItems.vb, Posting.RemitIdentification.vb, Posting.Acknowledgements.vb
 CREATE TABLE Claim (ClaimID varchar(20), AppointmentID int, ClaimNumber varchar(20), ClaimTranNo varchar(20), BatchNumber int, Status varchar(5), Processed bit);
 CREATE TABLE Appointment (AppointmentID int, ChartID int);
 CREATE TABLE Chart (ChartID int, ChartNumber varchar(20), dmgName varchar(60));
@@ -83,7 +83,7 @@ CREATE TABLE Patient (ChartNumber varchar(20), PatientName varchar(60), idxPatie
 CREATE TABLE Transmission (ID int, Status varchar(5));
 CREATE TABLE TransmissionBatch (Transmission int, BatchNumber int);
 
--- Posting.7.vb, EVHandler.vb
+-- Posting.EligibilityTransactions.vb, EVHandler.vb
 CREATE TABLE INSCO (INSCONAME varchar(60), INSCODATAPAYERID varchar(20), INMFGBILLNAME varchar(60), INSMEDICAREID varchar(20));
 CREATE TABLE appointments (ApptID int, PatientID varchar(20));
 CREATE TABLE EVTransactions (TransID int, [Transaction] varchar(10), TransactionType varchar(30), TransactionData text, MakeDate datetime,
