@@ -686,7 +686,7 @@ Partial Class ClaimsEditor
         'colDiagnosis5
         '
         Me.colDiagnosis5.Caption = "Dx5"
-        Me.colDiagnosis5.FieldName = "Diagnosis4"
+        Me.colDiagnosis5.FieldName = "Diagnosis5"
         Me.colDiagnosis5.Name = "colDiagnosis5"
         Me.colDiagnosis5.OptionsColumn.ReadOnly = True
         Me.colDiagnosis5.ToolTip = "The first diagnosis code listed for this service procedure"
@@ -704,7 +704,7 @@ Partial Class ClaimsEditor
         'colDiagnosis7
         '
         Me.colDiagnosis7.Caption = "Dx7"
-        Me.colDiagnosis7.FieldName = "Diagnosis5"
+        Me.colDiagnosis7.FieldName = "Diagnosis7"
         Me.colDiagnosis7.Name = "colDiagnosis7"
         Me.colDiagnosis7.OptionsColumn.ReadOnly = True
         Me.colDiagnosis7.ToolTip = "The fifth diagnosis code listed for this service procedure"
@@ -713,7 +713,7 @@ Partial Class ClaimsEditor
         'colDiagnosis8
         '
         Me.colDiagnosis8.Caption = "Dx8"
-        Me.colDiagnosis8.FieldName = "Diagnosis5"
+        Me.colDiagnosis8.FieldName = "Diagnosis8"
         Me.colDiagnosis8.Name = "colDiagnosis8"
         Me.colDiagnosis8.OptionsColumn.ReadOnly = True
         Me.colDiagnosis8.ToolTip = "The fifth diagnosis code listed for this service procedure"
