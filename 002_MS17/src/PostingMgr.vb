@@ -63,6 +63,8 @@ Partial Public Class Posting : Implements IPosting
 			Dim rtn1 As DialogResult = db.PostingMgr.ExecuteSQL(cmN, "Inserting Payment Billing Note to the [bill_note] Table.", "Someone May Be Creating a Note On the Same Claim")
 			If rtn1 <> DialogResult.OK Then
 				'the message is ignored
+				cmS.Connection.Close()
+				dr.Close()
 				Exit Sub
 			End If
 		End If
@@ -107,6 +109,7 @@ Partial Public Class Posting : Implements IPosting
 				d.ShowDialog()
 				sysBusy.Restart()
 				If d.Result = DialogResult.Cancel Then
+					cm.Connection.Close()
 					Return DialogResult.Cancel
 				Else
 					' Any dialog result other than Cancel runs the same command again with the
