@@ -164,8 +164,10 @@ Public Class ClaimDataRunner
 
         GetClaimReferences(mDataset, mSchema)
 
-        Dim rcv As Receiver = Receiver.GetReceiver(mDataset.Tables("Claim").Rows(mDataset.RowIndex("Claim"))("Ins1Payer").ToString)
-        Dim rcvTable As CMLibrary.MapDataTable = Receiver.ToDataTable(rcv)
+        If mDataset.Tables("Claim").Rows.Count > 0 Then
+            Dim rcv As Receiver = Receiver.GetReceiver(mDataset.Tables("Claim").Rows(mDataset.RowIndex("Claim"))("Ins1Payer").ToString)
+            Dim rcvTable As CMLibrary.MapDataTable = Receiver.ToDataTable(rcv)
+        End If
 
         mDataset.RowIndex("Encounter") = 0
 
@@ -707,28 +709,28 @@ Public Class ClaimDataRunner
                     index = index + 1
                     If index = 1 Then
                         qualifier = String.Format("{0}{1}-P", claimRow("TransactionDate"), seq)
-                        mInternalSQLVars.Add(qualifier, CStr(mReader.GetInt32(2)))
+                        mInternalSQLVars(qualifier) = CStr(mReader.GetInt32(2))
                     End If
 
                 ElseIf firstFlag = "1" Then
                     x = x + 1
                     If x = 1 Then
                         qualifier = String.Format("{0}{1}-S", claimRow("TransactionDate"), seq)
-                        mInternalSQLVars.Add(qualifier, CStr(mReader.GetInt32(2)))
+                        mInternalSQLVars(qualifier) = CStr(mReader.GetInt32(2))
                     End If
 
                 ElseIf firstFlag = "2" Then
                     a = a + 1
                     If a <= 5 Then
                         qualifier = String.Format("{0}{1}-A{2}", claimRow("TransactionDate"), seq, a)
-                        mInternalSQLVars.Add(qualifier, CStr(mReader.GetInt32(2)))
+                        mInternalSQLVars(qualifier) = CStr(mReader.GetInt32(2))
                     End If
 
                 ElseIf firstFlag = "3" Then
                     b = b + 1
                     If b <= 10 Then
                         qualifier = String.Format("{0}{1}-D{2}", claimRow("TransactionDate"), seq, b)
-                        mInternalSQLVars.Add(qualifier, CStr(mReader.GetInt32(2)))
+                        mInternalSQLVars(qualifier) = CStr(mReader.GetInt32(2))
                     End If
                 End If
 
@@ -768,19 +770,19 @@ Public Class ClaimDataRunner
                     countRen = countRen + 1
                     If countRen = 1 Then
                         varName = String.Format("{0}-REN", claimRow("TransactionDate"))
-                        mInternalSQLVars.Add(varName, CStr(mReader.GetInt32(1)))
+                        mInternalSQLVars(varName) = CStr(mReader.GetInt32(1))
                     End If
                 ElseIf typeCode = "SUP" Then
                     countSup = countSup + 1
                     If countSup = 1 Then
                         varName = String.Format("{0}-SUP", claimRow("TransactionDate"))
-                        mInternalSQLVars.Add(varName, CStr(mReader.GetInt32(1)))
+                        mInternalSQLVars(varName) = CStr(mReader.GetInt32(1))
                     End If
                 ElseIf typeCode = "ORD" Then
                     countOrd = countOrd + 1
                     If countOrd <= 10 Then
                         varName = String.Format("{0}-ORD{1}", claimRow("TransactionDate"), countOrd)
-                        mInternalSQLVars.Add(varName, CStr(mReader.GetInt32(1)))
+                        mInternalSQLVars(varName) = CStr(mReader.GetInt32(1))
                     End If
                 End If
             End While
@@ -804,10 +806,10 @@ Public Class ClaimDataRunner
             While mReader.Read
                 varKey = ""
                 transid = mReader.GetInt32(0)
-                ' One key per transaction id. A repeated id for the same TransactionDate makes Add
-                ' throw.
+                ' One key per transaction id. A repeated id for the same TransactionDate keeps the
+                ' last note.
                 varKey = String.Format("{0}-NOTE{1}", claimRow("TransactionDate"), transid)
-                mInternalSQLVars.Add(varKey, mReader.GetString(1))
+                mInternalSQLVars(varKey) = mReader.GetString(1)
             End While
             mCommand.Connection.Close()
             mReader.Close()
@@ -822,21 +824,22 @@ Public Class ClaimDataRunner
         For Each sortItem As String In arrConf
             Select Case sortItem
                 Case "N"
-                    sortText &= "[Case.CaseNumber]"
+                    sortText &= "[Case.CaseNumber],"
                 Case "P"
-                    sortText &= "[Case.PatientName]"
+                    sortText &= "[Case.PatientName],"
                 Case "D"
-                    sortText &= "[Case.ServiceDate]"
+                    sortText &= "[Case.ServiceDate],"
                 Case "I"
-                    sortText &= "[Case.Ins1Payer]"
+                    sortText &= "[Case.Ins1Payer],"
                 Case "R"
-                    sortText &= "[Case.ProviderName]"
+                    sortText &= "[Case.ProviderName],"
                 Case "C"
-                    sortText &= "[Case.Ins1Code]"
+                    sortText &= "[Case.Ins1Code],"
                 Case "A"
-                    sortText &= "[ClaimAmount]"
+                    sortText &= "[ClaimAmount],"
             End Select
         Next
+        sortText = sortText.TrimEnd(","c)
         ' Only DefaultView is sorted. SetOwner reads claims through the view, while the steps
         ' above index Rows directly.
         claimTbl.DefaultView.Sort = sortText
@@ -1191,6 +1194,7 @@ Public Class ClaimDataRunner
                     Throw ex
 
                 Finally
+                    mCommand.Connection.Close()
                     mCommand.Parameters.Clear()
 
                 End Try
@@ -1219,9 +1223,12 @@ Public Class ClaimDataRunner
                 Next
 
                 mCommand.Connection.Open()
-                mCommand.ExecuteNonQuery()
-                mCommand.Connection.Close()
-                mCommand.Parameters.Clear()
+                Try
+                    mCommand.ExecuteNonQuery()
+                Finally
+                    mCommand.Connection.Close()
+                    mCommand.Parameters.Clear()
+                End Try
 
             End If
 
@@ -1260,6 +1267,7 @@ Public Class ClaimDataRunner
 
         mCommand.Connection.Open()
         Dim index As Integer
+        Try
         Using reader As New Csla.Data.SafeDataReader(mCommand.ExecuteReader)
             While reader.Read
                 index = reader.GetInt32(0)
@@ -1291,8 +1299,10 @@ Public Class ClaimDataRunner
                 Next
             End While
         End Using
-        mCommand.Connection.Close()
-        mCommand.Parameters.Clear()
+        Finally
+            mCommand.Connection.Close()
+            mCommand.Parameters.Clear()
+        End Try
 
         ' Move - Fix the RowIndex
         If dt.Rows.Count > 0 Then
@@ -1395,10 +1405,13 @@ Public Class ClaimDataRunner
         Next
         mCommand.Connection.Open()
         Dim sqlDA As New SqlDataAdapter(mCommand)
-        sqlDA.Fill(mDataset, table.TableName)
-        mCommand.Connection.Close()
-        sqlDA.Dispose()
-        mCommand.Parameters.Clear()
+        Try
+            sqlDA.Fill(mDataset, table.TableName)
+        Finally
+            mCommand.Connection.Close()
+            sqlDA.Dispose()
+            mCommand.Parameters.Clear()
+        End Try
 
         ' The fetched table is positioned at row 0.
         mDataset.RowIndex(table.TableName) = 0
