@@ -222,6 +222,12 @@ LetsGo:
             XtraMessageBox.Show("Unknown error preparing Edit Scripts." & Environment.NewLine _
                 & "Check Script Builder rule set, correct problem and retry.", My.Resources.AppTitle _
                 , MessageBoxButtons.OK, MessageBoxIcon.Error)
+            sysBusy.Restart()
+            If _cmd IsNot Nothing Then
+                _cmd.Dispose()
+            End If
+            db.CloseMCD()
+            _Pcmd.Dispose()
             Exit Sub
         End If
 
@@ -230,6 +236,11 @@ LetsGo:
             XtraMessageBox.Show("Uable to compile Edit Scripts, check Script Builder rule set.", My.Resources.AppTitle _
                 , MessageBoxButtons.OK, MessageBoxIcon.Error)
             sysBusy.Restart()
+            If _cmd IsNot Nothing Then
+                _cmd.Dispose()
+            End If
+            db.CloseMCD()
+            _Pcmd.Dispose()
             Exit Sub
         End If
 
@@ -527,7 +538,7 @@ LetsGo:
         Dim ok As Boolean = True
         ' ValidateDxCode reuses this command and its @Code parameter for every code, so the
         ' parameter must exist before the loop.
-        _cmd.CommandText = "select * from " & _diagTableName & " where Code = @Code"
+        _cmd.CommandText = "select count(*) from " & _diagTableName & " where Code = @Code"
         _cmd.Parameters.Clear()
         _cmd.Parameters.Add("@Code", DbType.String)
 
@@ -542,6 +553,7 @@ LetsGo:
         Dim result As String
 
         Pcmd.Connection.Open()
+        Try
         For Each thisDiag As String In _ICD9s
             If Not String.IsNullOrEmpty(thisDiag) Then
                 If thisDiag.EndsWith(".") Then
@@ -588,7 +600,10 @@ LetsGo:
 
             End If
         Next
+        Finally
         Pcmd.Connection.Close()
+        Pcmd.Dispose()
+        End Try
         _cmd.Parameters.Clear()
 
         If ok = False Then
@@ -704,6 +719,7 @@ LetsGo:
         Dim diag As ClaimEdit
         Dim cmd As IDbCommand = db.MCDConnection.CreateCommand()
         Dim cmd1 As IDbCommand = db.MCDConnection.CreateCommand()
+        Try
         cmd.CommandType = CommandType.Text
         cmd1.CommandType = CommandType.Text
         _cmd.CommandText = "select distinct LocalCoverageDeterminations.LocalCoverageDeterminationID," &
@@ -762,6 +778,7 @@ LetsGo:
             Dim valueFound As Integer
             diag = New ClaimEdit()
 
+            Try
             While CdReader.Read
 
                 thereWasARowFound = True
@@ -827,8 +844,9 @@ LetsGo:
                 End If
 
             End While
-
+            Finally
             CdReader.Close()
+            End Try
 
             ' No edit is added when no LCD lists the CPT at all. An excluded code gives High and
             ' status E. Otherwise an unlisted code gives Med and status F, unless that warning is
@@ -857,6 +875,10 @@ LetsGo:
 
         Next
         _cmd.Parameters.Clear()
+        Finally
+            cmd1.Dispose()
+            cmd.Dispose()
+        End Try
     End Sub
 
     Private Function GetSQLForLCDLookUp(ByVal sql As String, ByVal diags As ArrayList) As String
@@ -1053,6 +1075,9 @@ LetsGo:
             _cmd.Parameters.Add(New AdsParameter("@G" & CStr(parmIx), thisSvc.Code))
             parmIx += 1
         Next
+        If parmIx = 0 Then
+            Return
+        End If
         parms = parms.Substring(0, parms.Length - 1)
         sql = String.Format("select * from proc where proc in {0})", parms)
         _cmd.CommandText = sql
@@ -1119,7 +1144,7 @@ LetsGo:
                     Continue For
                 End If
 
-                If pSvc.EndDate >= thisSvc.ServiceDate Then
+                If pSvc.EndDate >= thisSvc.ServiceDate AndAlso pSvc.StartDate <= thisSvc.ServiceDate Then
                     result = New ClaimEdit()
                     result.Source = "Globals"
                     result.Severity = Severity.High
@@ -1131,7 +1156,7 @@ LetsGo:
                     ' Only the first modifier is checked. When it is in the listed set the overlap
                     ' is still reported, but at Low severity.
                     If Not String.IsNullOrEmpty(thisSvc.M1) Then
-                        If "24,25,57,58,59,78,X33,X34,X35,XU".Contains(thisSvc.M1) Then
+                        If Array.IndexOf("24,25,57,58,59,78,X33,X34,X35,XU".Split(","c), thisSvc.M1) > -1 Then
                             result.Severity = Severity.Low
                             result.Message = String.Format("Global Period for CPT Code {0} " _
                                                           & "would overlap with this service date, {1}, for this patient, " _
@@ -1207,11 +1232,11 @@ LetsGo:
                     codes &= ",'" & Replace(thisSvc.Code, "'", "''") & "'"
                 Next
                 codes = codes.TrimStart(","c)
-                _cmd.CommandText = String.Format(cmd1, _cciType, codes, codes)
+                _cmd.CommandText = String.Format(cmd1, codes, codes)
                 CCICheckCodes(thisClaim, tsvcdate, "Bundle_CCI_Edit")
 
                 'codes can cause possible duplicate edits with this command, since the commands are similar
-                _cmd.CommandText = String.Format(cmd2, _cciType, codes, codes)
+                _cmd.CommandText = String.Format(cmd2, codes, codes)
                 CCICheckCodes(thisClaim, tsvcdate, "Bundle_PTP_Edit")
             End If
         Next
@@ -1235,8 +1260,9 @@ LetsGo:
                 ' editType, both by position.
                 If thisSvc.Code = CType(dr(1), String) Then
                     result = False
+                    cciCheck = False
 
-                    ' Once set, cciCheck stays True for every later row in this reader.
+                    ' cciCheck is set afresh for each matching row.
                     If CType(dr(2), String) = editType Then
                         cciCheck = True
                     End If
@@ -1624,12 +1650,12 @@ LetsGo:
             maxName = ""
             For Each thisParm In thisScript.Parms
                 parmName = thisParm.Name
-                ' A name beginning with a lowercase m or c loses its first character. The band
+                ' A name beginning with m_ or c_ loses that prefix. The band
                 ' alias is then taken before the first underscore, and parts(1) must exist
                 ' whenever that alias is found.
-                If parmName.Chars(0) = "m"c OrElse parmName.Chars(0) = "c"c Then
+                If parmName.StartsWith("m_", StringComparison.Ordinal) OrElse parmName.StartsWith("c_", StringComparison.Ordinal) Then
                     ' remove the m_ or c_
-                    parmName = parmName.Substring(1)
+                    parmName = parmName.Substring(2)
                 End If
                 parts = parmName.Split("_"c)
                 ix = thisSchema.Bands.IndexOfAlias(parts(0))
