@@ -68,12 +68,27 @@ Public Class ClaimEligibilityRunner
         For Each field As SchemaItem In schema.Fields(table.ID)
             Dim dc As New DataColumn
             dc.ColumnName = field.ItemAlias
-            dc.DataType = System.Type.GetType(field.DataType)
+            dc.DataType = FieldType(field.DataType)
             ' Only string fields carry a length limit.
             If field.DataType = "S" Then dc.MaxLength = field.Size
             mdt.Columns.Add(dc)
         Next
         Return mdt
+    End Function
+    Private Shared Function FieldType(ByVal code As String) As System.Type
+        Select Case code
+            Case "C"
+                Return GetType(Decimal)
+            Case "D"
+                Return GetType(Date)
+            Case "I"
+                Return GetType(Integer)
+            Case "L"
+                Return GetType(Double)
+            Case "S"
+                Return GetType(String)
+        End Select
+        Return System.Type.GetType(code)
     End Function
     ''' <summary>
     ''' The order A, B, then 1 matters, because later bands can draw parameter values from earlier
@@ -109,10 +124,10 @@ Public Class ClaimEligibilityRunner
             RunBand(band)
             ' Bands that run inside a control loop are reset to -1 so their first MoveNext fetches
             ' them fresh.
-            If mSchema.Band(band).ControlLoop <> Guid.Empty Then
+            If mSchema.Band(band) IsNot Nothing AndAlso mSchema.Band(band).ControlLoop <> Guid.Empty Then
                 mDataset.RowIndex(mSchema.Band(band).ItemAlias & "." & mSchema.Tables(band)(0).ItemAlias) = -1
             End If
-            band = Chr(Asc(band) + 1)
+            band = (CInt(band) + 10).ToString
         End While
         ' 6025 is positioned only when claims exist, which keeps -1 as "nothing here".
         If mDataset.Tables("3010").Rows.Count > 0 Then
@@ -148,7 +163,7 @@ Public Class ClaimEligibilityRunner
                     qual = qual & "DrugLineNumber, "
             End Select
         Next
-        mdt.DefaultView.Sort = qual
+        mdt.DefaultView.Sort = qual.TrimEnd(","c, " "c)
         mdt.DefaultView.RowFilter = ""
         mdt.AcceptChanges()
     End Sub
@@ -203,8 +218,6 @@ Public Class ClaimEligibilityRunner
         Select Case band
             Case "A" To "C"
                 'nothing to iterate - doesn't happen
-            Case "2" To "F"
-                Return MoveNextSelectBand(band)
             Case "3010"
                 Return MoveNextClaimBand(band)
             Case "3220"
@@ -215,6 +228,8 @@ Public Class ClaimEligibilityRunner
                 'only one drug per record - but iterate for the form display
             Case "6020" To "6070"
                 'not ever going to iterate these only one at a time - setup for form display
+            Case "2" To "F"
+                Return MoveNextSelectBand(band)
         End Select
         Return result
     End Function
@@ -412,6 +427,7 @@ Public Class ClaimEligibilityRunner
                     CMLibrary.Utilities.WriteLog("Practice_Data_Sql_RunSQL: command text = " & mCommand.CommandText & vbCrLf & ex.ToString)
                     Throw ex
                 Finally
+                    mCommand.Connection.Close()
                     mCommand.Parameters.Clear()
                 End Try
                 If t.Rows.Count > 0 Then
@@ -426,9 +442,12 @@ Public Class ClaimEligibilityRunner
                     mCommand.Parameters.AddWithValue(p.Name, p.Value)
                 Next
                 mCommand.Connection.Open()
-                mCommand.ExecuteNonQuery()
-                mCommand.Connection.Close()
-                mCommand.Parameters.Clear()
+                Try
+                    mCommand.ExecuteNonQuery()
+                Finally
+                    mCommand.Connection.Close()
+                    mCommand.Parameters.Clear()
+                End Try
             End If
         End If
     End Sub
@@ -450,6 +469,7 @@ Public Class ClaimEligibilityRunner
                 mCommand.Parameters.AddWithValue(p.Name, p.Value)
             Next
             mCommand.Connection.Open()
+            Try
             Using reader As New Csla.Data.SafeDataReader(mCommand.ExecuteReader)
                 While reader.Read
                     Dim ID As Integer = reader.GetInt32("Sequence")
@@ -478,8 +498,10 @@ Public Class ClaimEligibilityRunner
                     Next
                 End While
             End Using
-            mCommand.Connection.Close()
-            mCommand.Parameters.Clear()
+            Finally
+                mCommand.Connection.Close()
+                mCommand.Parameters.Clear()
+            End Try
             ' The row added above makes this always 0.
             If t.Rows.Count > 0 Then
                 t.RowIndex = 0
@@ -552,10 +574,13 @@ Public Class ClaimEligibilityRunner
         Next
         mCommand.Connection.Open()
         Dim adp As New SqlClient.SqlDataAdapter(mCommand)
-        adp.Fill(mDataset, table.TableName)
-        mCommand.Connection.Close()
-        adp.Dispose()
-        mCommand.Parameters.Clear()
+        Try
+            adp.Fill(mDataset, table.TableName)
+        Finally
+            mCommand.Connection.Close()
+            adp.Dispose()
+            mCommand.Parameters.Clear()
+        End Try
         mDataset.RowIndex(table.TableName) = 0
     End Sub
 
