@@ -103,26 +103,29 @@ Public Class ClaimServices
 
         End If
 
-        'Open DB
-        sqlCmd.Connection.Open()
+        Try
+            'Open DB
+            sqlCmd.Connection.Open()
 
-        'Begin Reading Results
-        sqlReader = New Csla.Data.SafeDataReader(sqlCmd.ExecuteReader)
+            'Begin Reading Results
+            sqlReader = New Csla.Data.SafeDataReader(sqlCmd.ExecuteReader)
 
-        'Add All Results
-        While sqlReader.Read
-            Add(ClaimService.GetClaimService(sqlReader))
-        End While
+            'Add All Results
+            While sqlReader.Read
+                Add(ClaimService.GetClaimService(sqlReader))
+            End While
 
-        'Close DB
-        sqlCmd.Connection.Close()
+        Finally
+            'Close DB
+            sqlCmd.Connection.Close()
 
-        'Close Reader
-        sqlReader.Close()
+            'Close Reader
+            If sqlReader IsNot Nothing Then sqlReader.Close()
 
-        sqlCmd.Dispose()
-        IsReadOnly = True
-        RaiseListChangedEvents = True
+            sqlCmd.Dispose()
+            IsReadOnly = True
+            RaiseListChangedEvents = True
+        End Try
 
     End Sub
 
