@@ -138,9 +138,12 @@ Public Class ClaimStatusRunner
         Dim rcvCO As Receiver
         Dim rcvDR As DataRow
 
-        rcvDR = mDataset.Tables("CLAIMS").Rows(mDataset.RowIndex("SELECTCLAIMINFO400"))
-        rcvCO = Receiver.GetReceiver(rcvDR("C400ProvID"))
-        rcvDT = Receiver.ToDataTable(rcvCO)
+        If mDataset.RowIndex("SELECTCLAIMINFO400") >= 0 AndAlso _
+           mDataset.RowIndex("SELECTCLAIMINFO400") < mDataset.Tables("CLAIMS").Rows.Count Then
+            rcvDR = mDataset.Tables("CLAIMS").Rows(mDataset.RowIndex("SELECTCLAIMINFO400"))
+            rcvCO = Receiver.GetReceiver(rcvDR("C400ProvID"))
+            rcvDT = Receiver.ToDataTable(rcvCO)
+        End If
 
         'Set indexes for printing
         mDataset.RowIndex("RECEIVER") = 0
@@ -400,7 +403,7 @@ Public Class ClaimStatusRunner
         mCommand.Parameters.Clear()
         ' SortString is a comma-separated list of tokens, each mapped to one column. Tokens are
         ' not trimmed, and unknown tokens add nothing. For example, "stat,date" gives
-        ' "Y100StatusCode,Y100StatusDate,".
+        ' "Y100StatusCode,Y100StatusDate".
         sqlString = schema.SortString
 
         fldAr = sqlString.Split(CChar(","))
@@ -425,6 +428,7 @@ Public Class ClaimStatusRunner
             End Select
         Next
 
+        sort = sort.TrimEnd(","c)
         ' The sort applies only to DefaultView. The Rows collection keeps its loaded order.
         dt.DefaultView.Sort = sort
         dt.DefaultView.RowFilter = ""
