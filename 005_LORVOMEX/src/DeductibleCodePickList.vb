@@ -45,18 +45,25 @@ Public Class DeductibleCodePickList
         Dim cm As New System.Data.SqlClient.SqlCommand
         cm.Connection = New System.Data.SqlClient.SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
         cm.CommandType = CommandType.Text
-        ' NULLIF turns a blank benefit type into NULL, so the whole display text becomes NULL
-        ' and SafeDataReader returns an empty string for it instead of a code with a trailing
+        ' NULLIF turns a blank benefit type into NULL, and ISNULL then drops the separator,
+        ' so a blank or missing type shows the code alone instead of a code with a trailing
         ' space.
-        cm.CommandText = "SELECT code_number, code_number + ' ' + NULLIF (type_of_ben, '') as [Code Number] FROM ben"
-        cm.Connection.Open()
-        Dim dr As Csla.Data.SafeDataReader = New Csla.Data.SafeDataReader(cm.ExecuteReader)
-        Do While dr.Read
-            Me.Add(New NameValuePair(dr.GetString(0), dr.GetString(1)))
-        Loop
-        cm.Connection.Close()
-        dr.Close()
-        cm.Dispose()
+        cm.CommandText = "SELECT code_number, code_number + ISNULL(' ' + NULLIF (type_of_ben, ''), '') as [Code Number] FROM ben"
+        Try
+            cm.Connection.Open()
+            Dim dr As Csla.Data.SafeDataReader = New Csla.Data.SafeDataReader(cm.ExecuteReader)
+            Try
+                Do While dr.Read
+                    Me.Add(New NameValuePair(dr.GetString(0), dr.GetString(1)))
+                Loop
+            Finally
+                dr.Close()
+            End Try
+        Finally
+            cm.Connection.Close()
+            cm.Connection.Dispose()
+            cm.Dispose()
+        End Try
         Me.IsReadOnly = True
         Me.RaiseListChangedEvents = True
 
