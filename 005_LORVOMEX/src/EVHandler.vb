@@ -47,12 +47,16 @@ Public Class EVHandler                                           'must implement
         Dim ds As CMLibrary.MapDataSet = BuildEligibilityDataset(req)
         If ds Is Nothing Then
             PostError(Declares.unattended, req, mErrMessage)
+            Declares.sysBusy.Hide()
+            Declares.practice.UseImmediateFolder = False
             Return mErrMessage
         End If
         If Not Declares.unattended Then
             If Not ConfirmtoSendEligibility(ds) Then
                 mErrMessage = "Eligibility Request cancelled."
                 ds.Dispose()
+                Declares.sysBusy.Hide()
+                Declares.practice.UseImmediateFolder = False
                 Return mErrMessage
             End If
         End If
@@ -88,6 +92,9 @@ Public Class EVHandler                                           'must implement
             f.Close()
             f.Dispose()
         Else
+            ds.Dispose()
+            Declares.sysBusy.Hide()
+            Declares.practice.UseImmediateFolder = False
             Return "Error generating X12 270 Transaction Set..."
         End If
         ' An empty result from AutoSend means the request was sent.
@@ -258,7 +265,7 @@ Public Class EVHandler                                           'must implement
             Dim inboundStream As New ReportLib.AnsiInboundStream
             inboundStream.ParentDescriptor = rpt
             Dim a As Byte() = ms.ToArray
-            inboundStream.Write(a, 0, a.Length - 1)
+            inboundStream.Write(a, 0, a.Length)
             inboundStream.ViewReport(Declares.unattended, receiver)
             rpt.Posted = True
             rpt.WriteFile(Declares.practice.ActiveReportFolder, True, False)
@@ -275,7 +282,7 @@ Public Class EVHandler                                           'must implement
             Dim inboundStream As New ReportLib.MachineInboundStream
             inboundStream.ParentDescriptor = rpt
             Dim a As Byte() = ms.ToArray
-            inboundStream.Write(a, 0, a.Length - 1)
+            inboundStream.Write(a, 0, a.Length)
             inboundStream.ViewReport(Declares.unattended)
             rpt.Posted = True
             rpt.WriteFile(Declares.practice.ActiveReportFolder, True, False)
@@ -307,7 +314,7 @@ Public Class EVHandler                                           'must implement
                         End If
                     End If
                     tr.BindingSource1.DataSource = lines
-                    If Declares.unattended Then tr.ShowPreview()
+                    If Not Declares.unattended Then tr.ShowPreview()
 
                     rpt.Posted = True
                     rpt.WriteFile(Declares.practice.ActiveReportFolder, True, False)
@@ -376,7 +383,7 @@ Public Class EVHandler                                           'must implement
                         cmd.CommandTimeout = 0
                         cmd.CommandType = CommandType.Text
                         cmd.Connection.Open()
-                        req.InsuranceCode = cmd.ExecuteScalar.ToString
+                        req.InsuranceCode = Convert.ToString(cmd.ExecuteScalar)
                         cmd.Connection.Close()
                         cmd.Dispose()
                     End Using
@@ -393,7 +400,7 @@ Public Class EVHandler                                           'must implement
                         cmd.CommandTimeout = 0
                         cmd.CommandType = CommandType.Text
                         cmd.Connection.Open()
-                        req.InsuranceCode = cmd.ExecuteScalar.ToString
+                        req.InsuranceCode = Convert.ToString(cmd.ExecuteScalar)
                         cmd.Connection.Close()
                         cmd.Dispose()
                     End Using
@@ -404,8 +411,8 @@ Public Class EVHandler                                           'must implement
             Return req.InsuranceCode
         ElseIf Not String.IsNullOrEmpty(req.PatientID) Then
             'get account information from Posting Questions
-            Using cmd As New SqlClient.SqlCommand
-                cmd.Connection = New SqlClient.SqlConnection(Declares.db.PracticeConnectionString)
+            Using cn As New SqlClient.SqlConnection(Declares.db.PracticeConnectionString), cmd As New SqlClient.SqlCommand
+                cmd.Connection = cn
                 Dim sqlCol As String = "Insurance_AM"
                 ' Any PayerToUse other than 2 or 3 reads Insurance_AM.
                 Select Case req.PayerToUse
@@ -486,8 +493,8 @@ Public Class EVHandler                                           'must implement
         idKey.DataType = Type.GetType("System.String")
         idKey.MaxLength = 9
         Dim cname As New DataColumn("ReceiverID")
-        idKey.DataType = Type.GetType("System.String")
-        idKey.MaxLength = 30
+        cname.DataType = Type.GetType("System.String")
+        cname.MaxLength = 30
         ELT.Columns.AddRange(New DataColumn() {idKey, cname})
         Dim nkey(0) As DataColumn
         nkey(0) = cname
@@ -540,6 +547,8 @@ Public Class EVHandler                                           'must implement
                 Case 3
                     szTable = "Patient"
                     szKeyField = "ChartNumber"
+                    szCols = "SELECT idxPatientPlants, LastName, FirstName FROM Patient WHERE ChartNumber = @ChartID"
+                Case Else
                     szCols = "SELECT idxPatientPlants, LastName, FirstName FROM Patient WHERE ChartNumber = @ChartID"
             End Select
             cmd.CommandText = szCols
