@@ -44,9 +44,10 @@ Imports System.Data.SqlClient
         cm.CommandType = CommandType.Text
         cm.CommandText = "SELECT DISTINCT sd_letterSendTo FROM seModelDocs WHERE sd_letterSendTo IS NOT NULL ORDER BY sd_letterSendTo"
 
-        Dim dr As SafeDataReader
+        Dim dr As SafeDataReader = Nothing
         Dim item As String
 
+        Try
         cm.Connection.Open()
         dr = New SafeDataReader(cm.ExecuteReader)
         While dr.Read
@@ -56,9 +57,11 @@ Imports System.Data.SqlClient
             If Not String.IsNullOrEmpty(item) Then Add(New NameValuePair(dr.GetString(0), dr.GetString(0)))
         End While
 
+        Finally
         cm.Connection.Close()
-        dr.Close()
+        If dr IsNot Nothing Then dr.Close()
         cm.Dispose()
+        End Try
 
         IsReadOnly = True
         RaiseListChangedEvents = True
