@@ -95,8 +95,8 @@ Public Class Login
         Dim ret As String = ""
         Dim WelnenixUserPwd As Object = ""
 
-        Using cmd As New SqlClient.SqlCommand
-            cmd.Connection = New SqlClient.SqlConnection(connStr)
+        Using conn As New SqlClient.SqlConnection(connStr), cmd As New SqlClient.SqlCommand
+            cmd.Connection = conn
             cmd.CommandText = "select WelnenixUserPwd from WelnenixSystem"
             cmd.Parameters.AddWithValue("@UserName", mUserName.ToUpper)
             cmd.Connection.Open()
