@@ -13,6 +13,8 @@ Public Class PIN
     Private mIDQualifier As String = ""
     Private mAddressName As String = ""
     Private mInsuranceName As String = ""
+    Private mOriginalInsuranceCode As String = ""
+    Private mOriginalAddressCode As String = ""
 
 
 #Region " Business Methods "
@@ -24,11 +26,11 @@ Public Class PIN
 
 
     ''' <summary>
-    ''' The identity is the two codes joined with no separator. For example, insurer "AB" at address
-    ''' "MAIN" gives "ABMAIN".
+    ''' The identity is the insurer code's length and a colon, then the two codes. For example,
+    ''' insurer "AB" at address "MAIN" gives "2:ABMAIN".
     ''' </summary>
     Protected Overrides Function GetIdValue() As Object
-        Dim s As String = mInsuranceCode & mAddressCode
+        Dim s As String = mInsuranceCode.Length.ToString() & ":" & mInsuranceCode & mAddressCode
         Return s
     End Function
 
@@ -231,6 +233,8 @@ Public Class PIN
         mAddressName = dr.GetString("addressname")
         mIDQualifier = dr.GetString("IDQualifier")
         ' Marking the record old sends the next save to Update instead of Insert.
+        mOriginalInsuranceCode = mInsuranceCode
+        mOriginalAddressCode = mAddressCode
         MarkOld()
 
     End Sub
@@ -258,6 +262,8 @@ Public Class PIN
             cm.Connection.Close()
         End Using
         ' Without this, saving again would insert a second row for the same codes.
+        mOriginalInsuranceCode = mInsuranceCode
+        mOriginalAddressCode = mAddressCode
         MarkOld()
 
     End Sub
@@ -268,18 +274,21 @@ Public Class PIN
         ' A clean object skips the round trip entirely. Setters only mark the object dirty when a
         ' value actually differs.
         If Not IsDirty Then Return
-        ' Only the PIN number and qualifier are written. The two codes are the row's key in the
-        ' WHERE clause, so changing either code on a saved record makes this statement target the
-        ' row with the new codes, not the one first loaded.
+        ' The WHERE clause matches the two codes as first loaded, so changing either code on a
+        ' saved record moves that row to the new codes.
         Dim strUpdate As String = "UPDATE " & _
                                 "[CustomerData].[dbo].[Payer_Address] " & _
                                 "SET " & _
-                                "[Insurer_ID] = @InsurerID " & _
+                                "[Addresscode] = @AddressCode " & _
+                                ",[Insurancecode] = @Insurance " & _
+                                ",[Insurer_ID] = @InsurerID " & _
                                 ",[IDQualifier] = @Qualifier " & _
-                                "WHERE [Addresscode]=@AddressCode And [insurancecode]=@Insurance"
+                                "WHERE [Addresscode]=@OriginalAddressCode And [insurancecode]=@OriginalInsurance"
 
-        With New SqlCommand
-            .Connection = New SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
+        Using cn As New SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
+        Using cm As New SqlCommand
+        With cm
+            .Connection = cn
             .CommandType = CommandType.Text
             .CommandText = strUpdate
             '@InsurerID, @Qualifier, @AddressCode, @Insurance
@@ -287,13 +296,19 @@ Public Class PIN
             .Parameters.AddWithValue("@Qualifier", mIDQualifier)
             .Parameters.AddWithValue("@AddressCode", mAddressCode)
             .Parameters.AddWithValue("@Insurance", mInsuranceCode)
+            .Parameters.AddWithValue("@OriginalAddressCode", mOriginalAddressCode)
+            .Parameters.AddWithValue("@OriginalInsurance", mOriginalInsuranceCode)
 
             .Connection.Open()
             .ExecuteNonQuery()
             .Connection.Close()
             .Dispose()
         End With
+        End Using
+        End Using
         ' Me has no children
+        mOriginalInsuranceCode = mInsuranceCode
+        mOriginalAddressCode = mAddressCode
         MarkOld()
 
     End Sub
@@ -327,8 +342,9 @@ Public Class PIN
     ''' which is empty on a new record.
     ''' </summary>
     Public Shared Sub FetchNames(ByVal newPIN As PIN)
+        Using cn As New SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
         Using cm As New SqlCommand
-            cm.Connection = New SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
+            cm.Connection = cn
             cm.CommandType = CommandType.Text
             cm.CommandText = "Select Insurancename from Insurers where insurancecode = @Insurance"
 
@@ -354,6 +370,7 @@ Public Class PIN
                 dr.Close()
             End Using
             cm.Connection.Close()
+        End Using
         End Using
     End Sub
 
