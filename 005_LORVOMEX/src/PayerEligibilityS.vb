@@ -134,13 +134,16 @@ Imports CMLibrary.Hints
                 cm.Parameters.AddWithValue("@Parameter", criteria.Filter)
             End If
             Using New CMLibrary.StatusBusy("Selecting Eligibility Communication Identifiers.")
-                cm.Connection.Open()
-                Dim dr As New SafeDataReader(cm.ExecuteReader)
-                While dr.Read
-                    Me.Add(PayerEligibility.GetPayerEligibility(dr))
-                End While
-                cm.Connection.Close()
-                dr.Close()
+                Using cn As SqlClient.SqlConnection = cm.Connection
+                    cn.Open()
+                    Using dr As New SafeDataReader(cm.ExecuteReader)
+                        While dr.Read
+                            Me.Add(PayerEligibility.GetPayerEligibility(dr))
+                        End While
+                        dr.Close()
+                    End Using
+                    cm.Connection.Close()
+                End Using
             End Using
             ' Second pass. Codes read here that match no item from the first pass are ignored, and
             ' items with no match keep the value from the first pass.
@@ -161,7 +164,7 @@ Imports CMLibrary.Hints
                 fcmd.Parameters.Add("@mwins", criteria.Filter)
             End If
 
-            Dim insdr As New SafeDataReader(fcmd.ExecuteReader)
+            Using insdr As New SafeDataReader(fcmd.ExecuteReader)
             ' numRows holds the position returned by IndexOf, not a row count. -1 means no match.
             numRows = -1
             While insdr.Read
@@ -173,6 +176,8 @@ Imports CMLibrary.Hints
                     Me.Item(numRows).MarkMeOld()
                 End If
             End While
+            End Using
+            fcmd.Dispose()
             cm.Dispose()
         End With
         ' Restored only on the normal path through the fetch.
