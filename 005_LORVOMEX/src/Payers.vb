@@ -128,8 +128,10 @@ Imports CMLibrary.Hints
             ' branch.
             ElseIf .Filter.Contains("@Minimum") Then
                 cm.CommandText = String.Format("{0} WHERE Insurance.InsuranceName >= @Minimum {1}", mSQLString, mSQLOrderBy)
+                cm.Parameters.AddWithValue("@Minimum", criteria.FieldValue)
             ElseIf .Filter.Contains("@Maximum") Then
                 cm.CommandText = String.Format("{0} WHERE Insurance.InsuranceName <= @Maximum {1}", mSQLString, mSQLOrderBy)
+                cm.Parameters.AddWithValue("@Maximum", criteria.FieldValue)
             ElseIf .Filter = "Both" Then
                 cm.CommandText = String.Format("{0} WHERE Insurance.InsuranceName >= @Minimum AND Insurance.InsuranceName <= @Maximum {1}", mSQLString, mSQLOrderBy)
                 cm.Parameters.AddWithValue("@Parameter", criteria.FieldValue)
@@ -143,18 +145,23 @@ Imports CMLibrary.Hints
             End If
         End With
         ' Ticks once after the query runs and once for each row read.
-        Using w As New CMLibrary.ProgressWorking
-            cm.Connection.Open()
-            Dim dr As New SafeDataReader(cm.ExecuteReader)
-            w.Tick()
-            While dr.Read
-                Me.Add(Payer.GetPayer(dr))
+        Dim dr As SafeDataReader = Nothing
+        Try
+            Using w As New CMLibrary.ProgressWorking
+                cm.Connection.Open()
+                dr = New SafeDataReader(cm.ExecuteReader)
                 w.Tick()
-            End While
+                While dr.Read
+                    Me.Add(Payer.GetPayer(dr))
+                    w.Tick()
+                End While
+            End Using
+        Finally
+            If dr IsNot Nothing Then dr.Close()
             cm.Connection.Close()
-            dr.Close()
-        End Using
-        cm.Dispose()
+            cm.Connection.Dispose()
+            cm.Dispose()
+        End Try
         Me.RaiseListChangedEvents = True
 
     End Sub
