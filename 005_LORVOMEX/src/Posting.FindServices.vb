@@ -28,8 +28,8 @@ Partial Public Class Posting
         Dim ins2LookupCode As String = ""
         Dim ins3LookupCode As String = ""
 
-        Using cmd As New SqlClient.SqlCommand
-            cmd.Connection = New SqlClient.SqlConnection(db.PracticeConnectionString)
+        Using cmd As New SqlClient.SqlCommand, cn As New SqlClient.SqlConnection(db.PracticeConnectionString)
+            cmd.Connection = cn
             cmd.CommandType = CommandType.Text
 
             If remitSvc.REF6R > 0 Then
@@ -290,9 +290,9 @@ Partial Public Class Posting
             ClaimNumber = 0
         End Try
 
-        Using cmd As New SqlClient.SqlCommand
+        Using cmd As New SqlClient.SqlCommand, cn As New SqlClient.SqlConnection(db.PracticeConnectionString)
 
-            cmd.Connection = New SqlClient.SqlConnection(db.PracticeConnectionString)
+            cmd.Connection = cn
             cmd.CommandType = CommandType.Text
             ' A timeout of 0 makes the command wait with no time limit.
             cmd.CommandTimeout = 0
@@ -325,6 +325,8 @@ Partial Public Class Posting
                             lpTName1 = remitSvc.Claim.PatientName03.Replace(" JR.", "")
                             lpTName1 = lpTName1.Replace(" SR.", "")
                             lpTName1 = lpTName1.Replace(" III.", "")
+                        Else
+                            lpTName1 = remitSvc.Claim.PatientName03
                         End If
 
                     Else
