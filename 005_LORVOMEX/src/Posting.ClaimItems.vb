@@ -33,6 +33,7 @@ WHERE
             End If
         Catch ex As Exception
         Finally
+            cm.Connection.Close()
             cm.Dispose()
         End Try
         Return ret
@@ -135,7 +136,11 @@ WHERE
                 ' Each service's share of the claim is its charge over the total charge. For
                 ' example, charges of 60 and 40 give rates 0.6 and 0.4. A claim whose service
                 ' charges total zero gives no usable rate.
-                Pmt.Rate = Pmt.Charge / totalCharges
+                If totalCharges <> 0 Then
+                    Pmt.Rate = Pmt.Charge / totalCharges
+                Else
+                    Pmt.Rate = 0
+                End If
             Next
 
             ' Get total to payout by adding payments and CLP04
@@ -198,7 +203,7 @@ WHERE
                             If runningPaymentTotal <> totalToPay Then
                                 ' ChildList(2) is the amount element of the rebuilt segment, whose
                                 ' order is group, code, amount, unit.
-                                avgPmts(0).CASs(0).ChildList(2).Value = CDec(avgPmts(0).CASs(0).ChildList(2).Value) - (runningPaymentTotal - totalToPay)
+                                avgPmts(0).CASs(avgPmts(0).CASs.Count - 1).ChildList(2).Value = CDec(avgPmts(0).CASs(avgPmts(0).CASs.Count - 1).ChildList(2).Value) - (runningPaymentTotal - totalToPay)
                             End If
                         End If
                     Next
