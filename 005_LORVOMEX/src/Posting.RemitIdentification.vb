@@ -314,7 +314,6 @@ Partial Public Class Posting
         strCase = strCase.Trim
         strCase = strCase.ToLower
         Dim ch() As Char = strCase.ToCharArray
-        Array.Reverse(ch)
         strCase = New String(ch)
 
         intPosition = strCase.Length.ToString
