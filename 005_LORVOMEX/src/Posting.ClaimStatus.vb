@@ -224,11 +224,14 @@ Partial Public Class Posting
         claimIDlist = sb.ToString.TrimEnd(","c)
         SqlCmS1.CommandText = String.Format(sql, claimIDlist)
         claimTable = New DataTable("")
-        SqlCmS1.Connection.Open()
-        Using adapter As New SqlClient.SqlDataAdapter(SqlCmS1)
-            adapter.Fill(claimTable)
-        End Using
-        SqlCmS1.Connection.Close()
+        Try
+            SqlCmS1.Connection.Open()
+            Using adapter As New SqlClient.SqlDataAdapter(SqlCmS1)
+                adapter.Fill(claimTable)
+            End Using
+        Finally
+            SqlCmS1.Connection.Dispose()
+        End Try
 
         sql = ""
         SqlCmU1.CommandText = sql
@@ -240,9 +243,12 @@ Partial Public Class Posting
         SqlCmU1.Parameters.AddWithValue("", Date.Today.Date)
 
         SqlCmS2.CommandText = ""
-        SqlCmS2.Connection.Open()
-        result = SqlCmS2.ExecuteScalar
-        SqlCmS2.Connection.Close()
+        Try
+            SqlCmS2.Connection.Open()
+            result = SqlCmS2.ExecuteScalar
+        Finally
+            SqlCmS2.Connection.Dispose()
+        End Try
         ' With no previous batch, numbering starts from 0, so the first claim gets batch 1.
         If result Is Nothing OrElse IsDBNull(result) Then
             batchNumber = 0
@@ -367,7 +373,11 @@ Partial Public Class Posting
             cmN.Parameters.Item("@Create_by").Value = dr.GetString("provider_id")
             cmN.Parameters.Item("@Create_Date").Value = dr.GetString("EffectiveDate")
             Dim rc As DialogResult = db.PostingMgr.ExecuteSQL(cmN, "", "Error inserting in BillingNotes")
-            If rc <> DialogResult.OK Then Exit Sub
+            If rc <> DialogResult.OK Then
+                dr.Close()
+                cmS.Connection.Close()
+                Exit Sub
+            End If
         End If
         cmS.Connection.Close()
         dr.Close()
