@@ -44,6 +44,7 @@ Partial Public Class Posting
                 sysBusy.Restart()
                 ' Any result other than Cancel loops back and runs the same command again.
                 If d.Result = DialogResult.Cancel Then
+                    cm.Connection.Close()
                     Return DialogResult.Cancel
                 End If
             Catch ex2 As SqlException
@@ -55,6 +56,7 @@ Partial Public Class Posting
                 d.ShowDialog()
                 sysBusy.Restart()
                 If d.Result = DialogResult.Cancel Then
+                    cm.Connection.Close()
                     Return DialogResult.Cancel
                 End If
             End Try
@@ -110,7 +112,7 @@ Partial Public Class Posting
             cmSelect.CommandTimeout = 0
             cmSelect.CommandText = "INSERT INTO StatusHistory(UploadTime,StatusType,ObjectType,ObjectSerialNumber,InsuranceType,ClaimSerialNumber,Description,Subcontractor,User,ActivityObject,Operator,BatchSerial)" + _
                 "SELECT CAST(:Time AS SQL_DATE) as UploadTime,:StatusType as StatusType,:ObjectType as ObjectType,c.Receiver,1 as InsuranceType,c.ClaimSerialNo,CAST((c.Name + 'ClaimNo:' + c.ClaimNO + ',发生' + :StatusType + '状态跳转') AS SQL_CHAR(50)) as Description,:Subcontractor as Subcontractor,:User as user,:ActivityObject as ActivityObject,:User as Operator,:BatchSerial as BatchSerial" + _
-                " FROM Claim,T8,T4,T3,T2,Care,InsuranceType,Claim as c WHERE ClaimSerialNo=:ClaimSerialNo AND c.ClaimNo=:ClaimNo AND InsuranceType.Name=:Desc"
+                " FROM InsuranceType,Claim as c WHERE c.ClaimSerialNo=:ClaimSerialNo AND c.ClaimNo=:ClaimNo AND InsuranceType.Name=:Desc"
             cmSelect.Parameters.Add("Time", Now)
             cmSelect.Parameters.Add("StatusType", HistoryActivityType.StatusSent)
             cmSelect.Parameters.Add("ClaimSerialNo", DbType.String)
@@ -126,11 +128,20 @@ Partial Public Class Posting
             For i As Integer = 0 To claimList.Count - 1
                 cmSelect.Parameters("ClaimNo").Value = claimList(i)
                 cmSelect.Parameters("Desc").Value = claimList(i)
-                cmSelect.Parameters("ClaimSerialNo").Value = "H100000011"
+                cmSelect.Parameters("ClaimSerialNo").Value = GetClaimSerialNo(claimList(i))
                 cmSelect.ExecuteNonQuery()
             Next
         End Using
     End Sub
+
+    Private Function GetClaimSerialNo(ByVal claimNo As String) As Object
+        Using cm As AdsCommand = db.CMConnection.CreateCommand
+            cm.CommandType = CommandType.Text
+            cm.CommandText = "SELECT ClaimSerialNo FROM Claim WHERE ClaimNo=:ClaimNo"
+            cm.Parameters.Add("ClaimNo", claimNo)
+            Return If(cm.ExecuteScalar(), DBNull.Value)
+        End Using
+    End Function
 
     Private Class ServiceRates
         Inherits List(Of ServiceRate)
