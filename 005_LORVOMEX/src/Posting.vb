@@ -154,6 +154,7 @@ Partial Public Class Posting
         CMLibrary.Declares.sysBusy.Hide()
         frmRemit.Activate()
         frmRemit.ShowDialog()
+        frmRemit.Dispose()
     End Sub
 
     Private Function GetInsurancePostingCodes() As Boolean
@@ -346,8 +347,8 @@ Partial Public Class Posting
         ElseIf acctMatch.Success Then
             claimNo = CInt(acctMatch.ToString)
         End If
-        Using cm As New SqlClient.SqlCommand
-            cm.Connection = New SqlClient.SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
+        Using cn As New SqlClient.SqlConnection(CMLibrary.Declares.db.PracticeConnectionString), cm As New SqlClient.SqlCommand
+            cm.Connection = cn
             cm.CommandType = CommandType.Text
             cm.CommandText = "SELECT ch.ChartNumber, i.Name, ch.dmgName, i.Code, clx.PolicyNumber, clx.GroupName, clx.GroupNumber " + _
                               "FROM dbo.Claim c " + _
@@ -390,8 +391,8 @@ Partial Public Class Posting
                             ' its Using block.
                             sdr.Close()
                             If Not String.IsNullOrEmpty(mPayer.DestinationID) Then
-                                Using destCmd As New SqlClient.SqlCommand
-                                    destCmd.Connection = New SqlClient.SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
+                                Using destCn As New SqlClient.SqlConnection(CMLibrary.Declares.db.PracticeConnectionString), destCmd As New SqlClient.SqlCommand
+                                    destCmd.Connection = destCn
                                     destCmd.CommandType = CommandType.Text
                                     ' Stored policy and group numbers are cut to 15 characters
                                     ' before comparing, so a parameter longer than 15 characters
@@ -410,17 +411,17 @@ Partial Public Class Posting
                                     Using destRdr As New Csla.Data.SafeDataReader(destCmd.ExecuteReader())
                                         While destRdr.Read()
                                             If String.Compare(destRdr.GetString("Code"), mPayer.DestinationID, True) = 0 Then
-                                                If destRdr.GetString("ResponsibilityStatus") = miscSting1 Then
+                                                If destRdr.GetString("ResponsibilityStatus") = cPRIM Then
                                                     strResponsibility = cPRIM
-                                                    insuranceCode = destRdr.GetString("ClaimID")
+                                                    insuranceCode = destRdr.GetString("Code")
                                                     Exit While
-                                                ElseIf destRdr.GetString("ResponsibilityStatus") = miscSting2 Then
+                                                ElseIf destRdr.GetString("ResponsibilityStatus") = cSEC Then
                                                     strResponsibility = cSEC
-                                                    insuranceCode = destRdr.GetString("ClaimID")
+                                                    insuranceCode = destRdr.GetString("Code")
                                                     Exit While
-                                                ElseIf destRdr.GetString("ResponsibilityStatus") = miscSting3 Then
+                                                ElseIf destRdr.GetString("ResponsibilityStatus") = cTERT Then
                                                     strResponsibility = cTERT
-                                                    insuranceCode = destRdr.GetString("ClaimID")
+                                                    insuranceCode = destRdr.GetString("Code")
                                                     Exit While
                                                 End If
                                             End If
