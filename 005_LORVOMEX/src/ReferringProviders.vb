@@ -113,20 +113,23 @@ Public Class ReferringProviders
             End If
         End With
 
-        Using ProgressWorking As New CMLibrary.ProgressWorking
-            sql.Connection.Open()
+        Try
+            Using ProgressWorking As New CMLibrary.ProgressWorking
+                sql.Connection.Open()
 
-            Dim dr As New Csla.Data.SafeDataReader(sql.ExecuteReader)
-            ProgressWorking.Tick()
-            Do While dr.Read
-                Add(ReferringProvider.GetReferringProvider(dr))
-                ProgressWorking.Tick()
-            Loop
-            sql.Connection.Close()
-            dr.Close()
-        End Using
-
-        sql.Dispose()
+                Using dr As New Csla.Data.SafeDataReader(sql.ExecuteReader)
+                    ProgressWorking.Tick()
+                    Do While dr.Read
+                        Add(ReferringProvider.GetReferringProvider(dr))
+                        ProgressWorking.Tick()
+                    Loop
+                End Using
+                sql.Connection.Close()
+            End Using
+        Finally
+            sql.Connection.Dispose()
+            sql.Dispose()
+        End Try
 
         RaiseListChangedEvents = True
     End Sub
