@@ -45,19 +45,23 @@ Public Class TakeBackCodePickList
         RaiseListChangedEvents = False
         IsReadOnly = False
         Dim cmd As New SqlCommand
-        cmd.Connection = New SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
-        cmd.CommandType = CommandType.Text
-        ' DISTINCT applies to the pair, so a code with two descriptions appears twice.
-        cmd.CommandText = "SELECT DISTINCT ReversalCode, Description FROM Reversal ORDER  BY ReversalCode"
-        cmd.Connection.Open()
-        Dim dr As New SafeDataReader(cmd.ExecuteReader)
-        While dr.Read
-            Me.Add(New NameValuePair(dr.GetString(0), dr.GetString(1)))
-        End While
-        cmd.Connection.Close()
-        dr.Close()
+        Dim dr As SafeDataReader = Nothing
+        Try
+            cmd.Connection = New SqlConnection(CMLibrary.Declares.db.PracticeConnectionString)
+            cmd.CommandType = CommandType.Text
+            ' DISTINCT applies to the pair, so a code with two descriptions appears twice.
+            cmd.CommandText = "SELECT DISTINCT ReversalCode, Description FROM Reversal ORDER  BY ReversalCode"
+            cmd.Connection.Open()
+            dr = New SafeDataReader(cmd.ExecuteReader)
+            While dr.Read
+                Me.Add(New NameValuePair(dr.GetString(0), dr.GetString(1)))
+            End While
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            If cmd.Connection IsNot Nothing Then cmd.Connection.Close()
 
-        cmd.Dispose()
+            cmd.Dispose()
+        End Try
         IsReadOnly = True
         RaiseListChangedEvents = True
 
