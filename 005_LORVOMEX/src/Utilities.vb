@@ -49,23 +49,22 @@ Public Module Utilities
         ' Only Claim and Account are accepted; each fixes which column is read, and any other
         ' table throws.
         If TableName = "Claim" Then
-            mCommand.CommandText = "SELECT ClaimTranNo FROM Claim WHERE (ClaimTranNo LIKE @AlphaVal)"
+            mCommand.CommandText = "SELECT ClaimTranNo FROM Claim WHERE (ClaimTranNo LIKE @AlphaVal) ORDER BY ClaimTranNo"
         ElseIf TableName = "Account" Then
-            mCommand.CommandText = "SELECT InvoiceNumber FROM Account WHERE (InvoiceNumber LIKE @AlphaVal)"
+            mCommand.CommandText = "SELECT InvoiceNumber FROM Account WHERE (InvoiceNumber LIKE @AlphaVal) ORDER BY InvoiceNumber"
         Else
             Throw New Exception("generateKey does not recognize the following table: " & TableName)
         End If
-        ' AlphaPortion is bound as the LIKE pattern as given; no wildcard is added to it here.
-        mCommand.Parameters.AddWithValue("AlphaVal", AlphaPortion)
+        ' AlphaPortion followed by a wildcard is bound as the LIKE pattern.
+        mCommand.Parameters.AddWithValue("AlphaVal", AlphaPortion & "%")
         mCommand.Connection.Open()
 
         Using dr As New SafeDataReader(mCommand.ExecuteReader)
             While dr.Read
                 tempKey = dr.GetString(0)
-                ' Digits are read from the fourth character on, whatever the length of
-                ' AlphaPortion. A key shorter than three characters throws; one of exactly three
+                ' Digits are read from just after AlphaPortion. A key equal to AlphaPortion
                 ' reads as non-numeric and ends the scan.
-                Dim numberString As String = tempKey.Substring(3)
+                Dim numberString As String = tempKey.Substring(AlphaPortion.Length)
                 If IsNumeric(numberString) Then
                     tempNumber = CInt(numberString)
                     ' number starts at 0 and moves up only when a row holds exactly the current
@@ -316,6 +315,7 @@ Public Module Utilities
             "AND (Era_ClaimPayment.BatchKey = @BatchKey) AND (Era_ClaimPayment.ClaimPaymentGUID = @PaymentGUID) " & _
             "group by Era_ClaimPayment.DateServiceEnded"
             cmd.Parameters.AddWithValue("BatchKey", CMLibrary.Declares.db.AnsiRunner.GetParmValue("BatchKey"))
+            cmd.Parameters.AddWithValue("PaymentGUID", CMLibrary.Declares.db.AnsiRunner.GetParmValue("CPGUID"))
             cmd.Connection.Open()
             Using er As New SafeDataReader(cmd.ExecuteReader)
                 ' With several DateServiceEnded groups only the first row is used. No row gives 0
@@ -332,7 +332,7 @@ Public Module Utilities
             cmd.Connection.Close()
 
             Dim result As Object
-            cmd.CommandText = "Select Sum (Era_ServicePayment.paymentamount) as totalBilled, Sum (Era_ServicePayment.AdjustmentAmount) as InsuranceAdj, Era_ClaimPayment.DateServiceEnded " & _
+            cmd.CommandText = "Select Sum (Era_ServicePayment.AdjustmentAmount) as InsuranceAdj, Sum (Era_ServicePayment.paymentamount) as totalBilled, Era_ClaimPayment.DateServiceEnded " & _
             "FROM Era_ServicePayment " & _
             "INNER JOIN Era_ClaimPayment ON Era_ServicePayment.ClaimPaymentGUID = Era_ClaimPayment.ClaimPaymentGUID " & _
             "WHERE GroupCode = '45' " & _
@@ -433,6 +433,7 @@ Public Module Utilities
                             "ORDER BY a.TransactionLoop"
         cmd.Parameters.AddWithValue("BatchKey", CMLibrary.Declares.db.AnsiRunner.GetParmValue("BatchKey"))
         cmd.Parameters.AddWithValue("EOBNo", EOBNo)
+        cmd.Parameters.AddWithValue("PaymentGUID", CMLibrary.Declares.db.AnsiRunner.GetParmValue("CPGUID"))
 
         cmd.Connection.Open()
 
@@ -465,6 +466,7 @@ Public Module Utilities
                                 "AND (Era_ClaimPayment.GroupCode = '45' OR Era_ClaimPayment.GroupCode = '242' OR Era_ClaimPayment.GroupCode = '253') AND (Era_ClaimPayment.BatchKey = @BatchKey) AND (Era_ServicePayment.TransactionLoop = @EOBNo) AND (Era_ClaimPayment.ClaimPaymentGUID = @PaymentGUID)"
             cmd.Parameters.AddWithValue("BatchKey", CMLibrary.Declares.db.AnsiRunner.GetParmValue("BatchKey"))
             cmd.Parameters.AddWithValue("EOBNo", CMLibrary.Declares.db.AnsiRunner.GetParmValue("SVCCPNO"))
+            cmd.Parameters.AddWithValue("PaymentGUID", CMLibrary.Declares.db.AnsiRunner.GetParmValue("CPGUID"))
             cmd.Connection.Open()
 
             Using er As New SafeDataReader(cmd.ExecuteReader)
@@ -488,12 +490,13 @@ Public Module Utilities
                           "WHERE GroupCode = '45' AND (Era_ServicePayment.BatchKey = @BatchKey) AND (TransactionLoop = @EOBNo)  AND (Era_ServicePayment.ClaimPaymentGUID = @PaymentGUID) group by DateServiceEnded"
         cmd.Parameters.AddWithValue("BatchKey", CMLibrary.Declares.db.AnsiRunner.GetParmValue("BatchKey"))
         cmd.Parameters.AddWithValue("EOBNo", CMLibrary.Declares.db.AnsiRunner.GetParmValue("SVCCPNO"))
+        cmd.Parameters.AddWithValue("PaymentGUID", CMLibrary.Declares.db.AnsiRunner.GetParmValue("CPGUID"))
         cmd.Connection.Open()
 
         Using er As New SafeDataReader(cmd.ExecuteReader)
             If er.Read Then
                 eob.InsurancePaid = Math.Round(CDbl(er.GetValue(0)), 2)
-                eob.DatePaid = CDate(er.GetDateTime(1))
+                eob.DatePaid = CDate(er.GetDateTime(2))
             Else
                 eob.InsurancePaid = 0
                 eob.DatePaid = Date.MinValue
@@ -541,7 +544,7 @@ Public Module Utilities
             cmd.Parameters.AddWithValue("transCode", transCode)
             ' The LEFT JOIN keeps charges with no CPT match; their NULL CPT comes back as an empty
             ' string. Only the first row is used, and no row returns String.Empty.
-            Using dr As New SafeDataReader(cmd.ExecuteReader)
+            Using dr As New SafeDataReader(cmd.ExecuteReader(CommandBehavior.CloseConnection))
                 While dr.Read
                     Dim cpt As String = dr.GetString("CPT")
                     Return cpt
