@@ -56,12 +56,17 @@ Public Function ReceiverSchemaTable() As System.Data.DataTable Implements PMSDat
     myCommand.Connection = New SqlClient.SqlConnection(mPracticeConnectionString)
     myCommand.CommandType = CommandType.Text
     myCommand.CommandText = My.Resources.SQLReceiver
+    Dim myReader As IDataReader = Nothing
+    Dim schemaTable As DataTable = Nothing
     myCommand.Connection.Open()
-    ' SchemaOnly returns column information and no rows. GetSchemaTable gives one row per
-    ' result column, in query order.
-    Dim myReader As IDataReader = myCommand.ExecuteReader(CommandBehavior.SchemaOnly)
-    Dim schemaTable As DataTable = myReader.GetSchemaTable
-    myCommand.Connection.Close()
+    Try
+        ' SchemaOnly returns column information and no rows. GetSchemaTable gives one row per
+        ' result column, in query order.
+        myReader = myCommand.ExecuteReader(CommandBehavior.SchemaOnly)
+        schemaTable = myReader.GetSchemaTable
+    Finally
+        myCommand.Connection.Close()
+    End Try
     myReader.Close()
     Return schemaTable
 End Function
@@ -76,10 +81,15 @@ Public Function ClaimSchemaTable() As System.Data.DataTable Implements PMSData.I
     myCommand.CommandType = CommandType.Text
     myCommand.CommandText = My.Resources.SQLClaim
 
+    Dim myReader As IDataReader = Nothing
+    Dim schemaTable As DataTable = Nothing
     myCommand.Connection.Open()
-    Dim myReader As IDataReader = myCommand.ExecuteReader(CommandBehavior.SchemaOnly)
-    Dim schemaTable As DataTable = myReader.GetSchemaTable
-    myCommand.Connection.Close()
+    Try
+        myReader = myCommand.ExecuteReader(CommandBehavior.SchemaOnly)
+        schemaTable = myReader.GetSchemaTable
+    Finally
+        myCommand.Connection.Close()
+    End Try
     myReader.Close()
     myCommand.Dispose()
 
@@ -161,11 +171,16 @@ Public Function ChargeSchemaTable() As System.Data.DataTable Implements PMSData.
     myCommand.Connection = New SqlClient.SqlConnection(mPracticeConnectionString)
     myCommand.CommandType = CommandType.Text
     myCommand.CommandText = My.Resources.SQLCharge
+    Dim myReader As IDataReader = Nothing
+    Dim schemaTable As DataTable = Nothing
     myCommand.Connection.Open()
-    Dim myReader As IDataReader = myCommand.ExecuteReader(CommandBehavior.SchemaOnly)
-    Dim schemaTable As DataTable = myReader.GetSchemaTable
+    Try
+        myReader = myCommand.ExecuteReader(CommandBehavior.SchemaOnly)
+        schemaTable = myReader.GetSchemaTable
 
-    myCommand.Connection.Close()
+    Finally
+        myCommand.Connection.Close()
+    End Try
     myReader.Close()
     myCommand.Dispose()
     Return schemaTable
