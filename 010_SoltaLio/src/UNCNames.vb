@@ -30,7 +30,7 @@ Public Module UNCNames
         End If
 
         'Get the pathname's drive
-        sDrive = Regex.Match(Pathname, "[a-zA-Z]:").ToString
+        sDrive = Regex.Match(Pathname, "^[a-zA-Z]:").ToString
 
         'Check if you pass an invalid drive param to the function
         If String.IsNullOrEmpty(sDrive) Then
