@@ -311,6 +311,10 @@ Public Class dbSchema
             r.Close()
             cmd.Connection.Close()
         Catch ex As Exception
+            If r IsNot Nothing Then r.Close()
+            cmd.Connection.Close()
+            cmd.Dispose()
+            aqb.Dispose()
             Return New DataTable()
         End Try
 
@@ -319,9 +323,9 @@ Public Class dbSchema
         i = 0
 
         Dim isIdentityColumn As DataColumn = New DataColumn("Display1")
-        isIdentityColumn.DataType = System.Type.GetType("System.bool")
+        isIdentityColumn.DataType = System.Type.GetType("System.String")
         Dim display2 As DataColumn = New DataColumn("Display2")
-        display2.DataType = System.Type.GetType("System.int32")
+        display2.DataType = System.Type.GetType("System.Int32")
         columnName = New DataColumn("ColumnName")
         columnName.DataType = System.Type.GetType("System.String")
 
@@ -424,9 +428,9 @@ Public Class dbSchema
         DefaultWidth.DataType = System.Type.GetType("System.Int32")
 
         isIdColumn = New DataColumn("Display1")
-        isIdColumn.DataType = System.Type.GetType("System.bool")
+        isIdColumn.DataType = System.Type.GetType("System.String")
         displayColumn = New DataColumn("Display2")
-        displayColumn.DataType = System.Type.GetType("System.int32")
+        displayColumn.DataType = System.Type.GetType("System.Int32")
 
         CustomView.Columns.AddRange(New DataColumn() {isIdColumn, displayColumn, FileCode, DataType, DefaultWidth, columnName})
         ' Open is outside the Try, so a connection failure throws to the caller. Only a failing
@@ -450,12 +454,12 @@ Public Class dbSchema
             ' "sn_usr_cst_sys_f_Weight" both become "Weight", and only the first, by merge order,
             ' is kept.
             colName = r.Item("ColumnName").ToString.Replace("sn_usr_cst_pm_sys_f_", "").Replace("sn_usr_cst_sys_f_", "")
-            ' Duplicates are skipped before columnOrdinal advances, so Display1 values run 10, 20,
+            ' Duplicates are skipped before columnOrdinal advances, so Display2 values run 10, 20,
             ' 30 with no gaps.
             If Not list.Contains(colName) Then
                 row = CustomView.NewRow()
                 columnOrdinal += 10
-                row.Item("Display2") = r.Item("ColumnName").ToString()
+                row.Item("Display1") = r.Item("ColumnName").ToString()
                 ' FileCode here holds a type label built from the numeric DataType, not the
                 ' qualifier_name read by the query. Codes other than 1, 2, 5 and 12 become
                 ' "Unknown" with width 100.
@@ -481,7 +485,7 @@ Public Class dbSchema
                         row.Item("FileCode") = "Unknown"
                         row.Item("DefaultWidth") = 100
                 End Select
-                row.Item("Display1") = columnOrdinal
+                row.Item("Display2") = columnOrdinal
                 row.Item("Data_Type") = r.Item("DataType").ToString
                 row.Item("Column_name") = colName
 
