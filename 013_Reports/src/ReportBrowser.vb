@@ -12,6 +12,7 @@ Public Class ReportBrowser
     Private mWatcher As ReportLib.DownloadWatcher
     Private WithEvents mSyncTimer As New System.Timers.Timer
     Private mInSync As Boolean = False
+    Private mSyncLock As New Object
     Private mFiles As New CMLibrary.ReportDescriptors
 
     Public Sub New()
@@ -53,6 +54,7 @@ Public Class ReportBrowser
             Me.grReports.Invoke(svwi)
         Else
             grReports.BeginUpdate()
+            Try
             Dim theReports() As String = Directory.GetFiles(practice.ActiveReportFolder)
             Dim fileList As New System.Collections.Generic.List(Of String)
             fileList.AddRange(theReports)
@@ -86,8 +88,10 @@ Public Class ReportBrowser
             ReportDescriptorsBindingSource.DataSource = mFiles
             ReportDescriptorsBindingSource.ResetBindings(False)
             grReports.DataSource = ReportDescriptorsBindingSource
-            grReports.EndUpdate()
             Array.Clear(theReports, 0, theReports.Length)
+            Finally
+                grReports.EndUpdate()
+            End Try
         End If
     End Sub
 
@@ -154,11 +158,19 @@ Public Class ReportBrowser
     End Sub
 
     Private Sub mSyncTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles mSyncTimer.Elapsed
-        If mInSync Then Exit Sub
-        mInSync = True
-        SyncLists()
-        mWatcher.AssignWork()
-        mInSync = False
+        If Not System.Threading.Monitor.TryEnter(mSyncLock) Then Exit Sub
+        Try
+            If mInSync Then Exit Sub
+            mInSync = True
+            Try
+                SyncLists()
+                mWatcher.AssignWork()
+            Finally
+                mInSync = False
+            End Try
+        Finally
+            System.Threading.Monitor.Exit(mSyncLock)
+        End Try
     End Sub
 
     Private Sub OpenReport(ByVal rpt As CMLibrary.ReportDescriptor, ByVal runSilent As Boolean, ByVal receiver As String)
@@ -173,6 +185,7 @@ Public Class ReportBrowser
             mInSync = True
             SyncLists()
             mInSync = False
+            mSyncTimer.Start()
             Exit Sub
         End If
         hostForm = Me.ParentForm
@@ -189,7 +202,7 @@ Public Class ReportBrowser
                     Dim inStream As New ReportLib.AnsiInboundStream
                     inStream.ParentDescriptor = rpt
                     Dim vec() As Byte = oStream.ToArray
-                    inStream.Write(vec, 0, vec.Length - 1)
+                    inStream.Write(vec, 0, vec.Length)
                     tbViewStatus.Caption = ""
                     inStream.ViewReport(runSilent, receiver)
                     inStream.Close()
@@ -212,9 +225,13 @@ Public Class ReportBrowser
                     Dim inStream As New ReportLib.MachineInboundStream
                     inStream.ParentDescriptor = rpt
                     Dim vec() As Byte = oStream.ToArray
-                    inStream.Write(vec, 0, vec.Length - 1)
+                    inStream.Write(vec, 0, vec.Length)
                     tbViewStatus.Caption = ""
                     inStream.ViewReport(runSilent)
+                    inStream.Close()
+                    inStream.Dispose()
+                    oStream.Close()
+                    oStream.Dispose()
                     If rpt.Posted Then moveList.Add(rpt)
                     rpt.WriteFile(practice.ActiveReportFolder, True, False)
                     If Not practice.UseImmediateFolder Then
@@ -270,6 +287,7 @@ Public Class ReportBrowser
                             Diagnostics.Process.Start(CMLibrary.Utilities.ValidateCommandLine(cmd))
                         Else
                             XtraMessageBox.Show("Invalid command sent to ShellExecuteEx " & cmd)
+                            Exit Sub
                         End If
                     Catch ex As Exception
 
@@ -288,6 +306,7 @@ Public Class ReportBrowser
                     SyncLists()
                     mInSync = False
                     tbViewStatus.Caption = ""
+                    If Not moveList.Contains(rpt) Then moveList.Add(rpt)
                     rpt.WriteFile(practice.ActiveReportFolder, True, False)
                     If CMLibrary.Utilities.MoveFilesIfNecessary(moveList, False) Then
                         rpt.DeleteSelf(False)
