@@ -107,8 +107,11 @@ Public Class AliasItems
     Public Sub Update()
         ' Runs before the delete, so the table receives only the cleaned list.
         RemoveDupes()
+        Dim trans As AdsTransaction = db.CMDBListConnection.BeginTransaction
+        Try
         Using cmd As AdsCommand = db.CMDBListConnection.CreateCommand
             cmd.CommandType = CommandType.Text
+            cmd.Transaction = trans
             ' Every save empties the table and rewrites it from the list. Each row gets a new
             ' ID from NewID().
             cmd.CommandText = "Delete from Aliases"
@@ -142,6 +145,11 @@ Public Class AliasItems
                 cmd.ExecuteNonQuery()
             Next
         End Using
+            trans.Commit()
+        Catch
+            trans.Rollback()
+            Throw
+        End Try
     End Sub
 
     Private Sub RemoveDupes()

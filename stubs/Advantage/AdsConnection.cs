@@ -196,9 +196,14 @@ namespace Advantage.Data.Provider
             throw new NotSupportedException();
         }
 
+        public new AdsTransaction BeginTransaction()
+        {
+            return new AdsTransaction(this);
+        }
+
         protected override DbTransaction BeginDbTransaction(IsolationLevel isolationLevel)
         {
-            throw new NotSupportedException();
+            return BeginTransaction();
         }
 
         protected override void Dispose(bool disposing)
