@@ -71,7 +71,7 @@ Public Class BatchLog
         cmd.CommandType = CommandType.Text
 
         Dim cldata As FilterCriteria = CType(criteria, FilterCriteria)
-        Dim dr As SafeDataReader
+        Dim dr As SafeDataReader = Nothing
 
         If Not String.IsNullOrEmpty(cldata.Filter) Then
             cmd.CommandText = mSQLString & " WHERE " & cldata.Filter & " " & mSQLOrderBy
@@ -79,18 +79,21 @@ Public Class BatchLog
             cmd.CommandText = mSQLString & " " & mSQLOrderBy
         End If
 
-        ' Execute the SQL.
-        dr = New SafeDataReader(cmd.ExecuteReader)
+        Try
+            ' Execute the SQL.
+            dr = New SafeDataReader(cmd.ExecuteReader)
 
-        ' Loop through each record.
-        Do While dr.Read
+            ' Loop through each record.
+            Do While dr.Read
 
-            Me.Add(BatchLogItem.GetItem(dr))
+                Me.Add(BatchLogItem.GetItem(dr))
 
-        Loop
+            Loop
 
-        dr.Close()
-        cmd.Dispose()
+        Finally
+            If dr IsNot Nothing Then dr.Close()
+            cmd.Dispose()
+        End Try
 
         Me.IsReadOnly = True
         Me.RaiseListChangedEvents = True
