@@ -196,7 +196,7 @@ Imports ActiveDatabaseSoftware.ActiveQueryBuilder
             Return mArchiveFiles
         End Get
         Set(ByVal value As FolderPatterns)
-            If mArchiveString <> value.ToString() Then
+            If mArchiveString <> value.ToStringForFilePatternOnly() Then
                 mArchiveFiles = value
                 PropertyHasChanged()
                 ' The cache keeps the file-pattern-only form, which is the form Fetch parses and
@@ -1156,7 +1156,7 @@ Imports ActiveDatabaseSoftware.ActiveQueryBuilder
                     ", @UseFeeSchedule" & _
                     ")"
         ' Create a ADO.Net command
-        Dim command As AdsCommand = db.CMConnection.CreateCommand
+        Using command As AdsCommand = db.CMConnection.CreateCommand
 
         ' Set the type of SQL Command
         command.CommandType = CommandType.Text
@@ -1219,6 +1219,7 @@ Imports ActiveDatabaseSoftware.ActiveQueryBuilder
 
         Dim sbStoreLog = New StringBuilder
         Dim intExecuteNonQuery = command.ExecuteNonQuery()
+        End Using
         ' The object and its pattern collection are both marked old. Otherwise the IsDirty
         ' override would still report True after the row is saved.
         MarkOld()
@@ -1287,7 +1288,7 @@ Imports ActiveDatabaseSoftware.ActiveQueryBuilder
                         ", UseFeeSchedule = @UseFeeSchedule" & _
                         ""
             ' Create a ADO.Net command
-            Dim command As AdsCommand = db.CMConnection.CreateCommand
+            Using command As AdsCommand = db.CMConnection.CreateCommand
 
             ' Set the type of SQL Command
             command.CommandType = CommandType.Text
@@ -1350,6 +1351,7 @@ Imports ActiveDatabaseSoftware.ActiveQueryBuilder
 
             Dim sbStoreLog = New StringBuilder
             Dim intExecuteNonQuery = command.ExecuteNonQuery
+            End Using
 
 
             ' Clear both dirty flags only after the write succeeds. When ExecuteNonQuery throws,
