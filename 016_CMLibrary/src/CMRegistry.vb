@@ -44,8 +44,8 @@ Public Class CMRegistry
         ' access. It is then seeded from the same path under HKLM when that exists, with
         ' "ADS", "5.10" and the program directory as defaults.
         If mRegKey Is Nothing Then
-            mRegKey = Registry.CurrentUser.CreateSubKey(mCompany)
-            mRegKey = Registry.CurrentUser.CreateSubKey(mCompany & mProduct)
+            Registry.CurrentUser.CreateSubKey(mCompany).Close()
+            Registry.CurrentUser.CreateSubKey(mCompany & mProduct).Close()
             mRegKey = Registry.CurrentUser.OpenSubKey(mCompany & mProduct, True)
             Dim oReg As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey(mCompany & mProduct, False)
             If Not oReg Is Nothing Then
@@ -56,6 +56,7 @@ Public Class CMRegistry
                 mRegKey.SetValue("PMS", oReg.GetValue("PMS", "ADS"))
                 mRegKey.SetValue("PMSVersion", oReg.GetValue("PMSVersion", "5.10"))
                 mRegKey.SetValue("ProgramFolder", oReg.GetValue("ProgramFolder", My.Application.Info.DirectoryPath))
+                oReg.Close()
             End If
             ' Both branches leave mUsingHKCU True, so the guarded writes below always run once
             ' construction gets past here.
@@ -169,8 +170,8 @@ Public Class CMRegistry
                 Resellername = "Northgate Resale\"
                 Dim aNewRegkey As RegistryKey = Registry.CurrentUser.OpenSubKey(mCompany & Resellername, True)
                 If aNewRegkey Is Nothing Then
-                    aNewRegkey = Registry.CurrentUser.CreateSubKey(mCompany)
-                    aNewRegkey = Registry.CurrentUser.CreateSubKey(mCompany & Resellername)
+                    Registry.CurrentUser.CreateSubKey(mCompany).Close()
+                    Registry.CurrentUser.CreateSubKey(mCompany & Resellername).Close()
                     aNewRegkey = Registry.CurrentUser.OpenSubKey(mCompany & Resellername, True)
                 End If
                 aNewRegkey.SetValue("Product", aRegkey.GetValue("Product", String.Empty))
@@ -181,6 +182,7 @@ Public Class CMRegistry
                 aNewRegkey.SetValue("LastUpdateCheck", aRegkey.GetValue("LastUpdateCheck", Date.MinValue))
                 aNewRegkey.SetValue("LastRegCheck", aRegkey.GetValue("LastRegCheck", Date.MinValue))
                 aNewRegkey.SetValue("LastPractice", aRegkey.GetValue("LastPractice", String.Empty))
+                aNewRegkey.Close()
 
 
                 aRegkey.SetValue("Product", String.Empty)
@@ -192,6 +194,7 @@ Public Class CMRegistry
                 aRegkey.SetValue("LastRegCheck", String.Empty)
                 aRegkey.SetValue("LastPractice", String.Empty)
             End If
+            aRegkey.Close()
         End If
 
     End Sub
@@ -204,6 +207,7 @@ Public Class CMRegistry
         If Not Me.disposedValue Then
             If disposing Then
                 If Not Globals.Instance.CurrentPractice = "" Then mRegKey.SetValue("LastPractice", Globals.Instance.CurrentPractice)
+                If Not mRegKey Is Nothing Then mRegKey.Close()
             End If
         End If
         Me.disposedValue = True
@@ -270,6 +274,7 @@ Public Class CMRegistry
                 bResult = tObject.ToString <> String.Empty
                 mRootDataPath_Last_CM4 = tObject.ToString
             End If
+            tKey.Close()
         End If
 
         Return bResult
@@ -294,6 +299,7 @@ Public Class CMRegistry
             If Not tObject Is Nothing Then
                 sResult = tObject.ToString
             End If
+            tKey.Close()
         End If
 
         Return sResult
@@ -344,6 +350,7 @@ Public Class CMRegistry
                     mPMSRegKey = Registry.CurrentUser.OpenSubKey("Software\MedicalPMS.Sys\Bluefin", False)
                     If Not mPMSRegKey Is Nothing Then mPath = CStr(mPMSRegKey.GetValue("Dir", ""))
             End Select
+            If mPMSRegKey IsNot Nothing Then mPMSRegKey.Close()
             Return mPath
         End Get
     End Property
@@ -415,20 +422,20 @@ Public Class CMRegistry
     ''' Returns Nothing when the key is missing, but "" when only the value is missing.
     ''' </summary>
     Public Function GetUserKey(ByVal KeyName As String, ByVal ValueName As String) As Object
-        Dim Key As RegistryKey
-        Key = Registry.CurrentUser.OpenSubKey(KeyName, False)
-        If Not Key Is Nothing Then
-            Return Key.GetValue(ValueName, "")
-        End If
+        Using Key As RegistryKey = Registry.CurrentUser.OpenSubKey(KeyName, False)
+            If Not Key Is Nothing Then
+                Return Key.GetValue(ValueName, "")
+            End If
+        End Using
         Return Nothing
     End Function
 
     Public Function GetMachineKey(ByVal KeyName As String, ByVal ValueName As String) As Object
-        Dim Key As RegistryKey
-        Key = Registry.LocalMachine.OpenSubKey(KeyName)
-        If Not Key Is Nothing Then
-            Return Key.GetValue(ValueName, "")
-        End If
+        Using Key As RegistryKey = Registry.LocalMachine.OpenSubKey(KeyName)
+            If Not Key Is Nothing Then
+                Return Key.GetValue(ValueName, "")
+            End If
+        End Using
         Return Nothing
     End Function
 
@@ -451,9 +458,11 @@ Public Class CMRegistry
             Else
                 Parent = Parent & s & "\"
             End If
+            Key.Close()
         Next
         Key = Registry.CurrentUser.OpenSubKey(KeyName, True)
         Key.SetValue(ValueName, ValueObject)
+        Key.Close()
     End Sub
 
     ''' <summary>
@@ -475,9 +484,11 @@ Public Class CMRegistry
             Else
                 Parent = Parent & s & "\"
             End If
+            Key.Close()
         Next
         Key = Registry.LocalMachine.OpenSubKey(KeyName, True)
         Key.SetValue(ValueName, ValueObject)
+        Key.Close()
     End Sub
 
     Public Sub SetRootDataPath(ByVal Pathname As String)
