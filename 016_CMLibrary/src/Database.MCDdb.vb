@@ -55,7 +55,7 @@ Partial Public Class Database
 
             If temp.Success = True Then
                 search = "(Data source=.*?;)"
-                connString = Regex.Replace(connString, search, replace, RegexOptions.IgnoreCase)
+                connString = Regex.Replace(connString, search, replace.Replace("$", "$$"), RegexOptions.IgnoreCase)
             Else
                 connString += replace
             End If
@@ -93,7 +93,9 @@ Partial Public Class Database
                     ' The whole script is sent as a single command. A missing indexMCD.sql makes
                     ' OpenText throw.
                     objReader = System.IO.File.OpenText(dir + "/indexMCD.sql")
-                    Dim indexCommand As New AdsCommand(objReader.ReadToEnd, mNETdbConnection)
+                    Dim indexCommand As AdsCommand = Nothing
+                    Try
+                    indexCommand = New AdsCommand(objReader.ReadToEnd, mNETdbConnection)
                     indexCommand.ExecuteNonQuery()
                     objReader.Close()
                     ' ExecuteNonQuery returns when the command finishes. This loop keeps the UI
@@ -102,6 +104,10 @@ Partial Public Class Database
                         System.Windows.Forms.Application.DoEvents()
                     End While
                     indexCommand.Dispose()
+                    Finally
+                        objReader.Close()
+                        If indexCommand IsNot Nothing Then indexCommand.Dispose()
+                    End Try
                     ' True only means the script ran without throwing. Errors from the command
                     ' propagate to the caller.
                     Return True
@@ -130,6 +136,7 @@ Partial Public Class Database
         Public Sub ReadINIFile(ByVal INIPath As String, ByVal SectionName As String, _
                                ByVal KeyName As String, ByRef KeyValue As String)
             Dim objReader As New System.IO.StreamReader(INIPath)
+            Try
             While Not objReader.EndOfStream
                 KeyValue = objReader.ReadLine()
                 If KeyValue.ToUpper.Contains("PSU") = True Then
@@ -138,6 +145,9 @@ Partial Public Class Database
                     KeyValue = "CM"
                 End If
             End While
+            Finally
+                objReader.Close()
+            End Try
         End Sub
 
 #End Region
