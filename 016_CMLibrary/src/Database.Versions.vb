@@ -529,7 +529,7 @@ Partial Public Class Database
             Using txtStream As Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream("CMLibrary.DBList_Data.sql")
                 ' A resource of 1 byte or less is treated as having no data script.
                 If txtStream.Length > 1 Then
-                    Dim data(txtStream.Length) As Byte
+                    Dim data(txtStream.Length - 1) As Byte
                     txtStream.Read(data, 0, txtStream.Length)
                     Dim asciiEncoder As New ASCIIEncoding()
                     ' ASCIIEncoding turns any byte above 127 into "?".
@@ -575,7 +575,9 @@ Partial Public Class Database
             Return False
         Finally
             sysBusy.Hide()
-            conn.Dispose()
+            If conn IsNot Nothing Then
+                conn.Dispose()
+            End If
         End Try
 
     End Function
@@ -601,7 +603,7 @@ Partial Public Class Database
             Dim strScript As String = ""
             Using txtStream As Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream("CMLibrary.Practice_Data.sql")
                 If txtStream.Length > 1 Then
-                    Dim data(txtStream.Length) As Byte
+                    Dim data(txtStream.Length - 1) As Byte
                     txtStream.Read(data, 0, txtStream.Length)
                     Dim asciiEncoder As New ASCIIEncoding()
                     strScript = asciiEncoder.GetString(data).Trim
