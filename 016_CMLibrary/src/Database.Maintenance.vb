@@ -58,10 +58,10 @@ Partial Public Class Database
               Dim rpt As CMLibrary.ReportDescriptor
               rpt = New ReportDescriptor
               rpt.FileName = CType(dr.GetInt32("document_number"), String) & ".cmr"
-              rpt.FileDate = dr.GetDateTime("last_modified")
+              rpt.FileDate = dr.GetDateTime("prepared_date")
               rpt.PrepDate = DateTime.Now
               rpt.FileType = "cmr"
-              rpt.Description = "report_name"
+              rpt.Description = dr.GetString("report_name")
               rpt.OriginalName = CType(dr.GetInt32("document_number"), String) & ".cmr"
               rpt.Posted = False
               ' FileMode.Create overwrites an existing file with the same document number, so a
@@ -117,7 +117,7 @@ Partial Public Class Database
             rpt.FileDate = dr.GetDateTime("last_modified")
             rpt.PrepDate = DateTime.Now
             rpt.FileType = "cmr"
-            rpt.Description = "report_name"
+            rpt.Description = dr.GetString("report_name")
             rpt.OriginalName = CType(dr.GetInt32("document_number"), String) & ".cmr"
             rpt.Posted = False
             Dim fs As FileStream = New FileStream(practice.ActiveArchiveFolder & "\_Active\" & rpt.FileName, FileMode.Create, FileAccess.Write)
@@ -137,6 +137,7 @@ Partial Public Class Database
         cm.ExecuteNonQuery()
       End Using
     Catch ex As Exception
+      WriteLog(ex.ToString)
     End Try
 
   End Sub
@@ -389,6 +390,13 @@ Partial Public Class Database
         sqlString.Append(" " & drNew("COLUMN_NAME").ToString & ", ")
 
       Next
+      If sqlString.Length > 0 Then
+        sqlString.Remove(sqlString.Length - 2, 2)
+        sqlString.Append(");")
+        cm.CommandText = sqlString.ToString
+        cm.ExecuteNonQuery()
+        sqlString.Length = 0
+      End If
     End If
     Application.DoEvents()
   End Sub
@@ -408,7 +416,7 @@ Partial Public Class Database
     Using stream As Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream("CMLibrary.dblist_Upgrade.sql")
       ' A resource of 0 or 1 byte is treated as no script.
       If stream.Length > 1 Then
-        Dim b As Byte() = New Byte(stream.Length) {}
+        Dim b As Byte() = New Byte(CInt(stream.Length) - 1) {}
         stream.Read(b, 0, CInt(stream.Length))
         Dim aenc As New System.Text.ASCIIEncoding
         ' ASCII decoding turns any byte above 127 into '?'. {VERSION_FOLDER} in the script becomes
@@ -498,7 +506,7 @@ Partial Public Class Database
       Using stream As Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream(sqlFileName)
         If Not stream Is Nothing Then
           If stream.Length > 1 Then
-            Dim b As Byte() = New Byte(stream.Length) {}
+            Dim b As Byte() = New Byte(CInt(stream.Length) - 1) {}
             stream.Read(b, 0, CInt(stream.Length))
             Dim aenc As New System.Text.ASCIIEncoding
             sqlVersionUpgrade = aenc.GetString(b).Trim.Replace("{VERSION_FOLDER}", sql_script_folder_path)
