@@ -14,6 +14,15 @@ Partial Public Class Database
 #Region " Database "
 
 #Region " Private "
+    Private Const ConnectAttemptLimit As Integer = 10
+
+    Private Sub WaitBeforeReconnect(ByRef attempts As Integer)
+        attempts += 1
+        If attempts >= ConnectAttemptLimit Then
+            Throw New InvalidOperationException("The database connection could not be opened.")
+        End If
+        System.Threading.Thread.Sleep(200)
+    End Sub
 
 #End Region
 
@@ -64,6 +73,7 @@ Partial Public Class Database
         ' before the settings below are reapplied.
         If mCMDBListConnection.State <> ConnectionState.Closed Then mCMDBListConnection.Close()
 
+        Dim attempts As Integer = 0
 WaitForEnabled:
         mCMDBList.DataPath = dataPath
         mCMDBList.UserName = ECo8dAxFuP8Y8VDWW5.f.Ygi2Fh0hm(62078)
@@ -72,9 +82,12 @@ WaitForEnabled:
         mCMDBList.NetConnectionBase = mCMDBListConnectionBaseNET
         mCMDBListConnection = mCMDBList.dbConnection
 
-        ' Jumps back with no retry limit and no pause until the connection reports Open, so a data
-        ' path that never opens keeps this call running.
-        If mCMDBListConnection.State <> ConnectionState.Open Then GoTo WaitForEnabled
+        ' Jumps back after a short pause until the connection reports Open, and throws once the
+        ' attempt limit is reached.
+        If mCMDBListConnection.State <> ConnectionState.Open Then
+            WaitBeforeReconnect(attempts)
+            GoTo WaitForEnabled
+        End If
 
         Return mCMDBListConnection
     End Function
@@ -90,6 +103,7 @@ WaitForEnabled:
             ' The connection is rebuilt only when it is not Open; an open connection is returned
             ' as it is, so every caller shares the same instance.
             If mCMDBListConnection.State <> ConnectionState.Open Then
+                Dim attempts As Integer = 0
                 Do
                     mCMDBList.DataPath = CMRegistry.Instance.RootDataPath
                     mCMDBList.UserName = ECo8dAxFuP8Y8VDWW5.f.Ygi2Fh0hm(62094)
@@ -97,6 +111,7 @@ WaitForEnabled:
                     mCMDBList.ServerName = ""
                     mCMDBList.NetConnectionBase = mCMDBListConnectionBaseNET
                     mCMDBListConnection = mCMDBList.dbConnection
+                    If mCMDBListConnection.State <> ConnectionState.Open Then WaitBeforeReconnect(attempts)
                 Loop While mCMDBListConnection.State <> ConnectionState.Open
             End If
 
@@ -116,6 +131,7 @@ WaitForEnabled:
     Private Function CMAdminConnection() As Advantage.Data.Provider.AdsConnection
         If mCMConnection.State <> ConnectionState.Closed Then mCMConnection.Close()
 
+        Dim attempts As Integer = 0
 WaitForEnabled:
         mCMPractice.DataPath = practice.CMDataPath
         mCMPractice.UserName = ECo8dAxFuP8Y8VDWW5.f.Ygi2Fh0hm(62126)
@@ -129,7 +145,10 @@ WaitForEnabled:
                     practice.CMDataPath & ECo8dAxFuP8Y8VDWW5.f.Ygi2Fh0hm(62260), ex)
         End Try
 
-        If mCMConnection.State <> ConnectionState.Open Then GoTo WaitForEnabled
+        If mCMConnection.State <> ConnectionState.Open Then
+            WaitBeforeReconnect(attempts)
+            GoTo WaitForEnabled
+        End If
 
         Return mCMConnection
     End Function
@@ -143,6 +162,7 @@ WaitForEnabled:
     Public ReadOnly Property CMConnection() As Advantage.Data.Provider.AdsConnection
         Get
             If mCMConnection.State <> ConnectionState.Open Then
+                Dim attempts As Integer = 0
                 Do
                     ' This sits inside the loop, so the options are cleared on every attempt, and
                     ' never when the connection was already Open.
@@ -161,6 +181,7 @@ WaitForEnabled:
                         Throw New System.Exception(ECo8dAxFuP8Y8VDWW5.f.Ygi2Fh0hm(62298) & _
                                 practice.CMDataPath & ECo8dAxFuP8Y8VDWW5.f.Ygi2Fh0hm(62416), ex)
                     End Try
+                    If mCMConnection.State <> ConnectionState.Open Then WaitBeforeReconnect(attempts)
                 Loop While mCMConnection.State <> ConnectionState.Open
             End If
 
@@ -186,6 +207,7 @@ WaitForEnabled:
     Public ReadOnly Property MCDConnection() As IDbConnection
         Get
             If mMCDConnection.State <> ConnectionState.Open Then
+                Dim attempts As Integer = 0
                 Do
                     mMCD.UserName = ECo8dAxFuP8Y8VDWW5.f.Ygi2Fh0hm(62422)
                     mMCD.Password = ECo8dAxFuP8Y8VDWW5.f.Ygi2Fh0hm(62434)
@@ -195,6 +217,7 @@ WaitForEnabled:
                     ' connection uses whatever DataPath mMCD already holds. CType throws
                     ' InvalidCastException if dbConnection returns another connection type.
                     mMCDConnection = CType(mMCD.dbConnection, Advantage.Data.Provider.AdsConnection)
+                    If mMCDConnection.State <> ConnectionState.Open Then WaitBeforeReconnect(attempts)
                 Loop While mMCDConnection.State <> ConnectionState.Open
             End If
 
