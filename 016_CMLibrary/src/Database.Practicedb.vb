@@ -46,7 +46,7 @@ Partial Public Class Database
             If m.Success Then
                 'found the parameter
                 pattern = "(User Id=)([^;]*;)"
-                connString = Regex.Replace(connString, pattern, usr, RegexOptions.IgnoreCase)
+                connString = Regex.Replace(connString, pattern, usr.Replace("$", "$$"), RegexOptions.IgnoreCase)
             Else
                 'no user defined 
                 connString = connString & usr
@@ -61,7 +61,7 @@ Partial Public Class Database
             If m.Success Then
                 'found the parameter
                 pattern = "(Password=)([^;]*;)"
-                connString = Regex.Replace(connString, pattern, usr, RegexOptions.IgnoreCase)
+                connString = Regex.Replace(connString, pattern, usr.Replace("$", "$$"), RegexOptions.IgnoreCase)
             Else
                 'no user defined 
                 connString = connString & usr
@@ -76,7 +76,7 @@ Partial Public Class Database
             If m.Success Then
                 'found the parameter
                 pattern = "(Data Source=)([^;]*;)"
-                connString = Regex.Replace(connString, pattern, usr, RegexOptions.IgnoreCase)
+                connString = Regex.Replace(connString, pattern, usr.Replace("$", "$$"), RegexOptions.IgnoreCase)
             Else
                 'no user defined 
                 connString = connString & usr
@@ -127,7 +127,7 @@ Partial Public Class Database
 
                 If String.IsNullOrEmpty(mNETConnectionBase) Then
                     'create a default connection string
-                    mNETConnectionString = "Provider=" & dataProvider & ";Advantage Server Type=Local"
+                    mNETConnectionString = "Provider=" & dataProvider & ";Advantage Server Type=Local;"
 
                 Else
                     'arbitrarily filling mNETConnectionString
@@ -248,14 +248,19 @@ Partial Public Class Database
             'sql command can not contain a @ or +  characters
             'replacing any parameter with a dummy value
             mySelectCommand.CommandText = DummyParms(tableitem.SQLString)
-            mySelectCommand.Connection.Open()
-            ' SchemaOnly returns column metadata without reading rows, so the dummy values never
-            ' filter real data.
-            myReader = mySelectCommand.ExecuteReader(CommandBehavior.SchemaOnly)
-            mySchemaTable = myReader.GetSchemaTable
-            myReader.Close()
-            mySelectCommand.Connection.Close()
-            mySelectCommand.Dispose()
+            Try
+                mySelectCommand.Connection.Open()
+                ' SchemaOnly returns column metadata without reading rows, so the dummy values never
+                ' filter real data.
+                myReader = mySelectCommand.ExecuteReader(CommandBehavior.SchemaOnly)
+                mySchemaTable = myReader.GetSchemaTable
+                myReader.Close()
+                mySelectCommand.Connection.Close()
+                mySelectCommand.Dispose()
+            Finally
+                mySelectCommand.Dispose()
+                myConnection.Dispose()
+            End Try
             AddFieldsAndSequence(mySchemaTable, schema, tableitem)
 
         Else
@@ -266,13 +271,18 @@ Partial Public Class Database
             'sql command can not contain a @ or +  characters
             'replacing any parameter with a dummy value
             mySelectCommandS.CommandText = DummyParms(tableitem.SQLString)
-            mySelectCommandS.Connection.Open()
-            Dim myReaderS As IDataReader = mySelectCommandS.ExecuteReader(CommandBehavior.SchemaOnly)
             Dim mySchemaTableS As DataTable
-            mySchemaTableS = myReaderS.GetSchemaTable
-            myReaderS.Close()
-            mySelectCommandS.Connection.Close()
-            mySelectCommandS.Dispose()
+            Try
+                mySelectCommandS.Connection.Open()
+                Dim myReaderS As IDataReader = mySelectCommandS.ExecuteReader(CommandBehavior.SchemaOnly)
+                mySchemaTableS = myReaderS.GetSchemaTable
+                myReaderS.Close()
+                mySelectCommandS.Connection.Close()
+                mySelectCommandS.Dispose()
+            Finally
+                mySelectCommandS.Dispose()
+                myConnectionS.Dispose()
+            End Try
             AddFieldsAndSequence(mySchemaTableS, schema, tableitem)
 
 
@@ -281,10 +291,10 @@ Partial Public Class Database
     End Sub
 
     Private Function DummyParms(ByVal sqlString As String) As String
-        ' "@" and every following non-space character become '1', so "WHERE id=@id AND x=@x"
+        ' "@" and the name characters that follow it become '1', so "WHERE id=@id AND x=@x"
         ' becomes "WHERE id='1' AND x='1'". The query only has to parse, because it is run with
         ' SchemaOnly.
-        Dim pattern As String = "[@]\S*"
+        Dim pattern As String = "[@][\w@#$]*"
         Return Regex.Replace(sqlString, pattern, "'1'")
     End Function
 
