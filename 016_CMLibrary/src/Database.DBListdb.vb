@@ -45,7 +45,7 @@ Partial Public Class Database
 
             If temp.Success = True Then
                 search = "(User(\s{1})ID=.*?;)"
-                connString = Regex.Replace(connString, search, replace, RegexOptions.IgnoreCase)
+                connString = Regex.Replace(connString, search, replace.Replace("$", "$$"), RegexOptions.IgnoreCase)
             Else
                 connString += replace
             End If
@@ -58,7 +58,7 @@ Partial Public Class Database
 
             If temp.Success = True Then
                 search = "(Password=.*?;)"
-                connString = Regex.Replace(connString, search, replace, RegexOptions.IgnoreCase)
+                connString = Regex.Replace(connString, search, replace.Replace("$", "$$"), RegexOptions.IgnoreCase)
             Else
                 connString += replace
             End If
@@ -71,15 +71,15 @@ Partial Public Class Database
             End If
             ' The match runs from "Data Source=" through the first ";" and is replaced as a whole.
             ' The file named there is dropped, and the source becomes the data folder with one
-            ' trailing backslash. For example, the folder D:\Data gives "Data Source=D:\Data\".
-            replace = "Data Source=" & mDataPath & "\"
+            ' trailing backslash. For example, the folder D:\Data gives "Data Source=D:\Data\;".
+            replace = "Data Source=" & mDataPath & "\;"
 
             searchRegex = New Regex("(Data source=.*?;)", RegexOptions.IgnoreCase)
             temp = searchRegex.Match(connString)
 
             If temp.Success = True Then
                 search = "(Data source=.*?;)"
-                connString = Regex.Replace(connString, search, replace, RegexOptions.IgnoreCase)
+                connString = Regex.Replace(connString, search, replace.Replace("$", "$$"), RegexOptions.IgnoreCase)
             Else
                 connString += replace
             End If
@@ -213,11 +213,13 @@ Partial Public Class Database
                 ' Any state other than Open, including Broken, leads to a new connection built
                 ' from the current settings.
                 If Not mNETdbConnection.State = ConnectionState.Open Then
+                    mNETdbConnection.Dispose()
                     mNETdbConnection = New AdsConnection(NetConnectionString)
                     Try
                         mNETdbConnection.Open()
                     Catch ex As Exception
                         XtraMessageBox.Show(ex.ToString)
+                        Throw
                     End Try
                 End If
                 Return mNETdbConnection
@@ -235,7 +237,7 @@ Partial Public Class Database
 
         Public Sub ReadINIFile(ByVal INIPath As String, ByVal SectionName As String, _
                                ByVal KeyName As String, ByRef KeyValue As String)
-            Dim objReader As New System.IO.StreamReader(INIPath)
+            Using objReader As New System.IO.StreamReader(INIPath)
             While Not objReader.EndOfStream
 
                 KeyValue = objReader.ReadLine()
@@ -246,6 +248,7 @@ Partial Public Class Database
                 End If
 
             End While
+            End Using
 
         End Sub
 
@@ -280,14 +283,17 @@ Partial Public Class Database
 
                 conn = New OleDbConnection(AddParameters("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & _
                                                 CMRegistry.COASFolder & "\" & [mybase] & ";"))
-                conn.Open()
+                Try
+                    conn.Open()
 
-                mDataSet.Tables.Clear()
-                mDataSet.Tables.Add(SchemaTables(conn))
-                mDataSet.Tables.Add(SchemaColumns(conn))
-                mDataSet.Tables.Add(SchemaIndexes(conn))
-                conn.Close()
-                conn.Dispose()
+                    mDataSet.Tables.Clear()
+                    mDataSet.Tables.Add(SchemaTables(conn))
+                    mDataSet.Tables.Add(SchemaColumns(conn))
+                    mDataSet.Tables.Add(SchemaIndexes(conn))
+                Finally
+                    conn.Close()
+                    conn.Dispose()
+                End Try
                 Return mDataSet
             End Get
         End Property
