@@ -101,10 +101,12 @@ Partial Public Class Database
             KeyValue = inifile.ReadLine()
             If KeyValue.ToUpper.Contains("FORCE TCP") Then
                 KeyValue = "TRUE"
+                Exit While
             Else
                 KeyValue = "FALSE"
             End If
         End While
+        inifile.Close()
     End Sub
     ''' <summary>
     ''' Builds the Advantage base connection fragments from RCM.INI and picks the PMS data
@@ -279,6 +281,7 @@ Partial Public Class Database
             Try
                 Dim myReader As StreamReader = File.OpenText(CMRegistry.Instance.RootDataPath & "\EDITDATE.TXT")
                 myStr = myReader.ReadToEnd
+                myReader.Close()
             Catch e As Exception
                 Return Date.MinValue
             End Try
@@ -298,6 +301,7 @@ Partial Public Class Database
             Try
                 Dim myReader As StreamReader = File.OpenText(CMRegistry.Instance.RootDataPath & "\EDITUPDATEDATE.TXT")
                 myStr = myReader.ReadToEnd
+                myReader.Close()
             Catch e As Exception
                 Return Date.MinValue
             End Try
@@ -372,13 +376,13 @@ Partial Public Class Database
                 .ExecuteNonQuery()
 
                 .CommandText = ""
-                .ExecuteNonQuery()
+                If .CommandText <> "" Then .ExecuteNonQuery()
 
                 .CommandText = ""
-                .ExecuteNonQuery()
+                If .CommandText <> "" Then .ExecuteNonQuery()
 
                 .CommandText = ""
-                .ExecuteNonQuery()
+                If .CommandText <> "" Then .ExecuteNonQuery()
 
             Catch e As System.Exception
                 FailNumVal = False
@@ -410,7 +414,7 @@ Partial Public Class Database
 
             ' When LogTime is NULL the table is emptied and a fresh row inserted before the
             ' stamp is used.
-            If IsDBNull(RetVal) Then SomeCmd.CommandText = "DELETE FROM CM_Interchange_Nums" : SomeCmd.Parameters.Clear() : SomeCmd.Parameters.Add("LogTime", Now) : SomeCmd.ExecuteNonQuery() : SomeCmd.Parameters.Clear() : SomeCmd.CommandText = "INSERT INTO CM_Interchange_Nums(LogTime) VALUES (?)" : RetVal = SomeCmd.ExecuteScalar()
+            If IsDBNull(RetVal) Then SomeCmd.CommandText = "DELETE FROM CM_Interchange_Nums" : SomeCmd.Parameters.Clear() : SomeCmd.ExecuteNonQuery() : SomeCmd.Parameters.Add("LogTime", Now) : SomeCmd.CommandText = "INSERT INTO CM_Interchange_Nums(LogTime) VALUES (?)" : SomeCmd.ExecuteNonQuery() : SomeCmd.Parameters.Clear() : SomeCmd.CommandText = "SELECT LogTime FROM CM_Interchange_Nums" : RetVal = SomeCmd.ExecuteScalar()
 
             StartTime = CType(RetVal, Date)
             SomeCmd.CommandText = "SELECT LastID FROM CM_Interchange_Nums"
@@ -494,7 +498,7 @@ Partial Public Class Database
             SomeCmd.CommandText = "SELECT LogTime FROM CM_Group_Nums"
             RetVal = SomeCmd.ExecuteScalar
 
-            If IsDBNull(RetVal) Then SomeCmd.CommandText = "DELETE FROM CM_Group_Nums" : SomeCmd.Parameters.Clear() : SomeCmd.Parameters.Add("LogTime", Now) : SomeCmd.ExecuteNonQuery() : SomeCmd.Parameters.Clear() : SomeCmd.CommandText = "INSERT INTO CM_Group_Nums(LogTime) VALUES(Now())" : RetVal = SomeCmd.ExecuteScalar()
+            If IsDBNull(RetVal) Then SomeCmd.CommandText = "DELETE FROM CM_Group_Nums" : SomeCmd.Parameters.Clear() : SomeCmd.Parameters.Add("LogTime", Now) : SomeCmd.ExecuteNonQuery() : SomeCmd.Parameters.Clear() : SomeCmd.CommandText = "INSERT INTO CM_Group_Nums(LogTime) VALUES(Now())" : SomeCmd.ExecuteNonQuery() : SomeCmd.CommandText = "SELECT LogTime FROM CM_Group_Nums" : RetVal = SomeCmd.ExecuteScalar()
             StartTime = CType(RetVal, Date)
             SomeCmd.CommandText = "SELECT LastID FROM CM_Group_Nums"
             RetVal = SomeCmd.ExecuteScalar
