@@ -182,16 +182,17 @@ Public Class FeeScheduleSearch
     ''' database nulls, and the matching code treats "" as a wildcard.
     ''' </summary>
     Private Sub SetLocationAndCarrierCodes()
-        Using cmd As New SqlCommand()
-            cmd.Connection = New SqlConnection(Declares.db.PracticeConnectionString)
+        Using cmd As New SqlCommand(), cn As New SqlConnection(Declares.db.PracticeConnectionString)
+            cmd.Connection = cn
             cmd.CommandText = "SELECT Location_LocalityCode, Location_CarrierCode FROM dbo.Locations WHERE Location_ID = @LocationCode"
             cmd.CommandType = CommandType.Text
             cmd.Connection.Open()
             cmd.Parameters.AddWithValue("@LocationCode", mLocationCode)
             Using dr As New SafeDataReader(cmd.ExecuteReader)
-                dr.Read()
-                mLocality = dr.GetString("Location_LocalityCode")
-                mCarrier = dr.GetString("Location_CarrierCode")
+                If dr.Read() Then
+                    mLocality = dr.GetString("Location_LocalityCode")
+                    mCarrier = dr.GetString("Location_CarrierCode")
+                End If
             End Using
             cmd.Connection.Close()
         End Using
@@ -228,14 +229,14 @@ Public Class FeeScheduleSearch
         ' only after checking that it is not empty.
         compareDate = DateTime.Parse(mStartDate)
         feeTypeID = ""
-        Using cmd As New SqlCommand()
-            cmd.Connection = New SqlConnection(Declares.db.PracticeConnectionString)
+        Using cmd As New SqlCommand(), cn As New SqlConnection(Declares.db.PracticeConnectionString)
+            cmd.Connection = cn
 
             cmd.CommandText = "SELECT InsuranceCrossReference_FeeTypeID FROM dbo.InsuranceCrossReference WHERE InsuranceCrossReference_InsuranceIDCode = @ID"
             cmd.Parameters.AddWithValue("@ID", mInsuranceCode)
             cmd.Connection.Open()
             Dim result As Object = cmd.ExecuteScalar
-            If result Is Nothing Then
+            If result Is Nothing OrElse result Is DBNull.Value Then
                 feeTypeID = ""
             Else
                 feeTypeID = CType(result, String)
