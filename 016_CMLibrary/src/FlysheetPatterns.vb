@@ -148,10 +148,11 @@ Public Class FolderPatterns
             patternArray(loop1) = patternArray(loop1).Trim()
 
             If Not String.IsNullOrEmpty(patternArray(loop1)) Then
-                ' Each non-empty entry must contain FoptSlashChar; otherwise LastIndexOf
-                ' returns -1 and Substring throws.
-                Dim filePattern As String = patternArray(loop1).Substring(patternArray(loop1).LastIndexOf(FoptSlashChar))
-                Dim folderName As String = patternArray(loop1).Replace(filePattern, "")
+                ' An entry without FoptSlashChar is taken whole as the pattern, with an
+                ' empty folder.
+                Dim slashIndex As Integer = Math.Max(0, patternArray(loop1).LastIndexOf(FoptSlashChar))
+                Dim filePattern As String = patternArray(loop1).Substring(slashIndex)
+                Dim folderName As String = patternArray(loop1).Substring(0, slashIndex)
 
                 filePattern = filePattern.TrimEnd(";"c)
 
