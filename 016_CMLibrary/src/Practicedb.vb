@@ -14,7 +14,7 @@ Partial Public Class Database
         Public Sub ReadINIFile(ByVal INIPath As String, ByVal SectionName As String, _
                                ByVal KeyName As String, ByRef KeyValue As String)
 
-            Dim objReader As New System.IO.StreamReader(INIPath)
+            Using objReader As New System.IO.StreamReader(INIPath)
             While Not objReader.EndOfStream
                 KeyValue = objReader.ReadLine()
                 If KeyValue.ToUpper.Contains("PSU") = True Then
@@ -23,6 +23,7 @@ Partial Public Class Database
                     KeyValue = "CM"
                 End If
             End While
+            End Using
         End Sub
 
 
