@@ -39,14 +39,17 @@ Partial Public Module Utilities
     Dim strType As String = ""
     clsCm.CommandTimeout = 0
     clsCm.CommandText = "select NoVal from Miscellaneous where Category = 'GLOBALSERVICETYPE'"
-    clsCm.Connection.Open()
-    Using datareader As New Csla.Data.SafeDataReader(clsCm.ExecuteReader)
-      Do While datareader.Read
-        strType = datareader.GetString("NoVal")
-      Loop
-    End Using
-    clsCm.Connection.Close()
-    clsCm.Dispose()
+    Try
+      clsCm.Connection.Open()
+      Using datareader As New Csla.Data.SafeDataReader(clsCm.ExecuteReader)
+        Do While datareader.Read
+          strType = datareader.GetString("NoVal")
+        Loop
+      End Using
+    Finally
+      clsCm.Connection.Close()
+      clsCm.Dispose()
+    End Try
     Return strType
   End Function
 
@@ -129,11 +132,10 @@ Partial Public Module Utilities
     parm.Value = code
     cm.Parameters.Add(parm)
 
-    cm.ExecuteNonQuery()
     Try
-
+      cm.ExecuteNonQuery()
     Catch ex As Exception
-
+      Throw
     Finally
       cm.Dispose()
     End Try
@@ -222,8 +224,11 @@ Partial Public Module Utilities
     End If
 
     Dim s As Stream = tarFile.CreateWrite()
-    StreamCopy(ms, s)
-    s.Close()
+    Try
+      StreamCopy(ms, s)
+    Finally
+      s.Close()
+    End Try
 
     Try
       Dim sourceTar As New Xceed.Tar.TarArchive(tarFile)
@@ -267,7 +272,11 @@ Partial Public Module Utilities
         sourceFile.CopyTo(destFolder, True)
       Next
     Catch ex As Xceed.Zip.InvalidDecryptionPasswordException
-      RetryPasswordUnzip(sourceZip, destFolder, archiveName)
+      Try
+        RetryPasswordUnzip(sourceZip, destFolder, archiveName)
+      Catch cancelled As OperationCanceledException
+        Return False
+      End Try
     Catch ex As Exception
       Throw ex
     End Try
@@ -283,7 +292,7 @@ Partial Public Module Utilities
 
       Dim password As String = InputBox("Enter password for archive " & strName & ".", "Password needed", "")
 
-      If String.IsNullOrEmpty(password) Then Return
+      If String.IsNullOrEmpty(password) Then Throw New OperationCanceledException()
 
       Try
         zip.DefaultDecryptionPassword = password
