@@ -154,6 +154,8 @@ Partial Public Module Utilities
     Private Function GetCurrentZip(ByVal zipType As String) As Object
         Dim zipFileName As String = ""
         Select Case zipType
+            Case "Credit Card Charges"
+                zipFileName = practice.ActiveArchiveFolder & "Credit Card Charges\CreditCardCharge.zip"
             Case "Disbursement Invoices"
                 zipFileName = practice.ActiveArchiveFolder & "Disbursement Invoices\DisbursementInvoice.zip"
             Case "Disk Exports"
