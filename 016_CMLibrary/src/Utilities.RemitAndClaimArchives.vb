@@ -91,7 +91,7 @@ Partial Public Module Utilities
                                 Try
                                     ' The shell opens it with the default program for its file
                                     ' type, and the search ends whether or not that succeeds.
-                                    Process.Start(String.Concat(Path.GetTempPath, "Remit\", fl.Name))
+                                    Process.Start(String.Concat(Path.GetTempPath, fl.Name))
                                     Exit Sub
                                 Catch ex As Exception
                                     XtraMessageBox.Show("Unable to open file.")
@@ -176,7 +176,7 @@ Partial Public Module Utilities
                                 Try
                                     ' The shell opens it with the default program, and the search
                                     ' ends either way.
-                                    Process.Start(String.Concat(Path.GetTempPath, "Claim\", fl.Name))
+                                    Process.Start(String.Concat(Path.GetTempPath, fl.Name))
                                     Exit Sub
                                 Catch ex As Exception
                                     XtraMessageBox.Show("Unable to open file.")
