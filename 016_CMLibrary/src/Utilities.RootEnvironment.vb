@@ -25,6 +25,8 @@ Partial Public Module Utilities
     ''' <returns>Returns true if the "root" path exists or is able to be created.</returns>
     Public Function CheckRootEnvironment() As Boolean
 
+        Dim RootExisted As Boolean = System.IO.Directory.Exists(CMRegistry.Instance.RootDataPath)
+
         'If it doesn't exist, try creating it.
         Try
             ' Each folder is checked and created in its own Try, so the first failure shows which
@@ -223,8 +225,8 @@ Partial Public Module Utilities
         ' The whole template archive is extracted only when the root data folder itself is
         ' missing. The checks below restore single files when the folder exists but a file is
         ' gone.
-        If Not RootDirectory.Exists Then
-            RootDirectory.Create()
+        If Not RootExisted Then
+            If Not RootDirectory.Exists Then RootDirectory.Create()
             Declares.sysBusy.Message1 = "Setting up your environment.  Please wait."
             Declares.sysBusy.Show()
             ' This blocks the calling thread for one second with the busy form shown, before the
