@@ -14,7 +14,7 @@ Partial Public Module Utilities
     ''' Runs every startup check in order: folders under ApplicationData, folders under
     ''' RootDataPath, install files, default content, then the database list. The first failure
     ''' shows one message and returns False, and True means every step passed. The unpacking steps
-    ''' have no Try, so their exceptions go to the caller.
+    ''' pass their exceptions on to the caller.
     ''' </summary>
     Public Function CheckRootEnvironmentOnly() As Boolean
 
@@ -166,19 +166,24 @@ Partial Public Module Utilities
             ' extraction begins.
             System.Threading.Thread.Sleep(1000)
 
-            Dim za As New ZipArchive(New DiskFile(My.Application.Info.DirectoryPath & "\Root.zip"))
-            ' Copies the archive recursively into Temp\Process and replaces files that are already
-            ' there.
-            za.CopyFilesTo(rootDataDir, True, True)
-
-            sysBusy.Hide()
+            Try
+                Dim za As New ZipArchive(New DiskFile(My.Application.Info.DirectoryPath & "\Root.zip"))
+                ' Copies the archive recursively into Temp\Process and replaces files that are already
+                ' there.
+                za.CopyFilesTo(rootDataDir, True, True)
+            Catch
+                rootDataDir.Delete()
+                Throw
+            Finally
+                sysBusy.Hide()
+            End Try
 
         End If
 
         If Not System.IO.File.Exists(CMRegistry.Instance.RootDataPath & "Assets\Documents\Calteno QC Checklist.rtf") Then
             Dim za As New ZipArchive(New DiskFile(My.Application.Info.DirectoryPath & "\defaults.zip"))
             Dim zf As ZippedFile = CType(za.GetFile("Calteno QC Checklist.rtf"), ZippedFile)
-            zf.CopyTo(rootDataDir, True)
+            zf.CopyTo(New DiskFolder(CMRegistry.Instance.RootDataPath & "Assets\Documents"), True)
         End If
 
         If Not System.IO.File.Exists(CMRegistry.Instance.RootDataPath & "Reports\Templates\Default Report.repx") Then
@@ -258,9 +263,10 @@ Partial Public Module Utilities
                     m_CurrentUpgradeAlreadyComplete = True
                 End If
 
-                Dim dbForm As New DBListDialog(m_CurrentUpgradeAlreadyComplete)
-                dbForm.ShowDialog()
-                result = dbForm.Result
+                Using dbForm As New DBListDialog(m_CurrentUpgradeAlreadyComplete)
+                    dbForm.ShowDialog()
+                    result = dbForm.Result
+                End Using
 
                 If result = "Cancel" Then
                     Return False
@@ -311,7 +317,7 @@ Partial Public Module Utilities
 
 
                 ElseIf result = "Locate" Then
-                    Dim fd As New OpenFileDialog()
+                    Using fd As New OpenFileDialog()
                     With fd
 
                         .CheckFileExists = True
@@ -374,8 +380,9 @@ Partial Public Module Utilities
                         End Try
 
                     End If
+                    End Using
                 ElseIf result = "Create New" Or result = "UpgradeCopy" Then
-                    Dim dirchooser As New FolderBrowserDialog
+                    Using dirchooser As New FolderBrowserDialog
                     With dirchooser
                         .ShowNewFolderButton = True
                         .Description = "Please select or create a new directory to store the new Client Manager Data files."
@@ -398,6 +405,7 @@ Partial Public Module Utilities
                             dr = XtraMessageBox.Show("Client Manager was unable to access the database in:" & vbCrLf & _
                                 root & vbCrLf & "because of security restrictions." & vbCrLf & vbCrLf & _
                                 "Client Manager will now exit.", "Security Warning", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            Continue Do
 
                         End Try
 
@@ -422,6 +430,7 @@ Partial Public Module Utilities
                         End If
 
                     End If
+                    End Using
                 End If
             Loop
         Else
