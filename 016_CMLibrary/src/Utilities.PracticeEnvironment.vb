@@ -79,6 +79,7 @@ Partial Public Module Utilities
 						System.IO.File.Delete(dataPathTo & "\CALOG.avl")
 						bReturn = True
 					Catch exAccess As Exception
+						sysBusy.Hide()
 						XtraMessageBox.Show("You do not have access to the files on this machine: " & exAccess.Message, "No Access")
 						bReturn = False
 					End Try
