@@ -151,13 +151,13 @@ Public Module Utilities
         ' The prompt repeats until the user cancels or a location is accepted; a cancelled file or
         ' folder dialog, or a SecurityException, returns here to show the prompt again.
         While True
-            Dim f As New PracticeDialog
+            Using f As New PracticeDialog
             f.ShowDialog()
             Select Case f.Result
                 Case _cancelResult
                     Return False
                 Case _useDialogResult
-                    Dim d As New OpenFileDialog
+                    Using d As New OpenFileDialog
                     d.CheckFileExists = True
                     d.DereferenceLinks = True
                     d.FileName = "cm4.mdb"
@@ -177,7 +177,7 @@ Public Module Utilities
                         Try
                             ' GetDirectoryName drops the file name, so "C:\Data\cm4.mdb" gives
                             ' "C:\Data".
-                            currentPath = Path.GetFullPath(Path.GetDirectoryName(d.FileName))
+                            currentPath = WithTrailingSeparator(Path.GetFullPath(Path.GetDirectoryName(d.FileName)))
                             practice.CMDataPath = currentPath
                             ' The path is saved and practice is replaced by the saved copy.
                             practice = practice.Clone.Save
@@ -187,9 +187,10 @@ Public Module Utilities
                             "Please verify that the user is able to change to that directory.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
                     End If
+                    End Using
 
                 Case _useFolderResult
-                    Dim d As New FolderBrowserDialog
+                    Using d As New FolderBrowserDialog
                     d.ShowNewFolderButton = True
                     d.Description = "Locate a folder containing the CM4 Database ('cm4.mdb')"
                     If Directory.Exists(practice.CMDataPath) Then
@@ -198,11 +199,12 @@ Public Module Utilities
                     Dim result As DialogResult = d.ShowDialog()
                     If result <> DialogResult.Cancel Then
                         Try
-                            currentPath = Path.GetFullPath(d.SelectedPath)
+                            currentPath = WithTrailingSeparator(Path.GetFullPath(d.SelectedPath))
                             ' The chosen folder is accepted only when CheckCM4Location approves
                             ' it; otherwise the prompt is shown again.
                             If CheckCM4Location(currentPath) Then
                                 practice.CMDataPath = currentPath
+                                practice = practice.Clone.Save
                                 Return True
                             End If
                         Catch ex As System.Security.SecurityException
@@ -211,8 +213,17 @@ Public Module Utilities
                             'continue to locate path for database
                         End Try
                     End If
+                    End Using
             End Select
+            End Using
         End While
+    End Function
+
+    Private Function WithTrailingSeparator(ByVal p As String) As String
+        If p.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
+            Return p
+        End If
+        Return p & Path.DirectorySeparatorChar
     End Function
 
 #End Region
