@@ -33,7 +33,7 @@ Partial Public Module Utilities
         ' an existing CheckMed key is used as it stands.
         If pms_version = "Unknown" Then
 
-            If Not pms_version Is Nothing And Not pms_version = rm_pms_version Then
+            If Not pms_version Is Nothing And Not pms_version = "Unknown" And Not pms_version = rm_pms_version Then
                 rm_pms_version = pms_version
             End If
 
@@ -48,7 +48,8 @@ Partial Public Module Utilities
 
                 If Not objMedisoftKey_Web Is Nothing Then
                     objPMS_key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Garmevik Software", True)
-                    objPMS_key.CreateSubKey("CheckMed")
+                    objPMS_key.CreateSubKey("CheckMed").Close()
+                    objPMS_key.Close()
                     ' The handle returned by CreateSubKey is not kept, so the new key is opened
                     ' again for writing.
                     objPMS_key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Garmevik Software\CheckMed", True)
@@ -57,16 +58,22 @@ Partial Public Module Utilities
                     objPMS_key.SetValue("version", "RM")
                     str_regkey_value = objMedisoftKey_Web.GetValue("Version", "") + ""
                     objPMS_key.SetValue("rm_pms_version", str_regkey_value)
+                    objPMS_key.Close()
                 ElseIf Not objMedisoftKey_Client Is Nothing Then
                     objPMS_key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Garmevik Software", True)
-                    objPMS_key.CreateSubKey("CheckMed")
+                    objPMS_key.CreateSubKey("CheckMed").Close()
+                    objPMS_key.Close()
                     objPMS_key = Registry.CurrentUser.OpenSubKey("SOFTWARE\Garmevik Software\CheckMed", True)
                     str_regkey_value = objMedisoftKey_Client.GetValue("InstallDir", "") + ""
                     objPMS_key.SetValue("path", str_regkey_value)
                     objPMS_key.SetValue("version", "RM")
                     str_regkey_value = objMedisoftKey_Client.GetValue("Version", "") + ""
                     objPMS_key.SetValue("rm_pms_version", str_regkey_value)
+                    objPMS_key.Close()
                 End If
+
+                If Not objMedisoftKey_Web Is Nothing Then objMedisoftKey_Web.Close()
+                If Not objMedisoftKey_Client Is Nothing Then objMedisoftKey_Client.Close()
 
                 ' The key is reopened read-only for the checks below. If neither product key was
                 ' found, this is Nothing and the "Cannot find registry information" branch runs.
@@ -79,6 +86,7 @@ Partial Public Module Utilities
         If Not objPMS_key Is Nothing Then
 
             Dim str_install_dir As String = CStr(objPMS_key.GetValue("path", ""))
+            objPMS_key.Close()
 
             If Not str_install_dir = "" Then
 
@@ -165,6 +173,7 @@ Partial Public Module Utilities
 
         If Not objPMS_key Is Nothing Then
             Dim str_install_dir As String = CStr(objPMS_key.GetValue("InstallDirectory", ""))
+            objPMS_key.Close()
 
             If Not str_install_dir = "" Then
 
@@ -250,7 +259,7 @@ Partial Public Module Utilities
         If String.Compare(pmsName, "medisoftrm", True) = 0 Then
             search_str = String.Format("{0} - Supports Medical Manager versions:", rm_pms_version)
         Else
-            search_str = String.Format("{0} - Supports Medisoft version", rm_pms_version)
+            search_str = String.Format("Medisoft {0} - Supports Medisoft version", rm_pms_version)
         End If
 
         For Each current As String In arrRelNotes
