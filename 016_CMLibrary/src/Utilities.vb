@@ -18,7 +18,7 @@ Imports System.Management
 Partial Public Module Utilities
 
   <DllImport("user32.dll")> _
-  Public Function SetForegroundWindow(ByRef hWnd As IntPtr) As Boolean
+  Public Function SetForegroundWindow(ByVal hWnd As IntPtr) As Boolean
 
   End Function
 
@@ -199,7 +199,7 @@ Partial Public Module Utilities
     Dim match As Match
 
     For Each match In reg.Matches(Txt)
-      y = CInt(match.Value.Substring(1))
+      y = CInt(match.Value.Substring(2))
       s = Chr(y)
       ' The added backslash escapes the leading backslash of the match so it is taken literally.
       ' Regex.Replace swaps every occurrence, not just this match.
@@ -229,7 +229,7 @@ Partial Public Module Utilities
     ' Reads lineLength bytes at a time and writes the separator before every chunk but the
     ' first. For 25 bytes and lineLength 10 the output is 10 bytes, separator, 10 bytes,
     ' separator, 5 bytes.
-    While ms.Position < (ms.Length - 1)
+    While ms.Position < ms.Length
       Dim bytesRead As Integer = ms.Read(byteString, 0, lineLength)
       If txtOutput.Length > 0 Then
         txtOutput.Write(buffer, 0, buffer.Length)
@@ -430,6 +430,7 @@ Partial Public Module Utilities
   Public Function InstallEditUpdate() As Boolean
     Dim text As StreamReader = File.OpenText(CMRegistry.Instance.RootDataPath & "\AMAEditUpdates\ReadMe.txt")
     Dim line2 As String = text.ReadToEnd()
+    text.Close()
     Dim title As String = String.Format("Are you sure you want to update the AMA Edit database patch to:" & vbCrLf & vbCrLf & "{0}" & vbCrLf & vbCrLf & _
       "Advanced coders may already have a copy of the new patch." & vbCrLf & vbCrLf & _
       "Click Yes to continue, otherwise click No", _
@@ -462,7 +463,7 @@ Partial Public Module Utilities
   Public Sub GenerateIGuideCSV()
     ' This is a relative path, so the file lands in the current working directory and replaces
     ' any existing file.
-    Dim sw As StreamWriter = New StreamWriter("CMChargeMasterData.csv")
+    Using sw As StreamWriter = New StreamWriter("CMChargeMasterData.csv")
     Dim row As String = ""
     Using cmd As AdsCommand = db.CMDBListConnection.CreateCommand()
       With cmd
@@ -479,6 +480,7 @@ Partial Public Module Utilities
           sw.Close()
         End Using
       End With
+    End Using
     End Using
   End Sub
 #End Region
