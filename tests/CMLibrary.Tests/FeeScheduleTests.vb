@@ -43,6 +43,16 @@ Public Class FeeScheduleTests
         search.StartDate = "2024-03-15"
         search.InsuranceCode = "NONE"
         Assert.False(search.HasFeeSchedule())
+        ' So has an insurance listed without a fee type.
+        search.InsuranceCode = "INSNULL"
+        Assert.False(search.HasFeeSchedule())
+
+        ' An appointment location the practice does not list gives no locality or carrier.
+        runner.Setup(Function(r) r.GetParmValue("AppointmentsCode")).Returns("LOC9")
+        Dim elsewhere As New FeeScheduleSearch
+        elsewhere.PopululateFromAnsiRunner(runner.Object)
+        Assert.Equal("", elsewhere.Locality)
+        Assert.Equal("", elsewhere.Carrier)
     End Sub
 
     Private Shared Sub Fill()
@@ -50,6 +60,7 @@ Public Class FeeScheduleTests
             cn.Open()
             Insert(cn, "INSERT INTO Locations (Location_ID, Location_LocalityCode, Location_CarrierCode) VALUES (@p0, @p1, @p2)", "LOC1", "05", "0520")
             Insert(cn, "INSERT INTO InsuranceCrossReference (InsuranceCrossReference_InsuranceIDCode, InsuranceCrossReference_FeeTypeID) VALUES (@p0, @p1)", "INS123", "FT1")
+            Insert(cn, "INSERT INTO InsuranceCrossReference (InsuranceCrossReference_InsuranceIDCode, InsuranceCrossReference_FeeTypeID) VALUES (@p0, @p1)", "INSNULL", DBNull.Value)
             Insert(cn, "INSERT INTO FeeScheduleType (FeeScheduleType_ID, FeeScheduleType_Type, FeeScheduleType_TypeOfFee, FeeScheduleType_StartDate, FeeScheduleType_EndDate) VALUES (@p0, @p1, @p2, @p3, @p4)",
                    "FT1", "MEDICARE", 0, New Date(2024, 1, 1), New Date(2024, 12, 31))
             For Each row As String() In {New String() {"G0101", "", "", ""}, New String() {"G0102", "11", "05", "0520"}, New String() {"G0103", "", "05", "0520"}, New String() {"G0104", "11", "07", "0999"}}

@@ -22,4 +22,14 @@ Public Class EligibilityTests
         Assert.Equal(-1, CInt(PracticeData.Scalar("SELECT TransStatus FROM EVTransactions WHERE ApptID = 5501 AND TransStatus IS NOT NULL")))
     End Sub
 
+    <Fact>
+    Public Sub ARequestForALowerPayerTheAccountHasNotIsAnsweredWithTheReason()
+        PracticeData.Execute("DELETE FROM Guarantors", "DELETE FROM guadetail")
+        For Each priority As Integer In {2, 3}
+            Dim result As String = Nothing
+            CMEnvironment.Quietly(Sub() result = New LORVOMEX.EVHandler().RunRequest(New EVRequest With {.ApptID = 5501, .PayerToUse = priority}, True))
+            Assert.Equal("No Payer Eligibility Record Found for Payer Insurance Priority # " & priority & " Not Found in this Account", result)
+        Next
+    End Sub
+
 End Class

@@ -134,9 +134,14 @@ Public Class ProviderEditorTests
                        Type(grid, 0, "PinNumber", "P456")
                        editor.Save()
                        Assert.False(editor.IsDirty)
+                       Assert.Equal("P456", PracticeData.Scalar("SELECT Insurer_ID FROM [CustomerData].[dbo].[Payer_Address] WHERE Addresscode = 'MAIN' AND Insurancecode = 'AC'"))
+                       ' A saved PIN moved to another address keeps its row.
+                       Type(grid, 0, "AddressCode", "SIDE")
+                       editor.Save()
                    End Using
                End Sub, "SystemAdministrator")
-        Assert.Equal("P456", PracticeData.Scalar("SELECT Insurer_ID FROM [CustomerData].[dbo].[Payer_Address] WHERE Addresscode = 'MAIN' AND Insurancecode = 'AC'"))
+        Assert.Equal("SIDE", PracticeData.Scalar("SELECT Addresscode FROM [CustomerData].[dbo].[Payer_Address] WHERE Insurer_ID = 'P456'"))
+        Assert.Equal(1, CInt(PracticeData.Scalar("SELECT count(*) FROM [CustomerData].[dbo].[Payer_Address]")))
     End Sub
 
     <Fact>
