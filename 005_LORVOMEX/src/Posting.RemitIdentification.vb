@@ -313,8 +313,6 @@ Partial Public Class Posting
         strCase = strCase.Replace("-", "")
         strCase = strCase.Trim
         strCase = strCase.ToLower
-        Dim ch() As Char = strCase.ToCharArray
-        strCase = New String(ch)
 
         intPosition = strCase.Length.ToString
 
