@@ -288,7 +288,7 @@ Public Class ClaimDataRunner
 
                     ElseIf mReader.GetInt32(9) = 2 Then
                         ' NO Signature is on file OR is Usable
-                        claimRow("currentDate") = mReader.GetString(9)
+                        claimRow("currentDate") = mReader.GetString(7)
                         claimRow("AssignSignature") = ""
                         claimRow("PatientSigDate") = mReader.GetString(14)
                     End If
@@ -308,7 +308,7 @@ Public Class ClaimDataRunner
 
                     ElseIf mReader.GetInt32(16) = 2 Then
                         ' NO Signature is on file OR is Usable
-                        claimRow("CurrentDate2") = mReader.GetString(16)
+                        claimRow("CurrentDate2") = mReader.GetString(14)
                         claimRow("ReleaseInformation") = ""
                         claimRow("ReleaseSigDate") = mReader.GetString(21)
                     End If

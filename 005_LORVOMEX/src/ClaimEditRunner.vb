@@ -1027,7 +1027,7 @@ LetsGo:
 
 
     Private Sub RunGlobals(ByVal thisClaim As Claim)
-        Dim sql As String = "select * from dbo.Globals where ProcCode in (@Parms)"
+        Dim sql As String = "select * from dbo.Globals where ChartNumber = @Chart and ServiceDate between @DateFrom and @DateTO"
         Dim claimSvcs As svcs = GlobalsGetServiceDetails(thisClaim)
         Dim patientSvcs As New svcs
 

@@ -38,7 +38,7 @@ Partial Public Class Posting
 
         'if search by insurance id failed, then lookup by chartnum 
         'and convert service date to the format of yyyymmdd
-        If ssvcDate.IndexOf("1") = 1 Or ssvcDate.IndexOf("2") = 2 Then
+        If ssvcDate.IndexOf("/") = 1 Or ssvcDate.IndexOf("/") = 2 Then
             Dim aryDate() As String = ssvcDate.Split("/"c)
             ssvcDate = aryDate(2)
             If aryDate(0).Length = 1 Then
@@ -119,12 +119,12 @@ Partial Public Class Posting
         ' coverage of the patient with MyPriority<>0, leaving out that visit's policy.
         If primaryOrSecondary = "Primary" Then
             cmd.CommandText = "SELECT Code FROM Insurance WHERE Address IN " & _
-                    "(SELECT Insurer from InsuranceCoverage WHERE pk IN (SELECT PolicyPK from Visit WHERE patient=@Chart AND ServiceBeginDate=@FormatDate LIMIT 1))"
+                    "(SELECT Insurer from InsuranceCoverage WHERE pk IN (SELECT TOP 1 PolicyPK from Visit WHERE patient=@Chart AND ServiceBeginDate=@FormatDate))"
         Else
             cmd.CommandText = "SELECT Code FROM Insurance WHERE Address IN ( " & _
                     "SELECT Insurer FROM InsuranceCoverage WHERE pk IN ( " & _
                     "    SELECT PK FROM InsuranceCoverage WHERE PK NOT IN ( " & _
-                    "        SELECT PolicyPK FROM Visit WHERE Patient=@Chart AND ServiceBeginDate=@FormatDate LIMIT 1) " & _
+                    "        SELECT TOP 1 PolicyPK FROM Visit WHERE Patient=@Chart AND ServiceBeginDate=@FormatDate) " & _
                     "    AND Patient=@Chart AND MyPriority<>0 ) )"
         End If
 
@@ -243,11 +243,14 @@ Partial Public Class Posting
                 ' Batches in status J are in both lists. The ACR update runs after the ACK update,
                 ' so a J batch ends up as ACR; P becomes ACK, H becomes ACR, and any other status
                 ' is left as it is.
-                cmd.CommandText = String.Format("UPDATE Claim SET Status='ACK' WHERE BatchNumber IN ({0})", acceptedBatchNumbers.ToString.TrimEnd(","c))
-                result = db.PostingMgr.ExecuteSQL(cmd, "Posting status update", "Batch status update error")
-                ' The ACR update runs only when the ACK update reports OK, so a failed first
-                ' update leaves the received batches untouched. The history entries below are
-                ' written either way.
+                result = DialogResult.OK
+                If acceptedBatchNumbers.Length > 0 Then
+                    cmd.CommandText = String.Format("UPDATE Claim SET Status='ACK' WHERE BatchNumber IN ({0})", acceptedBatchNumbers.ToString.TrimEnd(","c))
+                    result = db.PostingMgr.ExecuteSQL(cmd, "Posting status update", "Batch status update error")
+                End If
+                ' The ACR update runs only when the ACK update reports OK or has no batch, so a
+                ' failed first update leaves the received batches untouched. The history entries
+                ' below are written either way.
                 If result = DialogResult.OK Then
                     If receivedBatchNumbers.Length > 0 Then
                         cmd.CommandText = String.Format("UPDATE Claim SET Status='ACR' WHERE BatchNumber IN ({0})", receivedBatchNumbers.ToString.TrimEnd(","c))

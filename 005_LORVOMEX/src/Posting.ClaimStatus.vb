@@ -148,12 +148,12 @@ Partial Public Class Posting
             ' With both batches 0 this holds "0,0," then the archive GUID and a trailing comma.
             Cm.Parameters.Add("@descript3", priBatch & "," & secBatch & "," & Me.claimArchiveID.ToString("") & ",")
             Cm.Parameters.Add("@descript4", Csla.ApplicationContext.User.Identity.Name)
-            Cm.Parameters.Add("@UniqueID", DbType.String)
+            Cm.Parameters.Add("@user_log", DbType.String)
             Cm.Parameters.Add("@HistoryTypeCode", DbType.String)
 
             For i As Integer = 0 To claimList.Count - 1
                 Cm.Parameters.Item("@table_key").Value = claimList(i)
-                Cm.Parameters.Item("@UniqueID").Value = sentList(i)
+                Cm.Parameters.Item("@user_log").Value = sentList(i)
                 Cm.Parameters.Item("@HistoryTypeCode").Value = typeList(i)
 
                 Cm.ExecuteNonQuery()

@@ -196,8 +196,8 @@ Partial Public Class Posting
             maxTransactionDate = "none"
         End If
 
-        ' If the query throws, ID stays 0 and is used as is. MAX on an empty table gives DBNull,
-        ' which starts the ID at 1.
+        ' If the query throws, ID stays 0 and the new ID is 1. MAX on an empty table gives DBNull,
+        ' which starts the ID at 1; otherwise the new ID is one past the maximum.
         Dim ID As Object = 0
         cmd.CommandText = "SELECT MAX (TransID) FROM EVTransactions"
         Try
@@ -212,7 +212,7 @@ Partial Public Class Posting
         If IsDBNull(ID) Then
             companyId = 1
         Else
-            companyId = CInt(ID)
+            companyId = CInt(ID) + 1
         End If
         cmd.Parameters.Clear()
         cmd.CommandText = "insert into  EVTransactions " & _

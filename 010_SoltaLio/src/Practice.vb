@@ -192,11 +192,12 @@ End Function
 
 ''' <summary>
 ''' Each read creates a new, unopened connection and replaces the stored one. Two reads
-''' therefore give two different objects, and the caller opens and closes the one it gets.
+''' therefore give two different objects, and the caller opens and closes the one it gets. The
+''' SqlClient connection string gets the SQL Server OLE DB provider in front.
 ''' </summary>
 Public ReadOnly Property OLEdbConnection() As System.Data.OleDb.OleDbConnection
     Get
-        mOLEdbConnection = New OleDbConnection(mPracticeConnectionString)
+        mOLEdbConnection = New OleDbConnection("Provider=SQLOLEDB.1;" & mPracticeConnectionString)
         Return mOLEdbConnection
     End Get
 End Property

@@ -1191,7 +1191,7 @@ Imports ActiveDatabaseSoftware.ActiveQueryBuilder
         command.Parameters.Add(TableColumns.ReportArchiveFolder, mReportArchiveFolder)
         command.Parameters.Add(TableColumns.ClaimArchiveFolder, mClaimArchiveFolder)
         command.Parameters.Add(TableColumns.ClaimPrefix, mClaimPrefix)
-        command.Parameters.Add(TableColumns.FileExportCounter, mClaimPrefix)
+        command.Parameters.Add(TableColumns.FileExportCounter, "0")
         command.Parameters.Add(TableColumns.ChangeNegativePayments, mChangeNegativePayments)
         command.Parameters.Add(TableColumns.NegativePaymentCode, mNegativePaymentCode)
         command.Parameters.Add(TableColumns.NegativeCodeType, mNegativeCodeType)

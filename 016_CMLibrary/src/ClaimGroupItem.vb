@@ -6,7 +6,7 @@ Public Class ClaimGroupItem
     Public Property ClaimID As String
     Public Property GroupNumber As Integer
 
-    ''' <summary>The ID the claim was sent under (history's UniqueID); the ClaimID unless set.</summary>
+    ''' <summary>The ID the claim was sent under (history's user_log); the ClaimID unless set.</summary>
     Public Property SentID As String
         Get
             Return If(mSentID, ClaimID)

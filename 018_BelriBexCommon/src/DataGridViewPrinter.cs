@@ -165,9 +165,8 @@ namespace BelriBex.Common
                         {
                             tempSize = g.MeasureString(dgv.Columns[j].HeaderText, tempFont);
                         }
-                        // Overwritten for every column, so the header height used for drawing is
-                        // the last column's. That is 0 when its header text is empty.
-                        this.rowHeaderHeight = tempSize.Height;//default height for the column header
+                        // The header height used for drawing is the tallest column header's.
+                        this.rowHeaderHeight = Math.Max(this.rowHeaderHeight, tempSize.Height);//default height for the column header
 
                         tempWidth = tempSize.Width;         // save the width of column header
 

@@ -78,6 +78,7 @@ Public Class PostingTests
     Public Sub EachSubscriberOfAReplyIsPosted()
         Assert.Equal("5501:Eligibility is Active,5502:Eligibility Not Active", PostedStatuses(Subscribers("EB*1**30", "EB*7**30")))
         Assert.Equal("5501,5502", PracticeData.Scalar("SELECT group_concat(ApptID) FROM (SELECT ApptID FROM EVTransactions WHERE [Transaction] = 'REC' ORDER BY rowid)"))
+        Assert.Equal("1,2", PracticeData.Scalar("SELECT group_concat(TransID) FROM (SELECT TransID FROM EVTransactions WHERE [Transaction] = 'REC' ORDER BY rowid)"))
     End Sub
 
     ''' <summary>
@@ -181,6 +182,20 @@ Public Class PostingTests
     <Fact>
     Public Sub ARemittanceIsPostedToTheReceivablesItPays()
         Alias_("3", "", "")
+        PracticeData.Execute("INSERT INTO PatientReceivables (Id, ClaimId, CaseNumber, PatientId, PatientLastName, Date, Code, Mod1, Units, Amount, InsurerId, InsurerLookupCode) " &
+                             "VALUES (777, 1042, 3, 'C100', 'DOE', '2019-12-16 00:00:00', '99213', '25', 1, 120, 'BCBS', 'BCBS')",
+                             "INSERT INTO PatientReceivables (Id, ClaimId, CaseNumber, PatientId, PatientLastName, Date, Code, Units, Amount, InsurerId, InsurerLookupCode) " &
+                             "VALUES (778, 1042, 4, 'C100', 'DOE', '2019-12-15 00:00:00', '85025', 1, 80, 'BCBS', 'BCBS')")
+        Assert.Empty(PostedRemit(Samples.Remit))
+        Assert.Equal("3:2:100 3:8:-20 4:2:60", PracticeData.Scalar("SELECT group_concat(CaseNumber || ':' || FromType || ':' || CAST(Amount AS int), ' ') FROM " &
+                                                                   "(SELECT * FROM PatientReceivablePayments WHERE AppliedTo = 1042 ORDER BY CaseNumber, FromType)"))
+    End Sub
+
+    ''' <summary>
+    ''' Posts a remittance through its viewer's Post button, with ACMEGATE's posting codes and the
+    ''' default ones set up; the titles of the other dialogs it showed.
+    ''' </summary>
+    Private Shared Function PostedRemit(ByVal text As String) As List(Of String)
         For Each code As String() In {New String() {"PaymentCode", "INSPAY", "2"}, New String() {"45", "WO45", "8"}}
             CMEnvironment.Execute(Declares.db.CMConnection, "INSERT INTO ERAPostingCodes (Receiver, ERACode, PMSCode, PMSCodeType) VALUES ('ACMEGATE', ?, ?, ?)", code(0), code(1), CInt(code(2)))
         Next
@@ -189,10 +204,6 @@ Public Class PostingTests
             .ERADefaultPostingCodeAdjustment = "ADJ"
             .ERADefaultPostingCodeTakeBack = "TKB"
         End With
-        PracticeData.Execute("INSERT INTO PatientReceivables (Id, ClaimId, CaseNumber, PatientId, PatientLastName, Date, Code, Mod1, Units, Amount, InsurerId, InsurerLookupCode) " &
-                             "VALUES (777, 1042, 3, 'C100', 'DOE', '2019-12-16 00:00:00', '99213', '25', 1, 120, 'BCBS', 'BCBS')",
-                             "INSERT INTO PatientReceivables (Id, ClaimId, CaseNumber, PatientId, PatientLastName, Date, Code, Units, Amount, InsurerId, InsurerLookupCode) " &
-                             "VALUES (778, 1042, 4, 'C100', 'DOE', '2019-12-15 00:00:00', '85025', 1, 80, 'BCBS', 'BCBS')")
         Dim asked As New List(Of String)
         Using timer As New Timer With {.Interval = 100}
             AddHandler timer.Tick, Sub()
@@ -206,11 +217,25 @@ Public Class PostingTests
                                        Next
                                    End Sub
             timer.Start()
-            Assert.True(Samples.Open(Samples.Remit, Samples.Descriptor("835")).Posted)
+            Assert.True(Samples.Open(text, Samples.Descriptor("835")).Posted)
         End Using
-        Assert.Empty(asked)
-        Assert.Equal("3:2:100 3:8:-20 4:2:60", PracticeData.Scalar("SELECT group_concat(CaseNumber || ':' || FromType || ':' || CAST(Amount AS int), ' ') FROM " &
-                                                                   "(SELECT * FROM PatientReceivablePayments WHERE AppliedTo = 1042 ORDER BY CaseNumber, FromType)"))
+        Return asked
+    End Function
+
+    ''' <summary>
+    ''' A claim paid as secondary, its first service without a date of its own: the payer is the
+    ''' patient's other coverage than the one of the visit on the claim's date, and its receiver
+    ''' comes from the aliases without asking.
+    ''' </summary>
+    <Fact>
+    Public Sub ASecondaryRemittanceFindsItsPayerByTheVisitOfItsDate()
+        Alias_("3", "OTHER PAYEE", "OTHER TRACE")
+        PracticeData.Execute("DELETE FROM Visit", "DELETE FROM InsuranceCoverage",
+                             "INSERT INTO Visit (VisitId, PolicyPK, Patient, ServiceBeginDate) VALUES (1, 1, '1042', '2019/12/15')",
+                             "INSERT INTO InsuranceCoverage (PK, Insurer, Patient, MyPriority) VALUES (1, 'A1', '1042', 1)",
+                             "INSERT INTO InsuranceCoverage (PK, Insurer, Patient, MyPriority) VALUES (2, 'A2', '1042', 2)",
+                             "INSERT INTO Insurance (Code, Address) VALUES ('MEDI', 'A1')", "INSERT INTO Insurance (Code, Address) VALUES ('BCBS', 'A2')")
+        Assert.Empty(PostedRemit(Samples.Remit.Replace("CLP*1042-BCBS*1*", "CLP*1042*2*").Replace("DTM*472*20191216~", "")))
     End Sub
 
     <Fact>

@@ -113,7 +113,7 @@ CREATE TABLE [Case] (CaseId int, CaseCode int, ProviderName varchar(60), Provide
 CREATE TABLE History (VisitId int, DateTimeCreated datetime);
 CREATE TABLE PlanIdentifier (IdentifierCode varchar(10), Active bit);
 CREATE TABLE PracticeCodes (ICD9 varchar(10), ICD10 varchar(10), code varchar(10), fromDate datetime);
-CREATE TABLE Globals (ProcCode varchar(10), M1 varchar(2), M2 varchar(2), M3 varchar(2), M4 varchar(2), ServiceDate datetime, ServiceID int);
+CREATE TABLE Globals (ProcCode varchar(10), M1 varchar(2), M2 varchar(2), M3 varchar(2), M4 varchar(2), ServiceDate datetime, ServiceID int, ChartNumber varchar(20));
 
 -- Utilities.vb
 CREATE TABLE Account (InvoiceNumber varchar(20));
