@@ -312,12 +312,12 @@ Partial Public Class Posting
         Catch ex As Exception
 
         End Try
-        ' As with TransID, an empty table gives 1 and a failed query gives 0.
+        ' As with TransID, an empty table gives 1, a failed query 1 and otherwise one past the maximum.
         Dim checkId As Integer
         If IsDBNull(ID) Then
             checkId = 1
         Else
-            checkId = CInt(ID)
+            checkId = CInt(ID) + 1
         End If
 
         ID = 0
