@@ -100,9 +100,10 @@ Public Class PMSPracticeList
                 Next
             End Using
         Catch Ex As System.Exception
+            XtraMessageBox.Show(Ex.Message, "Practice Databases", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
-            ' This runs on success, on early exit and on error. An error stops loading and keeps
-            ' the rows added so far.
+            ' This runs on success, on early exit and on error. An error is shown, stops loading and
+            ' keeps the rows added so far.
             IsReadOnly = True
             RaiseListChangedEvents = True
         End Try

@@ -329,11 +329,12 @@ Partial Public Class Posting
         Catch ex As Exception
 
         End Try
+        ' As with CheckID; the status row carries this ID as its CommID and its TransID.
         Dim commId As Integer
         If IsDBNull(ID) Then
             commId = 1
         Else
-            commId = CInt(ID)
+            commId = CInt(ID) + 1
         End If
 
         cmd.CommandText = "INSERT INTO EVTransactions " & _
@@ -349,7 +350,7 @@ Partial Public Class Posting
 
         cmd.Parameters.AddWithValue("@transid", commId)
         cmd.Parameters.AddWithValue("@checkid", checkId)
-        cmd.Parameters.AddWithValue("@commid", 0)
+        cmd.Parameters.AddWithValue("@commid", commId)
 
         cmd.Parameters.AddWithValue("@patientid", practice.ActiveRequest.PatientID)
         cmd.Parameters.AddWithValue("@insurancecode", practice.ActiveRequest.InsuranceCode)

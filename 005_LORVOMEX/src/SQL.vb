@@ -34,8 +34,8 @@ Public Class SQL
             command.Parameters.Add("MIDERIXCompanyID", SqlDbType.VarChar)
             command.Parameters.Add("SSN", SqlDbType.VarChar)
             command.Parameters.Add("FirstName", SqlDbType.VarChar)
-            command.Parameters.Add("LastName", SqlDbType.Float)
-            command.Parameters.Add("Last4SSN", SqlDbType.Float)
+            command.Parameters.Add("LastName", SqlDbType.VarChar)
+            command.Parameters.Add("Last4SSN", SqlDbType.VarChar)
             command.Parameters.Add("Q1Qty", SqlDbType.VarChar)
             command.Parameters.Add("Q1WH1", SqlDbType.Float)
             command.Parameters.Add("Q1WH2", SqlDbType.Float)
@@ -164,6 +164,7 @@ Public Class SQL
                                             " ?," & _
                                             " ?," & _
                                             " ?," & _
+                                            " ?," & _
                                             " ?" & _
                                             ")"
             ' Float parameters map to a .NET Double, so amounts bound here are stored as binary
@@ -173,8 +174,8 @@ Public Class SQL
             command.Parameters.Add("CompanyID", SqlDbType.VarChar)
             command.Parameters.Add("MIDERIXCompanyID", SqlDbType.VarChar)
             command.Parameters.Add("SSN", SqlDbType.VarChar)
-            command.Parameters.Add("FirstName", SqlDbType.Float)
-            command.Parameters.Add("LastName", SqlDbType.Float)
+            command.Parameters.Add("FirstName", SqlDbType.VarChar)
+            command.Parameters.Add("LastName", SqlDbType.VarChar)
             command.Parameters.Add("Last4SSN", SqlDbType.VarChar)
             command.Parameters.Add("Q1Qty", SqlDbType.Float)
             command.Parameters.Add("Q1WH1", SqlDbType.Float)

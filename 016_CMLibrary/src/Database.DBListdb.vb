@@ -238,15 +238,17 @@ Partial Public Class Database
         Public Sub ReadINIFile(ByVal INIPath As String, ByVal SectionName As String, _
                                ByVal KeyName As String, ByRef KeyValue As String)
             Using objReader As New System.IO.StreamReader(INIPath)
+            Dim section As String = ""
             While Not objReader.EndOfStream
-
-                KeyValue = objReader.ReadLine()
-                If KeyValue.ToUpper.Contains("PSU") = True Then
-                    KeyValue = "PSU"
-                Else
-                    KeyValue = "CM"
+                ' The value of KeyName in section SectionName, upper-cased: "system=rcm" under
+                ' [DISTRAN] gives "RCM".
+                Dim line As String = objReader.ReadLine().Trim
+                If line.StartsWith("[") Then section = line
+                Dim pair() As String = line.Split("="c)
+                If pair.Length > 1 AndAlso String.Compare(section, "[" & SectionName & "]", True) = 0 AndAlso String.Compare(pair(0).Trim, KeyName, True) = 0 Then
+                    KeyValue = pair(1).Trim.ToUpper
+                    Exit While
                 End If
-
             End While
             End Using
 

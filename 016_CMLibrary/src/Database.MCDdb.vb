@@ -131,7 +131,7 @@ Partial Public Class Database
         End Property
 
         ''' <summary>
-        ''' As in the other classes, the result is "PSU" or "CM" and depends on the last line only.
+        ''' The result is "PSU" or "CM" and depends on the last line only.
         ''' </summary>
         Public Sub ReadINIFile(ByVal INIPath As String, ByVal SectionName As String, _
                                ByVal KeyName As String, ByRef KeyValue As String)

@@ -7,20 +7,23 @@ Partial Public Class Database
     Partial Private Class Practicedb
 
         ''' <summary>
-        ''' Reads every line, so KeyValue ends as "PSU" when the last line contains PSU in any case,
-        ''' otherwise "CM". SectionName and KeyName are not used. An empty file leaves KeyValue
+        ''' KeyValue gets the value of KeyName in section SectionName; without one it is left
         ''' unchanged.
         ''' </summary>
         Public Sub ReadINIFile(ByVal INIPath As String, ByVal SectionName As String, _
                                ByVal KeyName As String, ByRef KeyValue As String)
 
             Using objReader As New System.IO.StreamReader(INIPath)
+            Dim section As String = ""
             While Not objReader.EndOfStream
-                KeyValue = objReader.ReadLine()
-                If KeyValue.ToUpper.Contains("PSU") = True Then
-                    KeyValue = "PSU"
-                Else
-                    KeyValue = "CM"
+                ' The value of KeyName in section SectionName, upper-cased: "system=rcm" under
+                ' [DISTRAN] gives "RCM".
+                Dim line As String = objReader.ReadLine().Trim
+                If line.StartsWith("[") Then section = line
+                Dim pair() As String = line.Split("="c)
+                If pair.Length > 1 AndAlso String.Compare(section, "[" & SectionName & "]", True) = 0 AndAlso String.Compare(pair(0).Trim, KeyName, True) = 0 Then
+                    KeyValue = pair(1).Trim.ToUpper
+                    Exit While
                 End If
             End While
             End Using

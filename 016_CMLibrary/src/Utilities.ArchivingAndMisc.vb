@@ -218,6 +218,7 @@ Partial Public Module Utilities
         FileToExtract.Close()
 
         FileToExtract = Nothing
+        Return True
 
     End Function
 

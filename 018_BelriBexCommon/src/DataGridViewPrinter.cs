@@ -133,13 +133,19 @@ namespace BelriBex.Common
                         {
                             tempFont = dgv.DefaultCellStyle.Font;
                         }
-                        // The row header column is as wide as its widest header text, with no
-                        // padding added here.
+                        // The row header column is as wide as its widest header text; the
+                        // padding is added after the loop.
                         tempSize = g.MeasureString(dgvRow.HeaderCell.EditedFormattedValue.ToString(), tempFont);
                         if (tempSize.Width > rowHeaderColumnWidth)
                         {
                             rowHeaderColumnWidth = tempSize.Width;
                         }
+                    }
+                    // The text is drawn inset by the padding on both sides, so the padding is added
+                    // as for the columns below.
+                    if (rowHeaderColumnWidth > 0)
+                    {
+                        rowHeaderColumnWidth += horizontalCellPadding * 2;
                     }
                     // dgvWidth starts at zero, so the full grid width is row headers plus visible
                     // columns.
@@ -251,14 +257,14 @@ namespace BelriBex.Common
                                 allColumnWidth += columnWidth[k];        // add the column width to that variable...
                                 // Example: with 700 available, a 50 row header and columns of 200,
                                 // 300 and 250, the running total goes 250, 550, then 800. The
-                                // first band is {0, 2} at 550, and the next band starts at 250.
+                                // first band is {0, 2} at 550, and the next band starts at 300.
                                 if (allColumnWidth > availablePaperWidth)// ...unless it becomes bigger than what the paper can hold...
                                 {
                                     allColumnWidth -= columnWidth[k];    // ... If yes, substract that column's width from that variable...
                                     this.lstColumnWidth.Add(new int[2] { firstIndex, lastIndex });             //... and save current page's first and last column index...
                                     this.lstColumnPointsWidth.Add(allColumnWidth);                 //... and save the columns that fit in this current page
                                     firstIndex = k;                     //... and start this counter over for next page
-                                    allColumnWidth = columnWidth[k];         //... and initialize that variable with the width of the first column then continue
+                                    allColumnWidth = this.rowHeaderColumnWidth + columnWidth[k];         //... and initialize that variable with the row header and the width of the first column then continue
                                 }
                             }
                             // The end index moves past every column, hidden or not, so a band can

@@ -23,6 +23,10 @@ namespace BelriBex.Common.Tests
 			string keyed = crypto.EncryptText(text, 4711);
 			Assert.Equal(text, crypto.DecryptText(keyed, 4711));
 			Assert.NotEqual(text, crypto.DecryptText(keyed, 4712));
+
+			// A key of no size the algorithm takes: 20 characters for Rijndael, 5 (and a vector of 5) for DES.
+			foreach (string[] mode in new[] { new[] { "Rijndael", "twenty characters!!!" }, new[] { "DES", "short" } })
+				Assert.Equal(text, crypto.DecryptText(crypto.EncryptText(text, mode[1], mode[0]), mode[1], mode[0]));
 		}
 
 		[Fact]

@@ -78,8 +78,9 @@ Public Class PostingTests
     Public Sub EachSubscriberOfAReplyIsPosted()
         Assert.Equal("5501:Eligibility is Active,5502:Eligibility Not Active", PostedStatuses(Subscribers("EB*1**30", "EB*7**30")))
         Assert.Equal("5501,5502", PracticeData.Scalar("SELECT group_concat(ApptID) FROM (SELECT ApptID FROM EVTransactions WHERE [Transaction] = 'REC' ORDER BY rowid)"))
-        Assert.Equal("1,2 1,2", PracticeData.Scalar("SELECT (SELECT group_concat(TransID) FROM (SELECT TransID FROM EVTransactions WHERE [Transaction] = 'REC' ORDER BY rowid)) || ' ' || " &
-                                                     "(SELECT group_concat(CheckID) FROM (SELECT CheckID FROM EVTransactions WHERE [Transaction] IS NULL ORDER BY rowid))"))
+        Assert.Equal("1,2", PracticeData.Scalar("SELECT group_concat(TransID) FROM (SELECT TransID FROM EVTransactions WHERE [Transaction] = 'REC' ORDER BY rowid)"))
+        ' Each status row's TransID, CommID and CheckID.
+        Assert.Equal("1:1:1,2:2:2", PracticeData.Scalar("SELECT group_concat(TransID || ':' || CommID || ':' || CheckID) FROM (SELECT TransID, CommID, CheckID FROM EVTransactions WHERE [Transaction] IS NULL ORDER BY rowid)"))
     End Sub
 
     ''' <summary>

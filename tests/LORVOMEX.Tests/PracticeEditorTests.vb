@@ -31,6 +31,9 @@ Public Class PracticeEditorTests
 
     <Fact>
     Public Sub ThePracticeServerIsSavedAndItsPracticeDatabasesListed()
+        Dim pms As PMS.IPMS = Declares.myPMS
+        ' The editor lists the databases of a server that answers: the tests' server.
+        Declares.myPMS = CMEnvironment.PmsWithConnections("", "Data Source=" & mServer & ";User ID=sa;Password=pw")
         Using form As New Form, editor As New LORVOMEX.PracticeEditor
             form.Controls.Add(editor)
             form.Show()
@@ -44,7 +47,9 @@ Public Class PracticeEditorTests
         Using cn As New SqlConnection(New SqlConnectionStringBuilder(PracticeData.Practice) With {.InitialCatalog = mPractice.PMSID}.ConnectionString)
             cn.Open()
         End Using
-        Dim pms As PMS.IPMS = Declares.myPMS
+        ' A server that cannot be reached is reported, not listed as one without databases.
+        Declares.myPMS = CMEnvironment.PmsWithConnections("", "Data Source=127.0.0.1,1;User ID=sa;Password=pw")
+        Assert.Contains("Practice Databases: ", Assert.Throws(Of Xunit.Sdk.TrueException)(Sub() CMEnvironment.Quietly(Sub() LORVOMEX.PMSPracticeList.GetList(""))).Message)
         Declares.myPMS = CMEnvironment.PmsWithConnections("", "")
         Try
             Using form As New Form, editor As New LORVOMEX.PracticeEditor

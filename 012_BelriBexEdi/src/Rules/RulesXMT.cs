@@ -94,6 +94,10 @@ namespace BelriBex.Edi.Rules
 			catch (KeyNotFoundException)
 			{
 				Console.WriteLine(sLoop_Segment + ":NOT Found XMT");
+				// The claim-level pass keeps the 2400 rows as text, and the loop-level pass applies
+				// the rules of each 2400 loop, so they are not added as new segments here.
+				if (_process_single_loop_only == false && sLoop_Segment.StartsWith(LOOP_2400))
+					return;
 
                 // MISSING segments!!! This can happen when the Rules add a new segment.
 				Add_Missing_Segment_Item(sLoop_Segment, iFieldIdx, sValue);

@@ -735,6 +735,13 @@ namespace BelriBex.Common.Cryptography
                     }
                     break;
             }
+            // A shorter key is padded with spaces to the next size the algorithm takes, e.g. 20
+            // characters to 24 for Rijndael; a key of a legal size stays as it is.
+            SymmetricAlgorithm algObj = GetEncryptionProviderObject(encryptionMode);
+            while (!algObj.ValidKeySize(sTemp.Length * 8))
+            {
+                sTemp += " ";
+            }
 
             return System.Text.Encoding.ASCII.GetBytes(sTemp);
         }
@@ -764,6 +771,8 @@ namespace BelriBex.Common.Cryptography
                     }
                     break;
             }
+            // The vector is one block long, so a shorter key is padded with spaces to the block size.
+            sTemp = sTemp.PadRight(GetEncryptionProviderObject(encryptionMode).BlockSize / 8);
 
             return System.Text.Encoding.ASCII.GetBytes(sTemp);
         }

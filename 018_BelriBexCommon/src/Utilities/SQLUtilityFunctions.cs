@@ -153,13 +153,13 @@ namespace BelriBex.Common.Utilities
         public static string SafeUpdateString(string unsafeString)
         {
             // Builds the text as a concatenation of CHAR codes, e.g. "ab" becomes CHAR (97) + CHAR
-            // (98), so the text holds no quote. The byte cast keeps only the low 8 bits, so
-            // characters above 255 change value. An empty input returns an empty string.
+            // (98), so the text holds no quote. A character above 255 becomes NCHAR of its code,
+            // e.g. NCHAR (8364) for the euro sign. An empty input returns an empty string.
             StringBuilder safeString = new StringBuilder(14 * unsafeString.Length);    //11 characters per byte average length.  Hence multiplier of 14.
             for (int i = 0; i < unsafeString.Length; i++)
             {
                 if (i > 0) safeString.Append(" + ");
-                safeString.AppendFormat("CHAR ({0})", (byte)unsafeString[i]);
+                safeString.AppendFormat(unsafeString[i] > 255 ? "NCHAR ({0})" : "CHAR ({0})", (int)unsafeString[i]);
             }
 
             return safeString.ToString();
