@@ -225,6 +225,8 @@ namespace RevenueManager.Tests
                 new[] { "Eligibility", "Appointments", "AppointmentEditor" }, new[] { "Eligibility", "Eligibility Receivers", "PayerEligibilityEditor" } };
             // Smart Screens takes the role rcmadministrator or rcmuser (MainForm), which a CM user is given in CMUsers.Roles.
             ((CMIdentity)Csla.ApplicationContext.User.Identity).AddRole(new System.Collections.Generic.List<string> { "rcmuser" });
+            // The program as start.sh runs it, with no arguments (the test host's own are no connection strings).
+            Declares.myPMS.CommandInterpreter.Args = new System.Collections.ObjectModel.ReadOnlyCollection<string>(new string[0]);
             foreach (string[] item in items)
             {
                 Driver.Answering(f => false, () => Driver.Click(mProgram.Main, item[0], item[1]));
