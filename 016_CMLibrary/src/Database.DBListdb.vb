@@ -235,7 +235,7 @@ Partial Public Class Database
             mIndexes = Nothing
         End Sub
 
-        Public Sub ReadINIFile(ByVal INIPath As String, ByVal SectionName As String, _
+        Public Shared Sub ReadINIFile(ByVal INIPath As String, ByVal SectionName As String, _
                                ByVal KeyName As String, ByRef KeyValue As String)
             Using objReader As New System.IO.StreamReader(INIPath)
             Dim section As String = ""

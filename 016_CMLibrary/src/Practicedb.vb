@@ -7,26 +7,13 @@ Partial Public Class Database
     Partial Private Class Practicedb
 
         ''' <summary>
-        ''' KeyValue gets the value of KeyName in section SectionName; without one it is left
-        ''' unchanged.
+        ''' KeyValue gets the value of KeyName in section SectionName, read as the database list reads
+        ''' it; without one it is left unchanged.
         ''' </summary>
         Public Sub ReadINIFile(ByVal INIPath As String, ByVal SectionName As String, _
                                ByVal KeyName As String, ByRef KeyValue As String)
 
-            Using objReader As New System.IO.StreamReader(INIPath)
-            Dim section As String = ""
-            While Not objReader.EndOfStream
-                ' The value of KeyName in section SectionName, upper-cased: "system=rcm" under
-                ' [DISTRAN] gives "RCM".
-                Dim line As String = objReader.ReadLine().Trim
-                If line.StartsWith("[") Then section = line
-                Dim pair() As String = line.Split("="c)
-                If pair.Length > 1 AndAlso String.Compare(section, "[" & SectionName & "]", True) = 0 AndAlso String.Compare(pair(0).Trim, KeyName, True) = 0 Then
-                    KeyValue = pair(1).Trim.ToUpper
-                    Exit While
-                End If
-            End While
-            End Using
+            DBListdb.ReadINIFile(INIPath, SectionName, KeyName, KeyValue)
         End Sub
 
 
