@@ -45,6 +45,7 @@ Partial Public Class Posting
                 ' as not found and triggers the next lookup.
                 sPayerName = idr.GetString(sInsuranceNameCol)
             End If
+            icmd.Connection.Close()
         End Using
 
         'If not found, get payer based on EVInsurancecode
@@ -59,6 +60,7 @@ Partial Public Class Posting
                 If evReader.Read Then
                     sPayerName = evReader.GetString(sInsuranceNameCol)
                 End If
+                evCmd.Connection.Close()
             End Using
         End If
         Return sPayerName

@@ -114,7 +114,7 @@ Partial Public Class Database
             Dim rpt As CMLibrary.ReportDescriptor
             rpt = New ReportDescriptor
             rpt.FileName = CType(dr.GetInt32("document_number"), String) & ".cmr"
-            rpt.FileDate = dr.GetDateTime("last_modified")
+            rpt.FileDate = dr.GetDateTime("prepared_date")
             rpt.PrepDate = DateTime.Now
             rpt.FileType = "cmr"
             rpt.Description = dr.GetString("report_name")

@@ -83,6 +83,20 @@ Public Class PostingTests
         Assert.Equal("1:1:1,2:2:2", PracticeData.Scalar("SELECT group_concat(TransID || ':' || CommID || ':' || CheckID) FROM (SELECT TransID, CommID, CheckID FROM EVTransactions WHERE [Transaction] IS NULL ORDER BY rowid)"))
     End Sub
 
+    ''' <summary>A reply's payer is looked up by the insured's ID (INSCO); the lookup closes its connection, so posting again opens no more.</summary>
+    <Fact>
+    Public Sub PostingAgainOpensNoMoreConnections()
+        Dim reply As String = Subscribers("EB*1**30")
+        PostedStatuses(reply)
+        Dim open As Integer = OpenConnections()
+        PostedStatuses(reply)
+        Assert.Equal(open, OpenConnections())
+    End Sub
+
+    Private Shared Function OpenConnections() As Integer
+        Return Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties.GetActiveTcpConnections.Count(Function(c) c.RemoteEndPoint.Port = 14330)
+    End Function
+
     ''' <summary>
     ''' EB01 1 to 5 are active, 6, 7 and A not: read from the benefit of service type 30, else of a
     ''' UB type, else from the first benefit.

@@ -42,9 +42,9 @@ namespace BelriBex.Edi.DataTransformation.Xml
                 string itemValueMaxLength = segment.GetAttribute("MaxLength",string.Empty);
 
                 // Get items
-                string getItemDataXPath = ".//VALUE";
-                // The ".//" path also reaches VALUEs in nested ELEMENTs, and these take this
-                // element's limits.
+                string getItemDataXPath = "VALUE";
+                // Only this element's own VALUEs: a nested ELEMENT formats its VALUEs with its
+                // own limits.
                 XPathNodeIterator items = segment.Select(getItemDataXPath);
 
                 foreach (XPathNavigator item in items)
