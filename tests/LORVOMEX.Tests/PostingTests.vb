@@ -83,19 +83,14 @@ Public Class PostingTests
         Assert.Equal("1:1:1,2:2:2", PracticeData.Scalar("SELECT group_concat(TransID || ':' || CommID || ':' || CheckID) FROM (SELECT TransID, CommID, CheckID FROM EVTransactions WHERE [Transaction] IS NULL ORDER BY rowid)"))
     End Sub
 
-    ''' <summary>A reply's payer is looked up by the insured's ID (INSCO); the lookup closes its connection, so posting again opens no more.</summary>
+    ''' <summary>A reply's payer is looked up by the insured's ID (INSCO); the lookup closes its connection, so a pool of one serves each post.</summary>
     <Fact>
-    Public Sub PostingAgainOpensNoMoreConnections()
+    Public Sub APoolOfOneConnectionServesEachPost()
         Dim reply As String = Subscribers("EB*1**30")
+        Declares.db.PracticeConnectionString = PracticeData.Practice & ";Max Pool Size=1;Application Name=PoolOfOne"
         PostedStatuses(reply)
-        Dim open As Integer = OpenConnections()
         PostedStatuses(reply)
-        Assert.Equal(open, OpenConnections())
     End Sub
-
-    Private Shared Function OpenConnections() As Integer
-        Return Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties.GetActiveTcpConnections.Count(Function(c) c.RemoteEndPoint.Port = 14330)
-    End Function
 
     ''' <summary>
     ''' EB01 1 to 5 are active, 6, 7 and A not: read from the benefit of service type 30, else of a
